@@ -1,0 +1,17 @@
+Imports System.Windows
+''' <summary>
+''' Lets a raw handle serve as owner for ShowDialog or MessageBox.Show.
+''' </summary>
+Public Class Win32HWNDWrapper
+    Implements System.Windows.Forms.IWin32Window
+    Private _hwnd As IntPtr
+    Public ReadOnly Property Handle() As IntPtr Implements IWin32Window.Handle
+        Get
+            Return _hwnd
+        End Get
+    End Property
+
+    Public Sub New(ByVal Handle As IntPtr)
+        _hwnd = Handle
+    End Sub
+End Class

@@ -1,0 +1,56 @@
+Partial Class dlgBOM
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SplitContainerMain As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainerTree As System.Windows.Forms.SplitContainer
+    Friend WithEvents ImageListTree As System.Windows.Forms.ImageList
+    Friend WithEvents TreeList As Infragistics.Win.UltraWinTree.UltraTree
+    Friend WithEvents TabProperties As Infragistics.Win.UltraWinTabControl.UltraTabControl
+    Friend WithEvents UltraTabSharedControlsPage1 As Infragistics.Win.UltraWinTabControl.UltraTabSharedControlsPage
+    Friend WithEvents UltraTabPageControl1 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtQty As System.Windows.Forms.TextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents txtDescription As System.Windows.Forms.TextBox
+    Friend WithEvents txtPartNumber As System.Windows.Forms.TextBox
+    Friend WithEvents ToggleCountMan As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents ToggleCount As System.Windows.Forms.CheckBox
+    Friend WithEvents UltraTabPageControl2 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents StatusStrip As System.Windows.Forms.StatusStrip
+    Friend WithEvents tsStatusLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txtPrjDescription As System.Windows.Forms.TextBox
+    Friend WithEvents txtState As System.Windows.Forms.TextBox
+    Friend WithEvents txtAuthor As System.Windows.Forms.TextBox
+    Friend WithEvents txtVersion As System.Windows.Forms.TextBox
+    Friend WithEvents txtRevision As System.Windows.Forms.TextBox
+    Friend WithEvents txtProject As System.Windows.Forms.TextBox
+    Friend WithEvents txtTitle As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents GridData As System.Windows.Forms.DataGridView
+    Friend WithEvents UltraPanel1 As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents Label3 As Label
+    Friend WithEvents txtClient As TextBox
+    Friend WithEvents Label12 As Label
+    Friend WithEvents txtCodeClient As TextBox
+    Friend WithEvents Label11 As Label
+    Friend WithEvents txtCodeProduction As TextBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents txtDate As TextBox
+    Friend WithEvents Label13 As Label
+    Friend WithEvents tbMain As ToolStrip
+    Friend WithEvents tsBtnCreateBOM As ToolStripButton
+    Friend WithEvents tsbtnCreateBOMMaterial As ToolStripButton
+    Friend WithEvents tsDropDownUpdateBOMMaterial As ToolStripDropDownButton
+    Friend WithEvents tsMenuUpdateBOMMat As ToolStripMenuItem
+    Friend WithEvents tsUpdateBOMMatNoSensoVena As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents tsbtnStartQNest As ToolStripButton
+    Friend WithEvents tsbtnStartQPlan As ToolStripButton
+End Class

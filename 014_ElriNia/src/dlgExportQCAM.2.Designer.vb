@@ -1,0 +1,56 @@
+Partial Class dlgExportQCAM
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToggleMarkElements As System.Windows.Forms.CheckBox
+    Friend WithEvents ToggleUpdateHolesBeforeExport As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents ToggleExportIGES As System.Windows.Forms.CheckBox
+    Friend WithEvents ToggleExportACIS As System.Windows.Forms.CheckBox
+    Friend WithEvents ToggleExportParasolid As System.Windows.Forms.CheckBox
+    Friend WithEvents ToggleExportPanelImage As System.Windows.Forms.CheckBox
+    Friend WithEvents ToggleExportImgAssembly As System.Windows.Forms.CheckBox
+    Friend WithEvents btnExport As System.Windows.Forms.Button
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents BtnBrowse As System.Windows.Forms.Button
+    Friend WithEvents txtDir As System.Windows.Forms.TextBox
+    Friend WithEvents ToggleUpdateHWBeforeExport As System.Windows.Forms.CheckBox
+    Friend WithEvents UltraPanel1 As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents UltraPanel2 As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents txtPrjDescription As System.Windows.Forms.TextBox
+    Friend WithEvents txtState As System.Windows.Forms.TextBox
+    Friend WithEvents txtAuthor As System.Windows.Forms.TextBox
+    Friend WithEvents txtVersion As System.Windows.Forms.TextBox
+    Friend WithEvents txtRevision As System.Windows.Forms.TextBox
+    Friend WithEvents txtProject As System.Windows.Forms.TextBox
+    Friend WithEvents txtTitle As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents ToggleExportSTEP As System.Windows.Forms.CheckBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents txtStrokeBsplines As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckLeaveUnchangedFloating As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckRenameFloating As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckDeleteFloating As System.Windows.Forms.RadioButton
+    Friend WithEvents ToggleMarkByCabinet As System.Windows.Forms.CheckBox
+    Friend WithEvents ToggleEraseFolder As System.Windows.Forms.CheckBox
+    Friend WithEvents ToggleFileAsPartNumber As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents BtnBrowseImg As System.Windows.Forms.Button
+    Friend WithEvents txtDirImg As System.Windows.Forms.TextBox
+    Friend WithEvents ToggleUnlockPN As System.Windows.Forms.CheckBox
+    Friend WithEvents txtDate As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtClient As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtCodeClient As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents txtCodeProduction As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents ComboExportMode As System.Windows.Forms.ComboBox
+End Class

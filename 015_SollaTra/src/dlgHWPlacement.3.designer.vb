@@ -1,0 +1,55 @@
+Partial Class dlgHWPlacement
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnAddNewRecord As System.Windows.Forms.Button
+    Friend WithEvents GroupSaveConfig As System.Windows.Forms.GroupBox
+    Friend WithEvents txtNewConfigName As System.Windows.Forms.TextBox
+    Friend WithEvents btnCancelSave As System.Windows.Forms.Button
+    Friend WithEvents btnOKSave As System.Windows.Forms.Button
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtConfigName As System.Windows.Forms.TextBox
+    Friend WithEvents txtStep As System.Windows.Forms.TextBox
+    Friend WithEvents txtCalcD1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCalcD0 As System.Windows.Forms.TextBox
+    Friend WithEvents ToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents btnAddNewConfig As System.Windows.Forms.Button
+    Friend WithEvents btnDeleteConfiguration As System.Windows.Forms.Button
+    Friend WithEvents BtnCloseConfig As System.Windows.Forms.Button
+    Friend WithEvents txtCalcN As System.Windows.Forms.TextBox
+    Friend WithEvents TogglePreview As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents ToggleOppositeSide As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents ToggleDrill As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents lblOptimize As System.Windows.Forms.Label
+    Friend WithEvents ErrorProvider As System.Windows.Forms.ErrorProvider
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents txtLibrary As System.Windows.Forms.TextBox
+    Friend WithEvents BtnOpenSettingList As System.Windows.Forms.Button
+    Friend WithEvents BtnAddNewSetting As System.Windows.Forms.Button
+    Friend WithEvents GroupOriginEdge As System.Windows.Forms.GroupBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txtOffset As System.Windows.Forms.TextBox
+    Friend WithEvents ComboFace As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents ComboCMode As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboLen As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboTh As System.Windows.Forms.ComboBox
+    Friend WithEvents btnSelectHW As System.Windows.Forms.Button
+    Friend WithEvents btnRot As System.Windows.Forms.Button
+    Friend WithEvents ComboCStep As System.Windows.Forms.ComboBox
+    Friend WithEvents GridConfig As System.Windows.Forms.DataGridView
+    Friend WithEvents btnSaveAsConfig As System.Windows.Forms.Button
+    Friend WithEvents btnLoadConfig As System.Windows.Forms.Button
+    Friend WithEvents ComboLoadConfig As System.Windows.Forms.ComboBox
+    Friend WithEvents btnIsMirrored As System.Windows.Forms.Button
+    Friend WithEvents ToggleAddToBOM As System.Windows.Forms.CheckBox
+    Friend WithEvents PanelPlacement As System.Windows.Forms.Panel
+    Friend WithEvents btnSwitchToFace As System.Windows.Forms.Button
+    Friend WithEvents ComboApplyTo As System.Windows.Forms.ComboBox
+    Friend WithEvents BtnRemoveConf As System.Windows.Forms.Button
+    Friend WithEvents BtnNewConf As System.Windows.Forms.Button
+    Friend WithEvents TabConfigs As System.Windows.Forms.TabControl
+    Friend WithEvents BtnAddNewUserList As System.Windows.Forms.Button
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents txtParamZ As System.Windows.Forms.TextBox
+    Friend WithEvents txtZ As System.Windows.Forms.TextBox
+End Class

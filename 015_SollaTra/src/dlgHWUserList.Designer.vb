@@ -1,0 +1,344 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class dlgHWUserList
+    Inherits System.Windows.Forms.Form
+
+    'Form esegue l'override del metodo Dispose per pulire l'elenco dei componenti.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Richiesto da Progettazione Windows Form
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: la procedura che segue è richiesta da Progettazione Windows Form
+    'Può essere modificata in Progettazione Windows Form.  
+    'Non modificarla mediante l'editor del codice.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(dlgHWUserList))
+        Dim Override2 As Infragistics.Win.UltraWinTree.Override = New Infragistics.Win.UltraWinTree.Override()
+        Me.PanelData = New System.Windows.Forms.Panel()
+        Me.Label10 = New System.Windows.Forms.Label()
+        Me.txtConfZ = New System.Windows.Forms.TextBox()
+        Me.txtElement = New System.Windows.Forms.TextBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.TabConfigs = New System.Windows.Forms.TabControl()
+        Me.TabPage1 = New System.Windows.Forms.TabPage()
+        Me.txtLibrary = New System.Windows.Forms.TextBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.txtStep = New System.Windows.Forms.TextBox()
+        Me.txtMode = New System.Windows.Forms.TextBox()
+        Me.ToggleOptimize = New System.Windows.Forms.CheckBox()
+        Me.txtN = New System.Windows.Forms.TextBox()
+        Me.txtD1 = New System.Windows.Forms.TextBox()
+        Me.txtD0 = New System.Windows.Forms.TextBox()
+        Me.lblN = New System.Windows.Forms.Label()
+        Me.lblD1 = New System.Windows.Forms.Label()
+        Me.lblP = New System.Windows.Forms.Label()
+        Me.lblElements = New System.Windows.Forms.Label()
+        Me.lblD0 = New System.Windows.Forms.Label()
+        Me.lblEndDist = New System.Windows.Forms.Label()
+        Me.lblOptimize = New System.Windows.Forms.Label()
+        Me.lblStep = New System.Windows.Forms.Label()
+        Me.lblStartDist = New System.Windows.Forms.Label()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.btnDeleteEntry = New System.Windows.Forms.Button()
+        Me.StatusStrip = New System.Windows.Forms.StatusStrip()
+        Me.LblStatus = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.btnOk = New System.Windows.Forms.Button()
+        Me.btnCancel = New System.Windows.Forms.Button()
+        Me.TreeLibrary = New Infragistics.Win.UltraWinTree.UltraTree()
+        Me.ImageListTree = New System.Windows.Forms.ImageList(Me.components)
+        Me.PanelData.SuspendLayout()
+        Me.TabConfigs.SuspendLayout()
+        Me.StatusStrip.SuspendLayout()
+        CType(Me.TreeLibrary, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'PanelData
+        '
+        resources.ApplyResources(Me.PanelData, "PanelData")
+        Me.PanelData.Controls.Add(Me.Label10)
+        Me.PanelData.Controls.Add(Me.txtConfZ)
+        Me.PanelData.Controls.Add(Me.txtElement)
+        Me.PanelData.Controls.Add(Me.Label3)
+        Me.PanelData.Controls.Add(Me.TabConfigs)
+        Me.PanelData.Controls.Add(Me.txtLibrary)
+        Me.PanelData.Controls.Add(Me.Label2)
+        Me.PanelData.Controls.Add(Me.txtStep)
+        Me.PanelData.Controls.Add(Me.txtMode)
+        Me.PanelData.Controls.Add(Me.ToggleOptimize)
+        Me.PanelData.Controls.Add(Me.txtN)
+        Me.PanelData.Controls.Add(Me.txtD1)
+        Me.PanelData.Controls.Add(Me.txtD0)
+        Me.PanelData.Controls.Add(Me.lblN)
+        Me.PanelData.Controls.Add(Me.lblD1)
+        Me.PanelData.Controls.Add(Me.lblP)
+        Me.PanelData.Controls.Add(Me.lblElements)
+        Me.PanelData.Controls.Add(Me.lblD0)
+        Me.PanelData.Controls.Add(Me.lblEndDist)
+        Me.PanelData.Controls.Add(Me.lblOptimize)
+        Me.PanelData.Controls.Add(Me.lblStep)
+        Me.PanelData.Controls.Add(Me.lblStartDist)
+        Me.PanelData.Controls.Add(Me.Label5)
+        Me.PanelData.Name = "PanelData"
+        '
+        'Label10
+        '
+        resources.ApplyResources(Me.Label10, "Label10")
+        Me.Label10.Name = "Label10"
+        '
+        'txtConfZ
+        '
+        resources.ApplyResources(Me.txtConfZ, "txtConfZ")
+        Me.txtConfZ.BackColor = System.Drawing.Color.LightBlue
+        Me.txtConfZ.Name = "txtConfZ"
+        '
+        'txtElement
+        '
+        resources.ApplyResources(Me.txtElement, "txtElement")
+        Me.txtElement.Name = "txtElement"
+        Me.txtElement.ReadOnly = True
+        Me.txtElement.TabStop = False
+        '
+        'Label3
+        '
+        resources.ApplyResources(Me.Label3, "Label3")
+        Me.Label3.Name = "Label3"
+        '
+        'TabConfigs
+        '
+        resources.ApplyResources(Me.TabConfigs, "TabConfigs")
+        Me.TabConfigs.Controls.Add(Me.TabPage1)
+        Me.TabConfigs.Name = "TabConfigs"
+        Me.TabConfigs.SelectedIndex = 0
+        Me.TabConfigs.TabStop = False
+        '
+        'TabPage1
+        '
+        resources.ApplyResources(Me.TabPage1, "TabPage1")
+        Me.TabPage1.Name = "TabPage1"
+        Me.TabPage1.UseVisualStyleBackColor = True
+        '
+        'txtLibrary
+        '
+        resources.ApplyResources(Me.txtLibrary, "txtLibrary")
+        Me.txtLibrary.Name = "txtLibrary"
+        Me.txtLibrary.ReadOnly = True
+        Me.txtLibrary.TabStop = False
+        '
+        'Label2
+        '
+        resources.ApplyResources(Me.Label2, "Label2")
+        Me.Label2.Name = "Label2"
+        '
+        'txtStep
+        '
+        resources.ApplyResources(Me.txtStep, "txtStep")
+        Me.txtStep.Name = "txtStep"
+        Me.txtStep.ReadOnly = True
+        Me.txtStep.TabStop = False
+        '
+        'txtMode
+        '
+        resources.ApplyResources(Me.txtMode, "txtMode")
+        Me.txtMode.Name = "txtMode"
+        Me.txtMode.ReadOnly = True
+        Me.txtMode.TabStop = False
+        '
+        'ToggleOptimize
+        '
+        resources.ApplyResources(Me.ToggleOptimize, "ToggleOptimize")
+        Me.ToggleOptimize.Name = "ToggleOptimize"
+        Me.ToggleOptimize.TabStop = False
+        Me.ToggleOptimize.UseVisualStyleBackColor = True
+        '
+        'txtN
+        '
+        resources.ApplyResources(Me.txtN, "txtN")
+        Me.txtN.Name = "txtN"
+        Me.txtN.ReadOnly = True
+        Me.txtN.TabStop = False
+        '
+        'txtD1
+        '
+        resources.ApplyResources(Me.txtD1, "txtD1")
+        Me.txtD1.Name = "txtD1"
+        Me.txtD1.ReadOnly = True
+        Me.txtD1.TabStop = False
+        '
+        'txtD0
+        '
+        resources.ApplyResources(Me.txtD0, "txtD0")
+        Me.txtD0.Name = "txtD0"
+        Me.txtD0.ReadOnly = True
+        Me.txtD0.TabStop = False
+        '
+        'lblN
+        '
+        resources.ApplyResources(Me.lblN, "lblN")
+        Me.lblN.Name = "lblN"
+        '
+        'lblD1
+        '
+        resources.ApplyResources(Me.lblD1, "lblD1")
+        Me.lblD1.Name = "lblD1"
+        '
+        'lblP
+        '
+        resources.ApplyResources(Me.lblP, "lblP")
+        Me.lblP.Name = "lblP"
+        '
+        'lblElements
+        '
+        resources.ApplyResources(Me.lblElements, "lblElements")
+        Me.lblElements.Name = "lblElements"
+        '
+        'lblD0
+        '
+        resources.ApplyResources(Me.lblD0, "lblD0")
+        Me.lblD0.Name = "lblD0"
+        '
+        'lblEndDist
+        '
+        resources.ApplyResources(Me.lblEndDist, "lblEndDist")
+        Me.lblEndDist.Name = "lblEndDist"
+        '
+        'lblOptimize
+        '
+        resources.ApplyResources(Me.lblOptimize, "lblOptimize")
+        Me.lblOptimize.Name = "lblOptimize"
+        '
+        'lblStep
+        '
+        resources.ApplyResources(Me.lblStep, "lblStep")
+        Me.lblStep.Name = "lblStep"
+        '
+        'lblStartDist
+        '
+        resources.ApplyResources(Me.lblStartDist, "lblStartDist")
+        Me.lblStartDist.Name = "lblStartDist"
+        '
+        'Label5
+        '
+        resources.ApplyResources(Me.Label5, "Label5")
+        Me.Label5.Name = "Label5"
+        '
+        'btnDeleteEntry
+        '
+        resources.ApplyResources(Me.btnDeleteEntry, "btnDeleteEntry")
+        Me.btnDeleteEntry.FlatAppearance.BorderSize = 0
+        Me.btnDeleteEntry.Name = "btnDeleteEntry"
+        Me.btnDeleteEntry.TabStop = False
+        Me.btnDeleteEntry.UseVisualStyleBackColor = True
+        '
+        'StatusStrip
+        '
+        resources.ApplyResources(Me.StatusStrip, "StatusStrip")
+        Me.StatusStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.LblStatus})
+        Me.StatusStrip.Name = "StatusStrip"
+        '
+        'LblStatus
+        '
+        resources.ApplyResources(Me.LblStatus, "LblStatus")
+        Me.LblStatus.Name = "LblStatus"
+        Me.LblStatus.Spring = True
+        '
+        'btnOk
+        '
+        resources.ApplyResources(Me.btnOk, "btnOk")
+        Me.btnOk.FlatAppearance.BorderSize = 0
+        Me.btnOk.Name = "btnOk"
+        Me.btnOk.TabStop = False
+        Me.btnOk.UseVisualStyleBackColor = True
+        '
+        'btnCancel
+        '
+        resources.ApplyResources(Me.btnCancel, "btnCancel")
+        Me.btnCancel.FlatAppearance.BorderSize = 0
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.TabStop = False
+        Me.btnCancel.UseVisualStyleBackColor = True
+        '
+        'TreeLibrary
+        '
+        resources.ApplyResources(Me.TreeLibrary, "TreeLibrary")
+        Me.TreeLibrary.HideSelection = False
+        Me.TreeLibrary.ImageList = Me.ImageListTree
+        Me.TreeLibrary.Indent = 15
+        Me.TreeLibrary.Name = "TreeLibrary"
+        Override2.LabelEdit = Infragistics.Win.DefaultableBoolean.[False]
+        Override2.Sort = Infragistics.Win.UltraWinTree.SortType.None
+        Me.TreeLibrary.Override = Override2
+        Me.TreeLibrary.ShowRootLines = False
+        '
+        'ImageListTree
+        '
+        Me.ImageListTree.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+        resources.ApplyResources(Me.ImageListTree, "ImageListTree")
+        Me.ImageListTree.TransparentColor = System.Drawing.Color.Transparent
+        '
+        'dlgHWUserList
+        '
+        resources.ApplyResources(Me, "$this")
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.Controls.Add(Me.PanelData)
+        Me.Controls.Add(Me.TreeLibrary)
+        Me.Controls.Add(Me.btnOk)
+        Me.Controls.Add(Me.btnCancel)
+        Me.Controls.Add(Me.StatusStrip)
+        Me.Controls.Add(Me.btnDeleteEntry)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "dlgHWUserList"
+        Me.PanelData.ResumeLayout(False)
+        Me.PanelData.PerformLayout()
+        Me.TabConfigs.ResumeLayout(False)
+        Me.StatusStrip.ResumeLayout(False)
+        Me.StatusStrip.PerformLayout()
+        CType(Me.TreeLibrary, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents StatusStrip As System.Windows.Forms.StatusStrip
+    Friend WithEvents LblStatus As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents btnOk As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents TreeLibrary As Infragistics.Win.UltraWinTree.UltraTree
+    Friend WithEvents ImageListTree As System.Windows.Forms.ImageList
+    Friend WithEvents btnDeleteEntry As System.Windows.Forms.Button
+    Friend WithEvents PanelData As System.Windows.Forms.Panel
+    Friend WithEvents txtStep As System.Windows.Forms.TextBox
+    Friend WithEvents txtMode As System.Windows.Forms.TextBox
+    Friend WithEvents ToggleOptimize As System.Windows.Forms.CheckBox
+    Friend WithEvents txtN As System.Windows.Forms.TextBox
+    Friend WithEvents txtD1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtD0 As System.Windows.Forms.TextBox
+    Friend WithEvents lblN As System.Windows.Forms.Label
+    Friend WithEvents lblD1 As System.Windows.Forms.Label
+    Friend WithEvents lblP As System.Windows.Forms.Label
+    Friend WithEvents lblElements As System.Windows.Forms.Label
+    Friend WithEvents lblD0 As System.Windows.Forms.Label
+    Friend WithEvents lblEndDist As System.Windows.Forms.Label
+    Friend WithEvents lblOptimize As System.Windows.Forms.Label
+    Friend WithEvents lblStep As System.Windows.Forms.Label
+    Friend WithEvents lblStartDist As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txtLibrary As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents TabConfigs As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents txtElement As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txtConfZ As System.Windows.Forms.TextBox
+End Class
