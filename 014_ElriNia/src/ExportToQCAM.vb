@@ -169,6 +169,15 @@ Partial Public Class ExportToQCAM
                 Return
             End If
 
+            StartExport2QCAM(pDragDropHook)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
+
+    End Sub
+
+    ' The export itself, as the licence check above lets it run.
+    Friend Sub StartExport2QCAM(ByVal pDragDropHook As Object)
             m_objICApp = pDragDropHook.Application
             m_objICPage = pDragDropHook.Page
 
@@ -404,9 +413,6 @@ Partial Public Class ExportToQCAM
                 dlgExportFileChooser.Dispose()
                 dlgExportFileChooser = Nothing
             End If
-        Catch ex As Exception
-            MessageBox.Show(ex.Message)
-        End Try
 
     End Sub
 
