@@ -294,7 +294,7 @@ namespace Calronia.Optimize
                             }
                             // Files are named material_[sheet_total].png; an existing file of that
                             // name is deleted first, so reruns overwrite earlier layouts.
-                            path = string.Format(@"{0}\{1}_[{2}_{3}].png", new object[] { path, OptimizeUtilities.ReplaceInvalidCharactersFileName(rawMaterial.ToString(), "_", false), (i + 1), num });
+                            path = Path.Combine(path, string.Format("{0}_[{1}_{2}].png", new object[] { OptimizeUtilities.ReplaceInvalidCharactersFileName(rawMaterial.ToString(), "_", false), (i + 1), num }));
                             if (File.Exists(path))
                             {
                                 File.Delete(path);

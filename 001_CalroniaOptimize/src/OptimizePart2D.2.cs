@@ -6,6 +6,7 @@ namespace Calronia.Optimize
     /// One part placed on a sheet, with the quantity placed there. Equality and hashing depend only
     /// on Part.Id.
     /// </summary>
+    [System.Diagnostics.DebuggerDisplay("{ToString()}")]
     public class OptimizePart2D : IEnumerable
     {
         #region Private Members

@@ -111,9 +111,9 @@ namespace Calronia.Optimize
                 summary.PartsNotOptimized = PartListNotOptimized.List.Count;
             }
 
-             _cuttingTime = 0;
             for (int i = 0; i < summaryList.Count; i++)
             {
+                _cuttingTime = 0;
                 // Turns the summed coverage into an average per sheet, e.g. sheets at 70 and 90
                 // give 80. Quantity is at least 1, so this never divides by zero.
                 summaryList[i].NetUsage = summaryList[i].NetUsage / summaryList[i].Quantity;
@@ -130,7 +130,7 @@ namespace Calronia.Optimize
                     summaryList[i].CuttingTime = _cuttingTime / 60;
                     summaryList[i].CuttingCosts = (_cuttingTime / 60) * m_CostPriceSettings.CostRate;
 
-                    summaryList[i].MaterialCosts += OptimizeSheetList.List[i].RawMaterial.Costs;
+                    summaryList[i].MaterialCosts += summaryList[i].Sheet.RawMaterial.Costs;
                 }
             }
 
