@@ -173,15 +173,19 @@ namespace interop.belvonor
                 if (open.Count == 0 || m_Stop)
                     break;
                 // Each sheet is filled in a few ways (largest pieces first by area, by longer side
-                // or by length; free or strip splits) and keeps the one that covers most.
+                // or by length; free or strip splits; pieces kept as given or turned to leave the
+                // narrower strip) and keeps the one that covers most.
                 Sheet sheet = null;
                 foreach (Func<DemandPiece, long> size in new Func<DemandPiece, long>[] { x => (long)x.Length * x.Width, x => Math.Max(x.Length, x.Width), x => x.Length })
                 {
                     foreach (bool strips in stripsFirst ? new[] { true } : new[] { false, true })
                     {
-                        Sheet candidate = Fill(repositoryIndex, open.OrderByDescending(i => size(m_Demand[i])).ToList(), strips);
-                        if (sheet == null || candidate.Covered > sheet.Covered)
-                            sheet = candidate;
+                        foreach (bool narrowest in new[] { false, true })
+                        {
+                            Sheet candidate = Fill(repositoryIndex, open.OrderByDescending(i => size(m_Demand[i])).ToList(), strips, narrowest);
+                            if (sheet == null || candidate.Covered > sheet.Covered)
+                                sheet = candidate;
+                        }
                     }
                 }
                 if (sheet.Pieces.Count == 0)
@@ -195,7 +199,7 @@ namespace interop.belvonor
                 sink.OnFinish();
         }
 
-        private Sheet Fill(int repositoryIndex, List<int> open, bool stripsFirst)
+        private Sheet Fill(int repositoryIndex, List<int> open, bool stripsFirst, bool narrowest)
         {
             RepositoryPiece stock = m_Repository[repositoryIndex];
             Sheet sheet = new Sheet { RepositoryIndex = repositoryIndex };
@@ -206,6 +210,7 @@ namespace interop.belvonor
                 int best = -1;
                 bool rotated = false;
                 long bestRest = long.MaxValue;
+                int bestSide = int.MaxValue;
                 for (int f = 0; f < free.Count; f++)
                 {
                     for (int turn = 0; turn < (piece.CanRotate != 0 ? 2 : 1); turn++)
@@ -214,10 +219,14 @@ namespace interop.belvonor
                         int width = turn == 0 ? piece.Width : piece.Length;
                         if (length > free[f].Length || width > free[f].Width)
                             continue;
+                        // Smallest rest of the rectangle; with narrowest, on a tie the turn that
+                        // leaves the narrower strip.
                         long rest = free[f].Area - (long)length * width;
-                        if (rest < bestRest)
+                        int side = Math.Min(free[f].Length - length, free[f].Width - width);
+                        if (rest < bestRest || (narrowest && rest == bestRest && side < bestSide))
                         {
                             bestRest = rest;
+                            bestSide = side;
                             best = f;
                             rotated = turn == 1;
                         }
