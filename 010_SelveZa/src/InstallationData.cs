@@ -242,7 +242,7 @@ namespace SelveZa
                 string result = this.IronCadRoot;
 
                 // harmonize the path,  normal user enter by IronCAD-root their root up to the IronCAD root directory (c:\dvlp\IronCAD) but computer would expect something like c:\Dvlp\IronCAD\ 
-                while (result.Substring(result.Length - 1, 1) == "\\")
+                while (result.Substring(result.Length - 1, 1) == "\\" || result.Substring(result.Length - 1, 1) == "/")
                 {
                     result = result.Substring(0, result.Length - 1);
                 }

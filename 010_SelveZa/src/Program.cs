@@ -36,7 +36,7 @@ namespace SelveZa {
         error = true;
       }
       if (args.Count() > 0) {
-        if (!startuparguments.Contains(args[0])) {
+        if (args[0].Length != 2 || !args[0].StartsWith("-") || !startuparguments.Contains(args[0])) {
           error = true;
           unknowArguments = string.Format(CultureInfo.CurrentCulture, "{0} {1}",
                                           unknowArguments, args[0]);
@@ -419,10 +419,10 @@ namespace SelveZa {
           Console.WriteLine(statusMessage);
           sb.AppendLine(statusMessage);
         } else {
-          Console.WriteLine(string.Format(CultureInfo.CurrentCulture, "- Error, manifest file not found [{0}]: " + fileName,
-                                          new object[]{}));
-          m_EventLog.WriteEntry(string.Format(CultureInfo.CurrentCulture, "Error, manifest file not found [{0}]: " + fileName,
-                                              new object[]{}), EventLogEntryType.Error, 1500);
+          Console.WriteLine(string.Format(CultureInfo.CurrentCulture, "- Error, manifest file not found [{0}]: {1}",
+                                          installationData.DllManifest, fileName));
+          m_EventLog.WriteEntry(string.Format(CultureInfo.CurrentCulture, "Error, manifest file not found [{0}]: {1}",
+                                              installationData.DllManifest, fileName), EventLogEntryType.Error, 1500);
 
           throw new FileNotFoundException("No manifest was found");
         }
