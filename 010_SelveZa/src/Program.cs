@@ -950,17 +950,17 @@ namespace SelveZa {
       // empty value name sets the key's default value to the class GUID.
       Registry.SetValue(regKey, string.Empty, manifestData.MainClassGuid);
       Registry.SetValue(regKey, "LoadOnStartup", 0, RegistryValueKind.DWord);
-      // ShowInList is 1 and LoadOnStartup is 0, although the console text below prints 1 for both.
+      // ShowInList is 1 and LoadOnStartup is 0, and the console text below prints the same.
       Registry.SetValue(regKey, "ShowInList", 1, RegistryValueKind.DWord);
       Registry.SetValue(regKey, "Version", unshiftedTimestamp, RegistryValueKind.QWord);
 
       statusMessage = string.Format(CultureInfo.CurrentCulture, "\tModifying registry" +
                                                                 "\n\tKey\t\t: {0}\n\tdefault\t\t: {1}\n\tLoadOnStartup" +
-                                                                "\t: {2}\n\tShowInList\t: {3}", tempStr, manifestData.MainClassGuid, 1, 1);
+                                                                "\t: {2}\n\tShowInList\t: {3}", tempStr, manifestData.MainClassGuid, 0, 1);
       Console.WriteLine(statusMessage);
 
       statusMessage = string.Format(CultureInfo.CurrentCulture, "\tModifying registry\n\tKey\t\t: {0}\n\tdefault\t\t: {1}" +
-                                                                "\n\tLoadOnStartup\t: {2}\n\tShowInList\t: {3}", regKey, manifestData.MainClassGuid, 1, 1);
+                                                                "\n\tLoadOnStartup\t: {2}\n\tShowInList\t: {3}", regKey, manifestData.MainClassGuid, 0, 1);
 
       // Doubles the braces because the GUID may contain them and the buffer is used as a format
       // string further down.

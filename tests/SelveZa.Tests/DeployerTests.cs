@@ -55,6 +55,7 @@ namespace SelveZa.Tests
                 XDocument key = layout.RegistryKey("Sample");
                 Assert.Equal(SampleClsid, Value(key, ""));
                 Assert.Equal("0", Value(key, "LoadOnStartup"));
+                Assert.Contains("LoadOnStartup\t: 0", output);
                 Assert.Equal("1", Value(key, "ShowInList"));
                 Assert.DoesNotContain("Second.AddIn.dll", layout.ConfigEntries());
                 Assert.Null(layout.RegistryKey("Second"));
