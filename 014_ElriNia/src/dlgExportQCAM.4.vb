@@ -50,14 +50,18 @@ Partial Public Class dlgExportQCAM
     End Function
 
     ''' <summary>
-    ''' An element is evaluated (listed as checked and exported) unless it is suppressed or its
-    ''' name carries the "-" exclusion mark.
+    ''' An element is evaluated (listed as checked) unless it is marked as not included in the BOM.
     ''' </summary>
     Private Function IsElementToBeEvaluate(ByVal objTShape As Object) As Boolean
-        If objTShape.instanceshape.suppressed Then
-            Return False
-        End If
-        Return Not objTShape.instanceshape.name.ToString.StartsWith("-")
+        Try
+            Dim cIZElement As IZElement = JalsarioMain.Utils.XFormTShapeToIZElement(objTShape)
+            If cIZElement.Type = eZElementType.Z_ELEMENT_ASSEMBLY Then
+                Return CType(cIZElement, IZAssembly).IncludedInBOM
+            End If
+            Return CType(cIZElement, IZPart).IncludedInBOM
+        Catch ex As Exception
+            Return True
+        End Try
     End Function
 
 #End Region
