@@ -1,29 +1,220 @@
 Imports IronCADHost
 Imports interop.ValvaVik
+Imports Microsoft.Win32
+Imports ElriNia
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
+''' <summary>
+''' The export to CAM on the sample scene (014_ElriNia/sample/kitchen.scene.xml), started in the
+''' host stand-in: the drag-drop start (refused by its licence check), the export just behind that
+''' check with its dialog answered as a user would, and 016's ExportPart(IZElement, shape).
+''' </summary>
 Public Class ExportTests
     Implements IDisposable
 
-    Private ReadOnly m_strScene As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sample", "kitchen.scene.xml")
+    Private Const SETTINGS As String = "Software\Prirevo\JalsarioEng"
+    Private ReadOnly m_strBin As String = AppDomain.CurrentDomain.BaseDirectory
+    Private ReadOnly m_strOut As String = Path.Combine(Path.GetTempPath(), "ElriNia.Tests")
+    Private ReadOnly m_strIni As String
+    Private ReadOnly m_strRecord As String
 
     Public Sub New()
-        Host.Start(m_strScene)
+        If Directory.Exists(m_strOut) Then Directory.Delete(m_strOut, True)
+        Directory.CreateDirectory(m_strOut)
+        m_strIni = Path.Combine(m_strOut, "ini")
+        m_strRecord = Path.Combine(m_strBin, "QCAM.received.txt")
+        If File.Exists(m_strRecord) Then File.Delete(m_strRecord)
+        Registry.CurrentUser.DeleteSubKeyTree(SETTINGS & "\QCAM", False)
+        Using k = Registry.CurrentUser.CreateSubKey(SETTINGS & "\QCAM")
+            k.SetValue("ExportFolder", m_strIni)
+            k.SetValue("ExportImageFolder", Path.Combine(m_strOut, "img"))
+            k.SetValue("Command", Path.Combine(m_strBin, "QCAM.exe"))
+        End Using
+        Using k = Registry.CurrentUser.CreateSubKey(SETTINGS)
+            k.SetValue("ApplDir", m_strOut)
+        End Using
+        Host.Start(Path.Combine(m_strBin, "sample", "kitchen.scene.xml"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Host.Stop()
+        Using k = Registry.CurrentUser.CreateSubKey(SETTINGS)
+            k.DeleteValue("ApplDir", False)
+        End Using
+    End Sub
+
+    ''' <summary>Runs the export behind the licence check, the dialog answered by act.</summary>
+    Private Function Export(Optional ByVal act As Action(Of dlgExportQCAM) = Nothing) As List(Of String)
+        Using driver As New DialogDriver
+            driver.Answer(Of dlgExportQCAM)(Sub(f)
+                                               If act IsNot Nothing Then act(f)
+                                               f.btnExport.PerformClick()
+                                           End Sub)
+            Call New ExportToQCAM().StartExport2QCAM(Host.Hook())
+            Return driver.Messages
+        End Using
+    End Function
+
+    Private Function IniFiles() As String()
+        If Not Directory.Exists(m_strIni) Then Return New String() {}
+        Return Directory.GetFiles(m_strIni, "*.ini", SearchOption.AllDirectories).
+            Select(Function(f) f.Substring(m_strIni.Length + 1).Replace("\", "/")).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray()
+    End Function
+
+    Private Function Received() As String
+        Dim sw = Diagnostics.Stopwatch.StartNew()
+        Do While sw.ElapsedMilliseconds < 20000
+            If File.Exists(m_strRecord) Then
+                Try
+                    Return File.ReadAllText(m_strRecord)
+                Catch ex As IOException
+                End Try
+            End If
+            Threading.Thread.Sleep(200)
+        Loop
+        Return ""
+    End Function
+
+    <Fact>
+    Public Sub DragDropStart_RefusesWithoutAValidLicence()
+        File.WriteAllText(Path.Combine(m_strOut, "JalsarioEng.lic"), "not a licence")
+        Using driver As New DialogDriver
+            Host.Drop("ElriNia.ExportToQCAM", "OnDragDropStartExport2QCAM", Host.Hook())
+            Assert.Contains(driver.Messages, Function(m) m.StartsWith("LicenseFile is not valid !"))
+        End Using
+        Assert.Empty(IniFiles())
+    End Sub
+
+    <Fact>
+    Public Sub Export_WritesAnIniPerPart_AndHandsTheFolderToTheCamProgram()
+        Export()
+
+        ' The cabinet's parts and the worktop marked TBEXP; not the part excluded by its "-" name,
+        ' nor the plinth (neither a group nor marked).
+        Assert.Equal({"Kitchen/Back_5.ini", "Kitchen/Bottom_4.ini", "Kitchen/Rail_7.ini", "Kitchen/Side left_2.ini",
+                      "Kitchen/Side right_3.ini", "Kitchen/Worktop TBEXP_10.ini"}, IniFiles())
+        Dim strText = File.ReadAllText(Path.Combine(m_strIni, "Kitchen", "Side right_3.ini"))
+        Assert.StartsWith("#" & Environment.NewLine & "# **** Jalsario Engineering Export System ****", strText)
+        Assert.Contains("ExportVersion = 19.0", strText)
+        Assert.EndsWith("#End Of File" & Environment.NewLine, strText)
+
+        Dim strReceived = Received()
+        Assert.Contains("ARG " & Path.Combine(m_strIni, "Kitchen").Replace("/", "\"), strReceived.Replace("/", "\"))
+        Assert.Contains("Side left_2.ini", strReceived)
+    End Sub
+
+    <Fact>
+    Public Sub Export_NamesTheFilesByPartNumber_InACabinetFolder_WhenAsked()
+        Export(Sub(f)
+                   f.ToggleFileAsPartNumber.Checked = True
+                   f.ComboExportMode.SelectedIndex = 2
+               End Sub)
+
+        ' A part without a part number keeps its name behind "NC_".
+        Assert.Equal({"Kitchen/Base cabinet/BACK.ini", "Kitchen/Base cabinet/NC_Bottom_4.ini", "Kitchen/Base cabinet/RAIL.ini",
+                      "Kitchen/Base cabinet/SIDE-L.ini", "Kitchen/Base cabinet/SIDE-R.ini", "Kitchen/WT-1200.ini"}, IniFiles())
+        Assert.True(JalsarioMain.Utils.GetQCAMFileNameAsCodePart)
+        Assert.Equal(2, JalsarioMain.Utils.GetQCAMExportStructureFolder)
+    End Sub
+
+    <Fact>
+    Public Sub Export_SkipsAPartTheUserUnchecks_AndMarksItExcluded()
+        Export(Sub(f)
+                   Dim cNode = FindNode(f.TreeList.Nodes, "Rail")
+                   cNode.CheckedState = CheckState.Unchecked
+                   Assert.Equal("-Rail <RAIL>", cNode.Text)
+               End Sub)
+
+        Assert.Equal("-Rail", Host.Find("7").Name)
+        Assert.DoesNotContain("Kitchen/Rail_7.ini", IniFiles())
+        Assert.Contains("Kitchen/Bottom_4.ini", IniFiles())
+    End Sub
+
+    <Fact>
+    Public Sub Dialog_StoresItsOptions_AndWritesTheProjectProperties()
+        Export(Sub(f)
+                   Assert.Equal("K-104", f.txtProject.Text)
+                   f.ToggleEraseFolder.Checked = True
+                   f.txtDirImg.Text = Path.Combine(m_strOut, "images")
+                   f.txtTitle.Text = "Kitchen 2027"
+                   f.txtClient.Text = ""
+                   For Each c As TextBox In {f.txtDirImg, f.txtTitle, f.txtClient}
+                       c.Focus()
+                       Validate(c)
+                   Next
+               End Sub)
+
+        Assert.True(JalsarioMain.Utils.GetQCAMEraseFolderBeforeToExport)
+        Assert.Equal(Path.Combine(m_strOut, "images"), JalsarioMain.Utils.GetQCAMExportImageFolder)
+        Dim cProps As IZCustomDocPropertiesMgr = Host.Doc.CustomDocPropertiesMgr
+        Assert.Equal("Kitchen 2027", cProps.Item("GARDENIATitle"))
+        Assert.Equal(" ", cProps.Item("GARDENIAClient"))
+        ' The INI files carry the document's project data.
+        Dim strText = File.ReadAllText(Path.Combine(m_strIni, "Kitchen", "Bottom_4.ini"))
+        Assert.Contains("Project|K-104" & Environment.NewLine, strText)
     End Sub
 
     <Fact>
     Public Sub ExportPart_ReturnsTheIniTextOfThePart()
         Dim cElement As IZElement = Host.Find("Side left")
-        Dim objTShape As Object = Host.Find("Side left").TreeShape
+        Dim strText As String
         Using driver As New DialogDriver
-            Dim sb = New ElriNia.ExportToQCAM().ExportPart(cElement, objTShape)
-            Console.WriteLine(sb.ToString)
-            Console.WriteLine(String.Join(vbLf, driver.Messages))
+            strText = New ExportToQCAM().ExportPart(cElement, Host.Find("Side left").TreeShape).ToString
         End Using
+        Dim lines = strText.Split({Environment.NewLine}, StringSplitOptions.None)
+
+        Assert.Equal("# Element Name  : Side left", lines(3))
+        Assert.Equal("# Element Path  : Base cabinet\Side left\", lines(4))
+        Assert.Equal("# Scene Name    : Kitchen", lines(5))
+        Assert.Equal("ExportVersion = 19.0", lines(8))
+        ' The BOM: the cabinet, the part, its identifiers, quantity (the cabinet counts 2) and the
+        ' custom properties other than the identifiers.
+        AssertSection(lines, "[DATIASSEMBLAGGIO]", "ParteNumero|CAB-600", "Descrizione|Base cabinet 600", "PathImmagine|")
+        AssertSection(lines, "[DATIGENERALI]", "ParteNumero|SIDE-L", "Descrizione|Left side", "GARDENIA_ID|P1",
+                      "GARDENIA_IDCODE|P1-SL", "Num_RIP|2")
+        Assert.Contains("Client|Casa Bianchi", lines)
+        AssertSection(lines, "[DATIAGGIUNTIVI]", "NElementi|1", "Custom2|Finish|Matt")
+        ' The panel, its covers and the two active borders of four.
+        AssertSection(lines, "[DatiPannello]", "Materiale |Oak 18", "Tipo Materiale |Chipboard", "Prezzo Unitario |12.5",
+                      "Direzione Vena |1", "Scarto |0.1")
+        Dim iCovers = Array.IndexOf(lines, "[Impiallacciature]")
+        Assert.StartsWith("Impiallacciatura0|1|Oak veneer|Veneer|0.6|1|A|", lines(iCovers + 1))
+        Assert.StartsWith("Impiallacciatura1|0|", lines(iCovers + 2))
+        Dim iBorders = Array.IndexOf(lines, "[Bordature]")
+        Assert.Equal("NElementi|2", lines(iBorders + 1))
+        Assert.StartsWith("Bordo0|", lines(iBorders + 2))
+        Assert.EndsWith("|ABS oak|ABS|1|0|1|a|", lines(iBorders + 2))
+        Assert.StartsWith("Bordo2|", lines(iBorders + 3))
+        Assert.StartsWith("LatoAppoggio|", lines(iBorders + 4))
+        ' The row of three shelf holes, 5 mm wide and 12 mm deep.
+        Dim iHoles = Array.IndexOf(lines, "#IShape Name :|Shelf holes")
+        Assert.Equal("NSerieFori|1", lines(iHoles + 1))
+        Assert.StartsWith("DefForo|0|32.000000|", lines(iHoles + 2))
+        Assert.EndsWith("|5.000000|-1.0000000000|0.0000000000|0.0000000000|3", lines(iHoles + 2))
+        Assert.StartsWith("Serie_1|", lines(iHoles + 3))
+        Assert.EndsWith("|3|12.000000", lines(iHoles + 3))
+        Assert.Equal("#End Of File", lines.Last(Function(l) l <> ""))
+    End Sub
+
+    Private Shared Sub AssertSection(ByVal lines As String(), ByVal strHead As String, ParamArray expected As String())
+        Dim i = Array.IndexOf(lines, strHead)
+        Assert.True(i >= 0, strHead & " missing")
+        Assert.Equal(expected, lines.Skip(i + 1).Take(expected.Length).ToArray())
+    End Sub
+
+    Private Shared Function FindNode(ByVal cNodes As Infragistics.Win.UltraWinTree.TreeNodesCollection, ByVal strName As String) As Infragistics.Win.UltraWinTree.UltraTreeNode
+        For i As Integer = 0 To cNodes.Count - 1
+            If cNodes.Item(i).Text.StartsWith(strName & " <") Then Return cNodes.Item(i)
+            Dim cFound = FindNode(cNodes.Item(i).Nodes, strName)
+            If cFound IsNot Nothing Then Return cFound
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Raises Validated as leaving the box does.</summary>
+    Private Shared Sub Validate(ByVal c As Control)
+        Dim m = GetType(Control).GetMethod("OnValidated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        m.Invoke(c, New Object() {EventArgs.Empty})
     End Sub
 End Class
