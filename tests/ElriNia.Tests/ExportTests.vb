@@ -62,18 +62,19 @@ Public Class ExportTests
             Select(Function(f) f.Substring(m_strIni.Length + 1).Replace("\", "/")).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray()
     End Function
 
-    Private Function Received() As String
+    ''' <summary>What the CAM program was handed, once it has recorded strExpected (it runs on its own).</summary>
+    Private Function Received(ByVal strExpected As String) As String
+        Dim strText As String = ""
         Dim sw = Diagnostics.Stopwatch.StartNew()
         Do While sw.ElapsedMilliseconds < 20000
-            If File.Exists(m_strRecord) Then
-                Try
-                    Return File.ReadAllText(m_strRecord)
-                Catch ex As IOException
-                End Try
-            End If
+            Try
+                If File.Exists(m_strRecord) Then strText = File.ReadAllText(m_strRecord)
+            Catch ex As IOException
+            End Try
+            If strText.Contains(strExpected) Then Exit Do
             Threading.Thread.Sleep(200)
         Loop
-        Return ""
+        Return strText
     End Function
 
     <Fact>
@@ -99,9 +100,9 @@ Public Class ExportTests
         Assert.Contains("ExportVersion = 19.0", strText)
         Assert.EndsWith("#End Of File" & Environment.NewLine, strText)
 
-        Dim strReceived = Received()
+        Dim strReceived = Received("Worktop TBEXP_10.ini")
         Assert.Contains("ARG " & Path.Combine(m_strIni, "Kitchen").Replace("/", "\"), strReceived.Replace("/", "\"))
-        Assert.Contains("Side left_2.ini", strReceived)
+        Assert.Contains("INI " & Path.Combine(m_strIni, "Kitchen", "Side left_2.ini"), strReceived)
     End Sub
 
     <Fact>
