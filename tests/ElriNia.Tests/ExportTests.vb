@@ -31,17 +31,11 @@ Public Class ExportTests
             k.SetValue("ExportImageFolder", Path.Combine(m_strOut, "img"))
             k.SetValue("Command", Path.Combine(m_strBin, "QCAM.exe"))
         End Using
-        Using k = Registry.CurrentUser.CreateSubKey(SETTINGS)
-            k.SetValue("ApplDir", m_strOut)
-        End Using
         Host.Start(Path.Combine(m_strBin, "sample", "kitchen.scene.xml"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Host.Stop()
-        Using k = Registry.CurrentUser.CreateSubKey(SETTINGS)
-            k.DeleteValue("ApplDir", False)
-        End Using
     End Sub
 
     ''' <summary>Runs the export behind the licence check, the dialog answered by act.</summary>
@@ -79,11 +73,17 @@ Public Class ExportTests
 
     <Fact>
     Public Sub DragDropStart_RefusesWithoutAValidLicence()
-        File.WriteAllText(Path.Combine(m_strOut, "JalsarioEng.lic"), "not a licence")
-        Using driver As New DialogDriver
-            Host.Drop("ElriNia.ExportToQCAM", "OnDragDropStartExport2QCAM", Host.Hook())
-            Assert.Contains(driver.Messages, Function(m) m.StartsWith("LicenseFile is not valid !"))
-        End Using
+        ' A licence file the verifier refuses, in the application folder.
+        Dim strLicence = Path.Combine(JalsarioMain.Utils.GetAppFolder().TrimEnd("\"c, "/"c), "JalsarioEng.lic")
+        File.WriteAllText(strLicence, "not a licence")
+        Try
+            Using driver As New DialogDriver
+                Host.Drop("ElriNia.ExportToQCAM", "OnDragDropStartExport2QCAM", Host.Hook())
+                Assert.Contains(driver.Messages, Function(m) m.StartsWith("LicenseFile is not valid !"))
+            End Using
+        Finally
+            File.Delete(strLicence)
+        End Try
         Assert.Empty(IniFiles())
     End Sub
 
