@@ -1,0 +1,480 @@
+// Stand-in for the CAD host's automation objects that the parts reach late-bound, through
+// Object: the page, tree shapes, shapes, their components and variables, the selected-items
+// collections and the drag-drop hook. Late binding calls members by name (without case), so
+// these carry the names the code uses. Collections are 1-based, with a default Item and
+// For Each. Members the code assigns with an argument (ParameterValue(id) = v) are properties
+// returning an indexer, which the VB late binder indexes.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using DordaTra;
+using interop.ValvaVik;
+
+namespace HostScene
+{
+    /// <summary>A 1-based collection with a default Item, Count and For Each.</summary>
+    // the indexer makes Item the default member
+    public class ItemList : IEnumerable
+    {
+        protected readonly List<object> items;
+        public ItemList(IEnumerable<object> items) { this.items = items.ToList(); }
+        public int Count => items.Count;
+        public object this[int index] => items[index - 1];
+        public IEnumerator GetEnumerator() => items.GetEnumerator();
+    }
+
+    /// <summary>A value indexed by key, read and written: obj.Member(key) = value.</summary>
+    public class Indexed
+    {
+        private readonly Func<object, object> get;
+        private readonly Action<object, object> set;
+        public Indexed(Func<object, object> get, Action<object, object> set) { this.get = get; this.set = set; }
+        public object this[object key]
+        {
+            get => get(key);
+            set { if (set == null) throw new MissingMemberException("The value is read-only."); set(key, value); }
+        }
+    }
+
+    /// <summary>The document's page: its root tree shape, selection and update.</summary>
+    public class Page
+    {
+        private readonly SceneDoc doc;
+        internal Page(SceneDoc doc) { this.doc = doc; }
+
+        public SceneDoc Doc => doc;
+        public SceneApp application => doc.App;
+        public TreeShape shape => doc.Root.TreeShape;
+        public string name => doc.Name;
+        public string fullname => doc.FilePath ?? doc.Name;
+        public Pane ActivePane { get; } = new Pane();
+
+        /// <summary>A snapshot of the selection: tree shapes or their instance shapes.</summary>
+        public ItemList SelectedItems(EyeSelectedItemsTypes type) =>
+            new ItemList(doc.Selection.Items.Select(e => type == EyeSelectedItemsTypes.triShape ? (object)e.Shape : e.TreeShape));
+        public ItemList SelectedItems() => SelectedItems(EyeSelectedItemsTypes.triTreeShape);
+
+        public void ClearSelectedItems() => doc.Selection.Clear();
+
+        public void SelectItem(object item, EyeSelectActionType action)
+        {
+            var e = Shape.ElementOf(item);
+            if (action == EyeSelectActionType.triSelectReplace) doc.Selection.Clear();
+            if (e == null) return;
+            if (action == EyeSelectActionType.triSelectRemove) doc.Selection.Remove(e); else doc.Selection.Add(e);
+        }
+
+        public int UpdateCount { get; private set; }
+        public void update() { UpdateCount++; doc.Update(); }
+        public void update(bool full) => update();
+        public void updatedisplay() { UpdateCount++; }
+        public void updatedisplay(bool full) => updatedisplay();
+    }
+
+    public class Pane
+    {
+        public PaneCamera Camera { get; } = new PaneCamera();
+    }
+
+    public class PaneCamera
+    {
+        public double FieldOfView { get; set; } = 0.5;
+        public double Scale { get; set; } = 1.0;
+    }
+
+    /// <summary>A node of the scene tree; tsid is the element id (0 for the scene root).</summary>
+    public class TreeShape
+    {
+        internal TreeShape(SceneElement element) { Element = element; }
+
+        public SceneElement Element { get; }
+        public int tsid => Element.Id;
+        public Shape InstanceShape => Element.Shape;
+        public string name { get => Element.Name; set => Element.Name = value; }
+        public TreeShape parent => Element.Parent?.TreeShape;
+        public ItemList childshapes => new ItemList(Element.Children.Where(IsTreeNode).Select(c => (object)c.TreeShape));
+        public SceneApp application => Element.Doc?.App;
+        public Page page => Element.Doc?.Page;
+        public bool displayflag { get => !Element.Hidden; set => Element.Hidden = !value; }
+
+        internal static bool IsTreeNode(SceneElement e) => e.ElementType != eZElementType.Z_ELEMENT_FEATURE;
+
+        /// <summary>The tree shape of the element with this id, anywhere in the scene.</summary>
+        public TreeShape LookupTreeShape(int id) => Element.Doc?.Find(id)?.TreeShape;
+
+        public override string ToString() => "TreeShape " + Element;
+    }
+
+    /// <summary>The data of a shape's components, kept with its element (and in the scene file).</summary>
+    public class ShapeData
+    {
+        public Dictionary<EyeShapeComponentTypes, List<Component>> Components { get; } = new Dictionary<EyeShapeComponentTypes, List<Component>>();
+        public string SystemName { get; set; }
+        public int KernelType { get; set; } = (int)EyeShapeKernelTypes.triACIS;
+
+        public List<Component> Of(EyeShapeComponentTypes kind)
+        {
+            if (!Components.TryGetValue(kind, out var list)) Components[kind] = list = new List<Component>();
+            return list;
+        }
+
+        public ShapeData Clone()
+        {
+            var c = new ShapeData { SystemName = SystemName, KernelType = KernelType };
+            foreach (var kv in Components) c.Components[kv.Key] = kv.Value.Select(x => x.Clone()).ToList();
+            return c;
+        }
+    }
+
+    /// <summary>A scene shape (the instance shape of an element).</summary>
+    public class Shape
+    {
+        internal Shape(SceneElement element) { Element = element; }
+
+        public SceneElement Element { get; }
+        private ShapeData Data => Element.ShapeData ?? (Element.ShapeData = new ShapeData());
+
+        internal static SceneElement ElementOf(object o) =>
+            o is SceneElement e ? e : o is Shape s ? s.Element : o is TreeShape t ? t.Element : null;
+
+        public string Name { get => Element.Name; set => Element.Name = value; }
+        public string SystemName { get => Data.SystemName ?? ("Shape" + Element.Id); set => Data.SystemName = value; }
+        public string SystemID => Element.Id.ToString();
+        public int kerneltype => Data.KernelType;
+        public bool Suppressed { get => Element.Suppressed; set => Element.SetSuppressState(value); }
+        public SceneApp application => Element.Doc?.App;
+        public Page Page => Element.Doc?.Page;
+        public TreeShape TreeShape => Element.TreeShape;
+        public Shape Parent => Element.Parent?.Shape;
+
+        public EyeShapeTypes Type
+        {
+            get
+            {
+                if (Element.IsPart) return EyeShapeTypes.triCompoundShape;
+                if (Element.ElementType == eZElementType.Z_ELEMENT_FEATURE) return EyeShapeTypes.triExtrudeShape;
+                if (Element.ElementType == eZElementType.Z_ELEMENT_WIRE || Element.ElementType == eZElementType.Z_ELEMENT_WIRE_PART) return EyeShapeTypes.triProfileShape;
+                return EyeShapeTypes.triGroupShape;
+            }
+        }
+
+        /// <summary>The components of one kind. Position and size-box always have one.</summary>
+        public ComponentList Components(EyeShapeComponentTypes kind)
+        {
+            var list = Data.Of(kind);
+            if (list.Count == 0 && (kind == EyeShapeComponentTypes.triPosition || kind == EyeShapeComponentTypes.triSizeBox
+                || kind == EyeShapeComponentTypes.triHistory || kind == EyeShapeComponentTypes.triShapeFinish))
+                list.Add(new Component(kind));
+            foreach (var c in list) c.Owner = this;
+            return new ComponentList(this, kind, list);
+        }
+
+        public int UpdateCount { get; private set; }
+        public void Update() { UpdateCount++; if (Element.Doc != null) Element.Doc.Modified = true; }
+        public void MarkGraphicsDirty() { UpdateCount++; }
+
+        /// <summary>Moves the shape by (x, y, z) in its parent's frame.</summary>
+        public void shift(double x, double y, double z, bool local = false)
+        {
+            var m = Element.Position;
+            m[0, 3] += x; m[1, 3] += y; m[2, 3] += z;
+            Element.SetPositionTransform(m);
+        }
+
+        /// <summary>Rotates the shape about a parent axis (1 x, 2 y, 3 z) through its origin, by radians.</summary>
+        public void Rotate(int axis, double radians)
+        {
+            var r = RotationMatrix(axis, radians * 180 / Math.PI);
+            var m = Element.Position.Copy();
+            double tx = m[0, 3], ty = m[1, 3], tz = m[2, 3];
+            m.SetTranslation(0, 0, 0);
+            m.MultiplyBy(r);
+            m.SetTranslation(tx, ty, tz);
+            Element.SetPositionTransform(m);
+        }
+
+        /// <summary>Mirrors the shape across the plane normal to a local axis (1 x, 2 y, 3 z).</summary>
+        public void mirror(int axis)
+        {
+            var m = Element.Position.Copy();
+            for (int r = 0; r < 3; r++) m[r, axis - 1] = -m[r, axis - 1];
+            Element.SetPositionTransform(m);
+            var pos = Components(EyeShapeComponentTypes.triPosition)[1];
+            pos.Variable((int)EyePositionAndAnchorComponentVariables.triMirror).Value = !(Convert.ToBoolean(pos.Variable((int)EyePositionAndAnchorComponentVariables.triMirror).Value ?? false));
+        }
+
+        public Shape Copy(int mode = 0) => ((SceneElement)Element.CreateCopies(1, null)[0]).Shape;
+        public ItemList Links(bool includeSelf = true) =>
+            new ItemList((Element.LinkGroup ?? new List<SceneElement> { Element }).Where(e => includeSelf || e != Element).Select(e => (object)e.Shape));
+
+        /// <summary>The normal of the shape's top face (+Z of its frame) in global coordinates.</summary>
+        public void getnormal(ref double x, ref double y, ref double z)
+        {
+            double nx = 0, ny = 0, nz = 1;
+            Element.GlobalTransform().TransformVector(ref nx, ref ny, ref nz);
+            x = nx; y = ny; z = nz;
+        }
+
+        internal static ZMathMatrix RotationMatrix(int axis, double degrees)
+        {
+            double a = degrees * Math.PI / 180, c = Math.Cos(a), s = Math.Sin(a);
+            var m = new ZMathMatrix();
+            int i = axis % 3, j = (axis + 1) % 3; // axis 1 (x): rotate y,z; 2 (y): z,x; 3 (z): x,y
+            m[i, i] = c; m[i, j] = -s; m[j, i] = s; m[j, j] = c;
+            return m;
+        }
+
+        public override string ToString() => "Shape " + Element;
+    }
+
+    // the indexer makes Item the default member
+    public class ComponentList : IEnumerable
+    {
+        private readonly Shape shape;
+        private readonly EyeShapeComponentTypes kind;
+        private readonly List<Component> list;
+        internal ComponentList(Shape shape, EyeShapeComponentTypes kind, List<Component> list) { this.shape = shape; this.kind = kind; this.list = list; }
+
+        public int Count => list.Count;
+        public Component this[int index] => list[index - 1];
+        public Component Add()
+        {
+            var c = new Component(kind) { Owner = shape };
+            list.Add(c);
+            if (shape.Element.Doc != null) shape.Element.Doc.Modified = true;
+            return c;
+        }
+        public void remove(object component) { list.Remove(component as Component); }
+        public IEnumerator GetEnumerator() => list.GetEnumerator();
+    }
+
+    /// <summary>One value of a component: Variable(kind, index).</summary>
+    public class VariableSlot
+    {
+        private readonly Func<object> get;
+        private readonly Action<object> set;
+        private readonly Component.Var store;
+        internal VariableSlot(Component.Var store, Func<object> get = null, Action<object> set = null) { this.store = store; this.get = get; this.set = set; }
+        public object Value
+        {
+            get => get != null ? get() : store.Value;
+            set { if (set != null) set(value); else store.Value = value; }
+        }
+        public bool Lock { get => store.Lock; set => store.Lock = value; }
+        public string Expression { get => store.Expression; set => store.Expression = value; }
+    }
+
+    /// <summary>A shape component: variables, parameters, sub-shapes, surface finish. Position
+    /// and size-box variables read and write the element's transform and box.</summary>
+    public class Component
+    {
+        public class Var { public object Value; public bool Lock; public string Expression; }
+        public class Param { public int Id; public string Name; public double Value; public string Expression = ""; public string Notes = ""; public int Type; }
+
+        public Component(EyeShapeComponentTypes kind) { Kind = kind; }
+
+        public EyeShapeComponentTypes Kind { get; }
+        internal Shape Owner { get; set; }
+        public Dictionary<(int kind, int index), Var> Variables { get; } = new Dictionary<(int, int), Var>();
+        public List<Param> Parameters { get; } = new List<Param>();
+        public SurfaceFinish SurfaceFinish { get; } = new SurfaceFinish();
+
+        public Component Clone()
+        {
+            var c = new Component(Kind);
+            foreach (var kv in Variables) c.Variables[kv.Key] = new Var { Value = kv.Value.Value, Lock = kv.Value.Lock, Expression = kv.Value.Expression };
+            c.Parameters.AddRange(Parameters.Select(p => new Param { Id = p.Id, Name = p.Name, Value = p.Value, Expression = p.Expression, Notes = p.Notes, Type = p.Type }));
+            c.SurfaceFinish.Transparency = SurfaceFinish.Transparency;
+            return c;
+        }
+
+        private Var Store(int kind, int index)
+        {
+            if (!Variables.TryGetValue((kind, index), out var v)) Variables[(kind, index)] = v = new Var();
+            return v;
+        }
+
+        public VariableSlot Variable(object kind, int index = 0)
+        {
+            int k = Convert.ToInt32(kind);
+            var store = Store(k, index);
+            var e = Owner?.Element;
+            if (e != null && Kind == EyeShapeComponentTypes.triPosition && k >= 1 && k <= 7)
+                return new VariableSlot(store, () => PositionValue(e, k), v => SetPositionValue(e, k, Convert.ToDouble(v)));
+            if (e != null && Kind == EyeShapeComponentTypes.triSizeBox && k >= 1 && k <= 3 && e.Size != null)
+                return new VariableSlot(store, () => e.Size[k - 1], v => { e.Size[k - 1] = Convert.ToDouble(v); if (e.Doc != null) e.Doc.Modified = true; });
+            return new VariableSlot(store);
+        }
+
+        private static object PositionValue(SceneElement e, int k)
+        {
+            var m = e.Position;
+            if (k <= 3) return m[k - 1, 3];
+            MatrixAxisAngle(m, out double x, out double y, out double z, out double a);
+            return k == 4 ? x : k == 5 ? y : k == 6 ? z : a;
+        }
+
+        private static void SetPositionValue(SceneElement e, int k, double v)
+        {
+            var m = e.Position.Copy();
+            if (k <= 3) m[k - 1, 3] = v;
+            else
+            {
+                MatrixAxisAngle(m, out double x, out double y, out double z, out double a);
+                if (k == 4) x = v; else if (k == 5) y = v; else if (k == 6) z = v; else a = v;
+                var r = AxisAngleMatrix(x, y, z, a);
+                for (int i = 0; i < 3; i++) for (int j = 0; j < 3; j++) m[i, j] = r[i, j];
+            }
+            e.SetPositionTransform(m);
+        }
+
+        /// <summary>Axis (unit) and angle (degrees) of a matrix's rotation part.</summary>
+        public static void MatrixAxisAngle(ZMathMatrix m, out double x, out double y, out double z, out double angle)
+        {
+            double cos = Math.Max(-1, Math.Min(1, (m[0, 0] + m[1, 1] + m[2, 2] - 1) / 2));
+            double a = Math.Acos(cos);
+            x = m[2, 1] - m[1, 2]; y = m[0, 2] - m[2, 0]; z = m[1, 0] - m[0, 1];
+            double len = Math.Sqrt(x * x + y * y + z * z);
+            if (a < 1e-9) { x = 0; y = 0; z = 1; angle = 0; return; }
+            if (len < 1e-9)
+            {
+                // 180 degrees: the axis from the diagonal
+                x = Math.Sqrt(Math.Max(0, (m[0, 0] + 1) / 2)); y = Math.Sqrt(Math.Max(0, (m[1, 1] + 1) / 2)); z = Math.Sqrt(Math.Max(0, (m[2, 2] + 1) / 2));
+                if (m[0, 1] < 0) y = -y;
+                if (m[0, 2] < 0) z = -z;
+                if (x == 0 && m[1, 2] < 0) z = -z;
+                len = Math.Sqrt(x * x + y * y + z * z);
+            }
+            x /= len; y /= len; z /= len;
+            angle = a * 180 / Math.PI;
+        }
+
+        public static ZMathMatrix AxisAngleMatrix(double x, double y, double z, double degrees)
+        {
+            double len = Math.Sqrt(x * x + y * y + z * z);
+            var m = new ZMathMatrix();
+            if (len < 1e-15) return m;
+            x /= len; y /= len; z /= len;
+            double a = degrees * Math.PI / 180, c = Math.Cos(a), s = Math.Sin(a), t = 1 - c;
+            m[0, 0] = t * x * x + c; m[0, 1] = t * x * y - s * z; m[0, 2] = t * x * z + s * y;
+            m[1, 0] = t * x * y + s * z; m[1, 1] = t * y * y + c; m[1, 2] = t * y * z - s * x;
+            m[2, 0] = t * x * z - s * y; m[2, 1] = t * y * z + s * x; m[2, 2] = t * z * z + c;
+            return m;
+        }
+
+        // ---- history / group: sub-shapes ----
+        public ItemList Shapes => new ItemList(SubShapes(null));
+        public ItemList ShapesOf(EyeShapeTypes type) => new ItemList(SubShapes(type));
+        private IEnumerable<object> SubShapes(EyeShapeTypes? type)
+        {
+            var e = Owner?.Element;
+            if (e == null) return Enumerable.Empty<object>();
+            var kids = Kind == EyeShapeComponentTypes.triHistory
+                ? e.Children.Where(c => c.ElementType == eZElementType.Z_ELEMENT_FEATURE)
+                : e.Children;
+            return kids.Select(c => c.Shape).Where(s => type == null || s.Type == type).Cast<object>();
+        }
+
+        // ---- parameters ----
+        public int NumberOfParameters => Parameters.Count;
+        /// <summary>The id of the parameter at a 1-based position.</summary>
+        public int GetParameterAt(int index) => Parameters[index - 1].Id;
+        public bool HasParameter(object id) => FindParam(id) != null;
+        public int CreateNewParameter(EyeParameterTypes type, string name, object value)
+        {
+            int id = Parameters.Count == 0 ? 1 : Parameters.Max(p => p.Id) + 1;
+            Parameters.Add(new Param { Id = id, Name = name, Value = Convert.ToDouble(value), Type = (int)type });
+            return id;
+        }
+        private Param FindParam(object key)
+        {
+            if (key is string s && !int.TryParse(s, out _)) return Parameters.FirstOrDefault(p => string.Equals(p.Name, s, StringComparison.OrdinalIgnoreCase));
+            int id = Convert.ToInt32(key);
+            return Parameters.FirstOrDefault(p => p.Id == id);
+        }
+        private Param Need(object key) => FindParam(key) ?? throw new ArgumentException("No parameter " + key);
+        public Indexed ParameterValue => new Indexed(k => Need(k).Value, (k, v) => Need(k).Value = Convert.ToDouble(v));
+        public Indexed ParameterExpression => new Indexed(k => Need(k).Expression, (k, v) => Need(k).Expression = Convert.ToString(v));
+        public Indexed ParameterNotes => new Indexed(k => Need(k).Notes, (k, v) => Need(k).Notes = Convert.ToString(v));
+        public Indexed ParameterName => new Indexed(k => Need(k).Name, (k, v) => Need(k).Name = Convert.ToString(v));
+
+        // ---- profile and path ----
+        public ProfileObject Profile => new ProfileObject(Owner?.Element);
+        public bool Construction { get; set; }
+        public ItemList Curves => new ItemList(Enumerable.Empty<object>());
+    }
+
+    public class SurfaceFinish
+    {
+        public int Transparency { get; set; }
+    }
+
+    public class ProfileObject
+    {
+        private readonly SceneElement e;
+        internal ProfileObject(SceneElement e) { this.e = e; }
+        /// <summary>The profile plane's normal (the element's +Z) in global coordinates.</summary>
+        public void GetNormal(ref double x, ref double y, ref double z)
+        {
+            double nx = 0, ny = 0, nz = 1;
+            e?.GlobalTransform().TransformVector(ref nx, ref ny, ref nz);
+            x = nx; y = ny; z = nz;
+        }
+    }
+
+    /// <summary>What the host hands a catalog item's class when it is dropped (the drag-drop hook).</summary>
+    public class DragDropHook
+    {
+        public DragDropHook(SceneDoc doc) { Doc = doc; }
+
+        public SceneDoc Doc { get; }
+        public SceneApp application => Doc.App;
+        public Page Page => Doc.Page;
+        public Hit HitElement { get; set; }
+        public EyeHitElementTypes HitElementType { get; set; } = EyeHitElementTypes.triElementHitTypeNone;
+        /// <summary>Hit point (global, metres) per level of the shape path.</summary>
+        public double[] HitPoint { get; set; } = new double[3];
+        public double[] HitNormal { get; set; } = { 0, 0, 1 };
+        public Indexed HitPointX => new Indexed(i => HitPoint[0], null);
+        public Indexed HitPointY => new Indexed(i => HitPoint[1], null);
+        public Indexed HitPointZ => new Indexed(i => HitPoint[2], null);
+        public Indexed HitNormalX => new Indexed(i => HitNormal[0], null);
+        public Indexed HitNormalY => new Indexed(i => HitNormal[1], null);
+        public Indexed HitNormalZ => new Indexed(i => HitNormal[2], null);
+        public ItemList ShapePath => new ItemList(HitElement?.Element == null ? Enumerable.Empty<object>()
+            : PathTo(HitElement.Element).Select(e => (object)e.TreeShape));
+        public bool RightButtonDown { get; set; }
+        public bool ShiftPressed { get; set; }
+        public bool AltPressed { get; set; }
+        public bool CtrlPressed { get; set; }
+        public bool AllowDefault { get; set; } = true;
+
+        private static IEnumerable<SceneElement> PathTo(SceneElement e)
+        {
+            var path = new List<SceneElement>();
+            for (var x = e; x != null && x.Parent != null; x = x.Parent) path.Insert(0, x);
+            return path;
+        }
+    }
+
+    /// <summary>The element a drop hit: its part, the picked point (global) and persistent id of the face.</summary>
+    public class Hit
+    {
+        public Hit(SceneElement element) { Element = element; }
+        public SceneElement Element { get; }
+        public double PickPointX { get; set; }
+        public double PickPointY { get; set; }
+        public double PickPointZ { get; set; }
+        /// <summary>Persistent id of the hit face or edge of the body.</summary>
+        public int PersID { get; set; }
+        /// <summary>The tree shape of the hit part (or of its nearest part ancestor).</summary>
+        public TreeShape Part(bool topLevel = true)
+        {
+            var e = Element;
+            while (e != null && !e.IsPart) e = e.Parent;
+            return (e ?? Element)?.TreeShape;
+        }
+    }
+}
