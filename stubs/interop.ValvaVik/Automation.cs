@@ -100,6 +100,7 @@ namespace HostScene
         public bool displayflag { get => !Element.Hidden; set => Element.Hidden = !value; }
 
         internal static bool IsTreeNode(SceneElement e) => e.ElementType != eZElementType.Z_ELEMENT_FEATURE;
+        public static bool IsTreeNodeOf(SceneElement e) => IsTreeNode(e);
 
         /// <summary>The tree shape of the element with this id, anywhere in the scene.</summary>
         public TreeShape LookupTreeShape(int id) => Element.Doc?.Find(id)?.TreeShape;

@@ -145,11 +145,16 @@ namespace HostScene
 
         internal void Register(SceneElement e)
         {
-            e.Doc = this;
-            if (e.Id <= 0 || (byId.TryGetValue(e.Id, out var other) && other != e)) e.Id = nextId;
-            byId[e.Id] = e;
-            nextId = Math.Max(nextId, e.Id + 1);
-            foreach (var c in e.Children) Register(c);
+            var all = new[] { e }.Concat(e.Descendants()).Where(x => x != Root).ToList();
+            var fresh = new List<SceneElement>();
+            foreach (var x in all)
+            {
+                x.Doc = this;
+                if (x.Id > 0 && (!byId.TryGetValue(x.Id, out var other) || other == x)) { byId[x.Id] = x; nextId = Math.Max(nextId, x.Id + 1); }
+                else fresh.Add(x);
+            }
+            foreach (var x in fresh) { x.Id = nextId++; byId[x.Id] = x; }
+            if (e == Root) e.Doc = this;
         }
 
         internal void Unregister(SceneElement e)

@@ -212,7 +212,7 @@ namespace HostScene
         {
             var x = ToXml(doc);
             var path = ToLocalPath(fileName);
-            new XDocument(x).Save(path);
+            Write(x, path);
             doc.FilePath = Path.GetFullPath(path);
             doc.Modified = false;
         }
@@ -223,7 +223,15 @@ namespace HostScene
             var x = new XElement("scene", new XAttribute("name", Path.GetFileNameWithoutExtension(fileName)), WriteElement(e, links));
             var path = ToLocalPath(fileName);
             Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(path)));
-            new XDocument(x).Save(path);
+            Write(x, path);
+        }
+
+        /// <summary>UTF-8 without a byte-order mark, two-space indents, a final line end.</summary>
+        private static void Write(XElement x, string path)
+        {
+            var settings = new System.Xml.XmlWriterSettings { Indent = true, IndentChars = "  ", Encoding = new System.Text.UTF8Encoding(false) };
+            using (var w = System.Xml.XmlWriter.Create(path, settings)) new XDocument(new XDeclaration("1.0", "utf-8", null), x).Save(w);
+            File.AppendAllText(path, Environment.NewLine);
         }
 
         public static XElement ToXml(SceneDoc doc)
