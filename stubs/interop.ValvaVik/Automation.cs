@@ -366,16 +366,16 @@ namespace HostScene
         }
 
         // ---- history / group: sub-shapes ----
-        public ItemList Shapes => new ItemList(SubShapes(null));
-        public ItemList ShapesOf(EyeShapeTypes type) => new ItemList(SubShapes(type));
-        private IEnumerable<object> SubShapes(EyeShapeTypes? type)
+        /// <summary>The shapes of a group (the element's children) or history (its features).</summary>
+        public ShapeCollection Shapes => new ShapeCollection(SubShapes());
+        private IEnumerable<Shape> SubShapes()
         {
             var e = Owner?.Element;
-            if (e == null) return Enumerable.Empty<object>();
+            if (e == null) return Enumerable.Empty<Shape>();
             var kids = Kind == EyeShapeComponentTypes.triHistory
                 ? e.Children.Where(c => c.ElementType == eZElementType.Z_ELEMENT_FEATURE)
                 : e.Children;
-            return kids.Select(c => c.Shape).Where(s => type == null || s.Type == type).Cast<object>();
+            return kids.Select(c => c.Shape);
         }
 
         // ---- parameters ----
@@ -403,7 +403,8 @@ namespace HostScene
 
         // ---- profile and path ----
         public ProfileObject Profile => new ProfileObject(Owner?.Element);
-        public bool Construction { get; set; }
+        /// <summary>Construction kind of a path or profile (EyeScalarBTypes; 0 = real geometry).</summary>
+        public int Construction { get; set; }
         public ItemList Curves => new ItemList(Enumerable.Empty<object>());
     }
 
@@ -412,10 +413,14 @@ namespace HostScene
         public int Transparency { get; set; }
     }
 
-    public class ProfileObject
+    /// <summary>The profile of a shape's profile component: the cross-section of its element's
+    /// box, in the element's frame; it is also reached as a shape (Components, Profile).</summary>
+    public class ProfileObject : IZProfile
     {
         private readonly SceneElement e;
-        internal ProfileObject(SceneElement e) { this.e = e; }
+        private readonly BoxProfile box;
+        internal ProfileObject(SceneElement e) { this.e = e; box = new BoxProfile(e?.Size ?? new double[3]); }
+
         /// <summary>The profile plane's normal (the element's +Z) in global coordinates.</summary>
         public void GetNormal(ref double x, ref double y, ref double z)
         {
@@ -423,6 +428,38 @@ namespace HostScene
             e?.GlobalTransform().TransformVector(ref nx, ref ny, ref nz);
             x = nx; y = ny; z = nz;
         }
+
+        public ComponentList Components(EyeShapeComponentTypes kind) => e.Shape.Components(kind);
+        public ProfileObject Profile => this;
+        public int Construction => 0;
+
+        public object GetCurveIds() => box.GetCurveIds();
+        public eZCurve2DType GetCurveType(int curveId) => box.GetCurveType(curveId);
+        public void EvaluateCurve(int curveId, double param, ref object point, ref object vectors) => box.EvaluateCurve(curveId, param, ref point, ref vectors);
+        public void GetProfileXYAxes(ref object xAxis, ref object yAxis, ref object normal) => box.GetProfileXYAxes(ref xAxis, ref yAxis, ref normal);
+        public void GetLineData(int curveId, ref object start, ref object end) => box.GetLineData(curveId, ref start, ref end);
+        public void GetCircleData(int curveId, ref object center, ref object radius) => box.GetCircleData(curveId, ref center, ref radius);
+        public void GetArcData(int curveId, ref object center, ref object radius, ref object startAngle, ref object arcAngle) =>
+            box.GetArcData(curveId, ref center, ref radius, ref startAngle, ref arcAngle);
+    }
+
+    /// <summary>Shapes of a group: Item(i), (i), Count, For Each; (EyeShapeTypes) gives those of
+    /// one type; remove(shape) deletes the shape from the scene.</summary>
+    public class ShapeCollection : IEnumerable
+    {
+        private readonly List<Shape> shapes;
+        internal ShapeCollection(IEnumerable<Shape> shapes) { this.shapes = shapes.ToList(); }
+        public int Count => shapes.Count;
+        public object this[object key] =>
+            key is EyeShapeTypes t ? new ShapeCollection(shapes.Where(s => s.Type == t)) : (object)shapes[Convert.ToInt32(key) - 1];
+        public void remove(object shape)
+        {
+            var s = shape as Shape ?? (shape as TreeShape)?.InstanceShape;
+            if (s == null) return;
+            shapes.Remove(s);
+            s.Element.Remove();
+        }
+        public IEnumerator GetEnumerator() => shapes.GetEnumerator();
     }
 
     /// <summary>What the host hands a catalog item's class when it is dropped (the drag-drop hook).</summary>
@@ -470,12 +507,14 @@ namespace HostScene
         public double PickPointZ { get; set; }
         /// <summary>Persistent id of the hit face or edge of the body.</summary>
         public int PersID { get; set; }
-        /// <summary>The tree shape of the hit part (or of its nearest part ancestor).</summary>
-        public TreeShape Part(bool topLevel = true)
+        /// <summary>The hit part (or its nearest part ancestor): its tree shape with True, its
+        /// instance shape with False.</summary>
+        public object Part(bool treeShape = true)
         {
             var e = Element;
             while (e != null && !e.IsPart) e = e.Parent;
-            return (e ?? Element)?.TreeShape;
+            e = e ?? Element;
+            return e == null ? null : treeShape ? (object)e.TreeShape : e.Shape;
         }
     }
 }
