@@ -173,9 +173,3 @@ namespace DordaTra
         triMultiHolePart = 2
     }
 }
-
-namespace DordaTra.interop
-{
-    // Imported by 015 (Hardware.5.vb); no member of it is used.
-    internal static class NamespaceHolder { }
-}
