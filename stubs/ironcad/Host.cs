@@ -12,10 +12,6 @@
 //   Host.DoubleClick("Hinge");                          // double-click / drop / post-update on a shape:
 //   Host.DropOnShape("Hinge", hook); Host.PostUpdate("Hinge");  // calls DblClick / DropHook /
 //                                                      // PostUpdate of the class the shape names
-//   var site = Host.InitAddin("IcParaFlex.Addin.AddInManager");  // makes an add-in (IZAddinServer)
-//                                                      // and calls InitSelf with a new site
-//   Host.Click("id"); Host.SelectComboItem("id", 2);    // a ribbon command / combo item of that
-//                                                      // site (OnUpdate first; disabled: nothing)
 //   Host.Save("out.scene.xml");                         // writes the scene back
 //   Host.Stop();                                        // closes the frame, revokes the registration
 //
@@ -64,7 +60,6 @@ namespace IronCADHost
 
         public static void Stop()
         {
-            Sites.Clear();
             RunningObjects.Revoke(ApplicationProgId);
             if (Frame != null && !Frame.IsDisposed) Frame.Dispose();
             Frame = null;
@@ -249,30 +244,6 @@ namespace IronCADHost
             Call(obj, "PostUpdate", e.Shape);
             return obj;
         }
-
-        /// <summary>The sites handed to add-ins by InitAddin, in order.</summary>
-        public static List<ZAddinSite> Sites { get; } = new List<ZAddinSite>();
-
-        /// <summary>Makes an add-in from its ProgId (or takes the object given) and calls its
-        /// InitSelf with a new site of this application.</summary>
-        public static ZAddinSite InitAddin(object progIdOrAddin)
-        {
-            var addin = progIdOrAddin as IZAddinServer ?? (IZAddinServer)CreateObject((string)progIdOrAddin);
-            var site = new ZAddinSite(App);
-            Sites.Add(site);
-            addin.InitSelf(site);
-            return site;
-        }
-
-        public static ZCommandHandler Command(string idOrName) =>
-            Sites.Select(s => s.FindCommand(idOrName)).FirstOrDefault(c => c != null)
-            ?? throw new ArgumentException("No ribbon command '" + idOrName + "'.");
-
-        /// <summary>Clicks a ribbon command: OnUpdate, then OnClick when enabled. Returns whether it ran.</summary>
-        public static bool Click(string idOrName) => Command(idOrName).Click();
-
-        /// <summary>Picks item pos (0-based) of a command's combo box.</summary>
-        public static bool SelectComboItem(string idOrName, int pos) => Command(idOrName).SelectComboItem(pos);
 
         public static void Select(params string[] elements)
         {

@@ -9,9 +9,6 @@
 //   --dropon ELEM               drop onto a shape: DropHook(shape, hook) of the class ELEM names
 //   --dblclick ELEM             double-click a shape: DblClick(shape, 0, 0) of the class ELEM names
 //   --postupdate ELEM           PostUpdate(shape) of the class ELEM names
-//   --addin PROGID              make an add-in (IZAddinServer) and call its InitSelf with a site
-//   --click CMD                 click a ribbon command (id or name) of an add-in
-//   --combo CMD N               pick item N (0-based) of a ribbon combo box
 //   --save FILE                 save the scene to FILE
 //   --exit                      quit after the actions, once no dialog is open any more
 // Options of the next --drop/--dropon (the drag-drop hook):
@@ -79,9 +76,6 @@ namespace IronCADHost
                             }
                         case "--dblclick": { string elem = next(); actions.Add(() => Host.DoubleClick(elem)); break; }
                         case "--postupdate": { string elem = next(); actions.Add(() => Host.PostUpdate(elem)); break; }
-                        case "--addin": { string progId = next(); actions.Add(() => Host.InitAddin(progId)); break; }
-                        case "--click": { string cmd = next(); actions.Add(() => { if (!Host.Click(cmd)) Console.Error.WriteLine("ironcad: " + cmd + " is disabled"); }); break; }
-                        case "--combo": { string cmd = next(); int n = int.Parse(next(), CultureInfo.InvariantCulture); actions.Add(() => Host.SelectComboItem(cmd, n)); break; }
                         case "--save": { string file = next(); actions.Add(() => Host.Save(file)); break; }
                         case "--exit": exit = true; break;
                         case "-?": case "--help": Console.WriteLine(Usage); return 0;
@@ -122,7 +116,6 @@ namespace IronCADHost
 
         private const string Usage =
             "usage: ironcad.exe [scene.xml] [--addins DIR]... [--select E[,E..]] [--on E] [--face N] [--at X,Y,Z] [--shift] [--alt] [--right]\n" +
-            "                   [--drop PROGID METHOD] [--dropon E] [--dblclick E] [--postupdate E]\n" +
-            "                   [--addin PROGID] [--click CMD] [--combo CMD N] [--save FILE] [--exit]";
+            "                   [--drop PROGID METHOD] [--dropon E] [--dblclick E] [--postupdate E] [--save FILE] [--exit]";
     }
 }
