@@ -9,11 +9,16 @@
 //   --dropon ELEM               drop onto a shape: DropHook(shape, hook) of the class ELEM names
 //   --dblclick ELEM             double-click a shape: DblClick(shape, 0, 0) of the class ELEM names
 //   --postupdate ELEM           PostUpdate(shape) of the class ELEM names
+//   --click CMD                 click a ribbon command (id or name) of a loaded add-in
+//   --combo CMD N               pick item N (0-based) of a loaded add-in's ribbon combo box
 //   --save FILE                 save the scene to FILE
 //   --exit                      quit after the actions, once no dialog is open any more
 // Options of the next --drop/--dropon (the drag-drop hook):
 //   --on ELEM  the element hit (default: empty space)   --face N  its face (default 2, the top)
 //   --at X,Y,Z hit point in mm (global)                  --shift  --alt  --right
+//
+// At start the host loads the add-ins the deployer registered (config/Ironcad.Addin.config beside
+// its bin folder) and hands each its site (AddinLoading.cs).
 //
 // Example: ironcad.exe cabinet.scene.xml --save copy.scene.xml --exit
 using System;
@@ -76,6 +81,10 @@ namespace IronCADHost
                             }
                         case "--dblclick": { string elem = next(); actions.Add(() => Host.DoubleClick(elem)); break; }
                         case "--postupdate": { string elem = next(); actions.Add(() => Host.PostUpdate(elem)); break; }
+#if ADDIN_LOADING
+                        case "--click": { string cmd = next(); actions.Add(() => HostAddins.AddinLoading.Click(cmd, Console.Out)); break; }
+                        case "--combo": { string cmd = next(); int n = int.Parse(next(), CultureInfo.InvariantCulture); actions.Add(() => HostAddins.AddinLoading.PickComboItem(cmd, n, Console.Out)); break; }
+#endif
                         case "--save": { string file = next(); actions.Add(() => Host.Save(file)); break; }
                         case "--exit": exit = true; break;
                         case "-?": case "--help": Console.WriteLine(Usage); return 0;
@@ -86,6 +95,9 @@ namespace IronCADHost
                     }
                 }
                 Host.Start(scene);
+#if ADDIN_LOADING
+                HostAddins.AddinLoading.LoadAddins(Host.App, AppDomain.CurrentDomain.BaseDirectory, Console.Out);
+#endif
             }
             catch (Exception ex)
             {
@@ -110,12 +122,16 @@ namespace IronCADHost
                 if (exit) frame.CloseWhenNoDialog();
             };
             Application.Run(frame);
+#if ADDIN_LOADING
+            HostAddins.AddinLoading.UnloadAddins();
+#endif
             Host.Stop();
             return result;
         }
 
         private const string Usage =
             "usage: ironcad.exe [scene.xml] [--addins DIR]... [--select E[,E..]] [--on E] [--face N] [--at X,Y,Z] [--shift] [--alt] [--right]\n" +
-            "                   [--drop PROGID METHOD] [--dropon E] [--dblclick E] [--postupdate E] [--save FILE] [--exit]";
+            "                   [--drop PROGID METHOD] [--dropon E] [--dblclick E] [--postupdate E] [--click CMD] [--combo CMD N]\n" +
+            "                   [--save FILE] [--exit]";
     }
 }
