@@ -86,7 +86,11 @@ namespace DordaTra
         triRotY = 5,
         triRotZ = 6,
         triRotAngle = 7,
-        triMirror = 8
+        triMirror = 8,
+        triAnchorRotX = 9,
+        triAnchorRotY = 10,
+        triAnchorRotZ = 11,
+        triAnchorRotAngle = 12
     }
 
     public enum EyeParameterTypes

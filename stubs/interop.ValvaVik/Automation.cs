@@ -251,20 +251,20 @@ namespace HostScene
         public IEnumerator GetEnumerator() => list.GetEnumerator();
     }
 
-    /// <summary>One value of a component: Variable(kind, index).</summary>
+    /// <summary>One value of a component: Variable(kind, index). Its record is made when first written.</summary>
     public class VariableSlot
     {
         private readonly Func<object> get;
         private readonly Action<object> set;
-        private readonly Component.Var store;
-        internal VariableSlot(Component.Var store, Func<object> get = null, Action<object> set = null) { this.store = store; this.get = get; this.set = set; }
+        private readonly Func<bool, Component.Var> store;
+        internal VariableSlot(Func<bool, Component.Var> store, Func<object> get = null, Action<object> set = null) { this.store = store; this.get = get; this.set = set; }
         public object Value
         {
-            get => get != null ? get() : store.Value;
-            set { if (set != null) set(value); else store.Value = value; }
+            get => get != null ? get() : store(false)?.Value;
+            set { if (set != null) set(value); else store(true).Value = value; }
         }
-        public bool Lock { get => store.Lock; set => store.Lock = value; }
-        public string Expression { get => store.Expression; set => store.Expression = value; }
+        public bool Lock { get => store(false)?.Lock ?? false; set => store(true).Lock = value; }
+        public string Expression { get => store(false)?.Expression; set => store(true).Expression = value; }
     }
 
     /// <summary>A shape component: variables, parameters, sub-shapes, surface finish. Position
@@ -300,7 +300,7 @@ namespace HostScene
         public VariableSlot Variable(object kind, int index = 0)
         {
             int k = Convert.ToInt32(kind);
-            var store = Store(k, index);
+            Func<bool, Var> store = create => create ? Store(k, index) : (Variables.TryGetValue((k, index), out var v) ? v : null);
             var e = Owner?.Element;
             if (e != null && Kind == EyeShapeComponentTypes.triPosition && k >= 1 && k <= 7)
                 return new VariableSlot(store, () => PositionValue(e, k), v => SetPositionValue(e, k, Convert.ToDouble(v)));
@@ -309,24 +309,40 @@ namespace HostScene
             return new VariableSlot(store);
         }
 
-        private static object PositionValue(SceneElement e, int k)
+        private object PositionValue(SceneElement e, int k)
         {
-            var m = e.Position;
-            if (k <= 3) return m[k - 1, 3];
-            MatrixAxisAngle(m, out double x, out double y, out double z, out double a);
-            return k == 4 ? x : k == 5 ? y : k == 6 ? z : a;
+            if (k <= 3) return e.Position[k - 1, 3];
+            return Rotation(e)[k - 4];
         }
 
-        private static void SetPositionValue(SceneElement e, int k, double v)
+        /// <summary>The rotation (axis x, y, z and angle in degrees): the values last set, while
+        /// they still give the element's rotation, else those read off its transform.</summary>
+        private double[] Rotation(SceneElement e)
+        {
+            var stored = Enumerable.Range(4, 4).Select(k => Variables.TryGetValue((k, 0), out var v) ? v.Value : null).ToArray();
+            if (stored.All(v => v != null))
+            {
+                var r = stored.Select(Convert.ToDouble).ToArray();
+                var m = AxisAngleMatrix(r[0], r[1], r[2], r[3]);
+                bool same = true;
+                for (int i = 0; i < 3; i++) for (int j = 0; j < 3; j++) same &= Math.Abs(m[i, j] - e.Position[i, j]) < 1e-9;
+                if (same) return r;
+            }
+            MatrixAxisAngle(e.Position, out double x, out double y, out double z, out double a);
+            return new[] { x, y, z, a };
+        }
+
+        private void SetPositionValue(SceneElement e, int k, double v)
         {
             var m = e.Position.Copy();
             if (k <= 3) m[k - 1, 3] = v;
             else
             {
-                MatrixAxisAngle(m, out double x, out double y, out double z, out double a);
-                if (k == 4) x = v; else if (k == 5) y = v; else if (k == 6) z = v; else a = v;
-                var r = AxisAngleMatrix(x, y, z, a);
-                for (int i = 0; i < 3; i++) for (int j = 0; j < 3; j++) m[i, j] = r[i, j];
+                var r = Rotation(e);
+                r[k - 4] = v;
+                for (int i = 0; i < 4; i++) Store(4 + i, 0).Value = r[i];
+                var rm = AxisAngleMatrix(r[0], r[1], r[2], r[3]);
+                for (int i = 0; i < 3; i++) for (int j = 0; j < 3; j++) m[i, j] = rm[i, j];
             }
             e.SetPositionTransform(m);
         }
