@@ -37,10 +37,10 @@ namespace Infragistics.Win.UltraWinTree
             BackColor = SystemColors.Window;
             Nodes = new TreeNodesCollection(this);
             SelectedNodes = new SelectedNodesCollection(this);
-            Override = new Override();
             m_scroll = new VScrollBar { Dock = DockStyle.Right, Visible = false, SmallChange = 1, LargeChange = 1 };
             m_scroll.ValueChanged += (s, e) => { m_top = m_scroll.Value; Invalidate(); };
             Controls.Add(m_scroll);
+            Override = new Override();
             Size = new Size(150, 150);
         }
 
