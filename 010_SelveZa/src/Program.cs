@@ -36,7 +36,7 @@ namespace SelveZa {
         error = true;
       }
       if (args.Count() > 0) {
-        if (!startuparguments.Contains(args[0])) {
+        if (args[0].Length != 2 || !args[0].StartsWith("-") || !startuparguments.Contains(args[0])) {
           error = true;
           unknowArguments = string.Format(CultureInfo.CurrentCulture, "{0} {1}",
                                           unknowArguments, args[0]);
@@ -419,10 +419,10 @@ namespace SelveZa {
           Console.WriteLine(statusMessage);
           sb.AppendLine(statusMessage);
         } else {
-          Console.WriteLine(string.Format(CultureInfo.CurrentCulture, "- Error, manifest file not found [{0}]: " + fileName,
-                                          new object[]{}));
-          m_EventLog.WriteEntry(string.Format(CultureInfo.CurrentCulture, "Error, manifest file not found [{0}]: " + fileName,
-                                              new object[]{}), EventLogEntryType.Error, 1500);
+          Console.WriteLine(string.Format(CultureInfo.CurrentCulture, "- Error, manifest file not found [{0}]: {1}",
+                                          installationData.DllManifest, fileName));
+          m_EventLog.WriteEntry(string.Format(CultureInfo.CurrentCulture, "Error, manifest file not found [{0}]: {1}",
+                                              installationData.DllManifest, fileName), EventLogEntryType.Error, 1500);
 
           throw new FileNotFoundException("No manifest was found");
         }
@@ -950,17 +950,17 @@ namespace SelveZa {
       // empty value name sets the key's default value to the class GUID.
       Registry.SetValue(regKey, string.Empty, manifestData.MainClassGuid);
       Registry.SetValue(regKey, "LoadOnStartup", 0, RegistryValueKind.DWord);
-      // ShowInList is 1 and LoadOnStartup is 0, although the console text below prints 1 for both.
+      // ShowInList is 1 and LoadOnStartup is 0, and the console text below prints the same.
       Registry.SetValue(regKey, "ShowInList", 1, RegistryValueKind.DWord);
       Registry.SetValue(regKey, "Version", unshiftedTimestamp, RegistryValueKind.QWord);
 
       statusMessage = string.Format(CultureInfo.CurrentCulture, "\tModifying registry" +
                                                                 "\n\tKey\t\t: {0}\n\tdefault\t\t: {1}\n\tLoadOnStartup" +
-                                                                "\t: {2}\n\tShowInList\t: {3}", tempStr, manifestData.MainClassGuid, 1, 1);
+                                                                "\t: {2}\n\tShowInList\t: {3}", tempStr, manifestData.MainClassGuid, 0, 1);
       Console.WriteLine(statusMessage);
 
       statusMessage = string.Format(CultureInfo.CurrentCulture, "\tModifying registry\n\tKey\t\t: {0}\n\tdefault\t\t: {1}" +
-                                                                "\n\tLoadOnStartup\t: {2}\n\tShowInList\t: {3}", regKey, manifestData.MainClassGuid, 1, 1);
+                                                                "\n\tLoadOnStartup\t: {2}\n\tShowInList\t: {3}", regKey, manifestData.MainClassGuid, 0, 1);
 
       // Doubles the braces because the GUID may contain them and the buffer is used as a format
       // string further down.
