@@ -6,6 +6,10 @@ Imports interop.ValvaVik
 
 Partial Public Class ExportToQCAM
 
+    ' The scene's image folder, ending with "" like m_strExportFolder: the images sit beside the
+    ' INI files' structure, in the folder the erase option clears.
+    Private m_strExportImageFolder As String
+
     ''' <summary>
     ''' Writes everything between the ExportVersion line and the end marker for the current part:
     ''' the body, top face and transformation matrix are set first, then the panel, generic,
@@ -82,26 +86,27 @@ Partial Public Class ExportToQCAM
         strSceneName = strSceneName.Replace("*", "")
 
         m_strExportFolder = Utils.GetQCAMExportFolder & "\" & strSceneName & "\"
+        m_strExportImageFolder = Utils.GetQCAMExportImageFolder & "\" & strSceneName & "\"
         m_strAssImageFile = ""
 
         If objTShape.instanceshape.type = DordaTra.EyeShapeTypes.triGroupShape Then
-            ExportAssemblyImage(objTShape, strSceneName)
-            ExportTShapeParts(objTShape, strSceneName)
+            ExportAssemblyImage(objTShape)
+            ExportTShapeParts(objTShape)
         Else
             ExportPart(objTShape)
         End If
     End Sub
 
-    Private Sub ExportTShapeParts(ByVal objTShapeParent As Object, ByVal strSceneName As String)
+    Private Sub ExportTShapeParts(ByVal objTShapeParent As Object)
         For i As Integer = 1 To CInt(objTShapeParent.childshapes.count)
             Dim objChild As Object = objTShapeParent.childshapes.item(i)
             If Not Utils.IsElementOrParentSuppressed(objChild) Then
                 If objChild.instanceshape.type = DordaTra.EyeShapeTypes.triGroupShape Then
                     If Not Utils.IsAssemblyHW(objChild.instanceshape) And Not Utils.IsPROActiveElement(objChild.instanceshape) Then
                         If Utils.IsAssemblyCabinet(objChild.instanceshape) Then
-                            ExportAssemblyImage(objChild, strSceneName)
+                            ExportAssemblyImage(objChild)
                         End If
-                        ExportTShapeParts(objChild, strSceneName)
+                        ExportTShapeParts(objChild)
                     End If
                 ElseIf objChild.instanceshape.type = DordaTra.EyeShapeTypes.triCompoundShape Then
                     If Not Utils.IsArchitecturalPart(objChild.instanceshape) And Not Utils.IsOKEDRAFTFeaturesElement(objChild.instanceshape) Then
@@ -120,19 +125,18 @@ Partial Public Class ExportToQCAM
     ''' The image of an assembly goes to the scene's image folder; the parts below it name it in
     ''' PathImmagine.
     ''' </summary>
-    Private Sub ExportAssemblyImage(ByVal objTShapeAss As Object, ByVal strSceneName As String)
+    Private Sub ExportAssemblyImage(ByVal objTShapeAss As Object)
         If Not Utils.IsOKToExportImageFile Then
             Exit Sub
         End If
-        Dim strImageDir As String = Utils.GetQCAMExportImageFolder & "\" & strSceneName & "\"
-        If Not My.Computer.FileSystem.DirectoryExists(strImageDir) Then
-            My.Computer.FileSystem.CreateDirectory(strImageDir)
+        If Not My.Computer.FileSystem.DirectoryExists(m_strExportImageFolder) Then
+            My.Computer.FileSystem.CreateDirectory(m_strExportImageFolder)
         End If
         Dim strName As String = objTShapeAss.instanceshape.name
         For Each c As Char In System.IO.Path.GetInvalidFileNameChars
             strName = strName.Replace(c, "")
         Next
-        m_strAssImageFile = strImageDir & strName & ".jpg"
+        m_strAssImageFile = m_strExportImageFolder & strName & ".jpg"
         Utils.ExportISOImage(m_cIZBaseApp, m_objICPage, m_strAssImageFile)
     End Sub
 

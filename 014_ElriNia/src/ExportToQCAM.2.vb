@@ -289,7 +289,7 @@ Partial Public Class ExportToQCAM
             objTShapePart.InstanceShape.Page.Update(True)
             Dim ImagesFullName As String  'full path name for exporting images
 
-            ImagesFullName = Utils.GetQCAMExportImageFolder() + strFolder
+            ImagesFullName = m_strExportImageFolder + strFolder
 
             If Not My.Computer.FileSystem.DirectoryExists(ImagesFullName) Then
                 My.Computer.FileSystem.CreateDirectory(ImagesFullName)
@@ -317,7 +317,7 @@ Partial Public Class ExportToQCAM
             SetTransparency.setPartTransparent(objTShapePart.instanceshape, False)
             Dim ImagesFullName As String  'full path name for exporting images
 
-            ImagesFullName = Utils.GetQCAMExportImageFolder() + strFolder
+            ImagesFullName = m_strExportImageFolder + strFolder
 
             If Not My.Computer.FileSystem.DirectoryExists(ImagesFullName) Then
                 My.Computer.FileSystem.CreateDirectory(ImagesFullName)
