@@ -120,6 +120,26 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub Export_WritesTheAskedGeometryAndImageFiles()
+        Export(Sub(f)
+                   f.ToggleExportACIS.Checked = True
+                   f.ToggleExportPanelImage.Checked = True
+               End Sub)
+
+        Dim strScene = Path.Combine(m_strIni, "Kitchen")
+        Dim strImages = Path.Combine(m_strOut, "img", "Kitchen")
+        Assert.True(File.Exists(Path.Combine(strScene, "Side left_2.sat")))
+        Assert.False(File.Exists(Path.Combine(strScene, "Side left_2.stp")))
+        Assert.True(File.Exists(Path.Combine(strImages, "Side left_2.jpg")))
+        Assert.True(File.Exists(Path.Combine(strImages, "Worktop TBEXP_10.jpg")))
+        ' The cabinet's own image, which its parts name.
+        Assert.True(File.Exists(Path.Combine(strImages, "Base cabinet.jpg")))
+        Dim strText = File.ReadAllText(Path.Combine(strScene, "Bottom_4.ini"))
+        Assert.Contains("PathImmagine|" & Path.Combine(m_strOut, "img") & "\Kitchen\Base cabinet.jpg", strText)
+        Assert.Contains("PathImmagine|" & Environment.NewLine, File.ReadAllText(Path.Combine(strScene, "Worktop TBEXP_10.ini")))
+    End Sub
+
+    <Fact>
     Public Sub Export_SkipsAPartTheUserUnchecks_AndMarksItExcluded()
         Export(Sub(f)
                    Dim cNode = FindNode(f.TreeList.Nodes, "Rail")
