@@ -21,7 +21,9 @@ Friend Class DialogDriver
     Public Function Answer(Of T As Form)(ByVal act As Action(Of T)) As DialogDriver
         m_cAnswers.Add(Function(f As Form)
                            If Not TypeOf f Is T Then Return False
-                           act(DirectCast(f, T))
+                           ' Run after this tick, so that a modal window the answer opens gets
+                           ' its own answer from the next ticks.
+                           f.BeginInvoke(New Action(Sub() act(DirectCast(f, T))))
                            Return True
                        End Function)
         Return Me

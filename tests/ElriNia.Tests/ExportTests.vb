@@ -36,6 +36,7 @@ Public Class ExportTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Host.Stop()
+        Registry.CurrentUser.DeleteSubKeyTree(SETTINGS & "\QCAM", False)
     End Sub
 
     ''' <summary>Runs the export behind the licence check, the dialog answered by act.</summary>
@@ -74,7 +75,9 @@ Public Class ExportTests
     <Fact>
     Public Sub DragDropStart_RefusesWithoutAValidLicence()
         ' A licence file the verifier refuses, in the application folder.
-        Dim strLicence = Path.Combine(JalsarioMain.Utils.GetAppFolder().TrimEnd("\"c, "/"c), "JalsarioEng.lic")
+        Dim strAppFolder = JalsarioMain.Utils.GetAppFolder().TrimEnd("\"c, "/"c)
+        Directory.CreateDirectory(strAppFolder)
+        Dim strLicence = Path.Combine(strAppFolder, "JalsarioEng.lic")
         File.WriteAllText(strLicence, "not a licence")
         Try
             Using driver As New DialogDriver
@@ -137,6 +140,35 @@ Public Class ExportTests
         Dim strText = File.ReadAllText(Path.Combine(strScene, "Bottom_4.ini"))
         Assert.Contains("PathImmagine|" & Path.Combine(m_strOut, "img") & "\Kitchen\Base cabinet.jpg", strText)
         Assert.Contains("PathImmagine|" & Environment.NewLine, File.ReadAllText(Path.Combine(strScene, "Worktop TBEXP_10.ini")))
+    End Sub
+
+    <Fact>
+    Public Sub Export_DrillsTheHolesOfTheHardwareFirst_WhenAsked()
+        Export(Sub(f) f.ToggleUpdateHolesBeforeExport.Checked = True)
+
+        Assert.True(JalsarioMain.Utils.IsOKToUpdateHolesBefore)
+        ' The hinge's drill feature reaches into the left side: the drill library cut its hole
+        ' there before the export. The hinge itself is hardware, not exported.
+        Assert.Contains(Host.Find("Side left").Children, Function(c) c.Name.StartsWith("HOLE_HWDRILL"))
+        Assert.DoesNotContain(IniFiles(), Function(f) f.Contains("Hinge"))
+    End Sub
+
+    <Fact>
+    Public Sub Export_MarksTheElementsFirst_WhenAsked()
+        Using driver As New DialogDriver
+            driver.Answer(Of dlgExportQCAM)(Sub(f)
+                                               f.ToggleMarkElements.Checked = True
+                                               f.btnExport.PerformClick()
+                                           End Sub)
+            ' 013's numbering dialog, accepted as it comes.
+            driver.Answer(Of CydeZo.dlgCount)(Sub(f) CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick())
+            Call New ExportToQCAM().StartExport2QCAM(Host.Hook())
+        End Using
+
+        Assert.True(JalsarioMain.Utils.IsMarkElementsActive)
+        ' The identifiers the marking gave replace the scene's own (P1, P1-SL).
+        Dim strText = File.ReadAllText(Path.Combine(m_strIni, "Kitchen", "Side left_2.ini"))
+        Assert.Contains("GARDENIA_ID|001" & Environment.NewLine & "GARDENIA_IDCODE|001" & Environment.NewLine, strText)
     End Sub
 
     <Fact>
