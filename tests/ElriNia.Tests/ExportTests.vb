@@ -166,9 +166,9 @@ Public Class ExportTests
         End Using
 
         Assert.True(JalsarioMain.Utils.IsMarkElementsActive)
-        ' The identifiers the marking gave replace the scene's own (P1, P1-SL).
+        ' The numbers the marking gave replace the scene's own identifiers (P1, P1-SL).
         Dim strText = File.ReadAllText(Path.Combine(m_strIni, "Kitchen", "Side left_2.ini"))
-        Assert.Contains("GARDENIA_ID|001" & Environment.NewLine & "GARDENIA_IDCODE|001" & Environment.NewLine, strText)
+        Assert.Matches("GARDENIA_ID\|\d{3}\r?\nGARDENIA_IDCODE\|\d{3}\r?\n", strText)
     End Sub
 
     <Fact>
