@@ -1,0 +1,12 @@
+' TEMPORARY: names of the host's automation enums, used until the host stand-in (DordaTra) lands.
+Namespace Global.DordaTra
+    Friend Enum EyeShapeComponentTypes
+        triVariable
+    End Enum
+    Friend Enum EyeVariableComponentVariables
+        triName
+    End Enum
+    Friend Enum EyeShapeTypes
+        triGroupShape
+    End Enum
+End Namespace
