@@ -1,6 +1,7 @@
 ' Stand-in for the maker's panel library (see PanelBase.vb): covers (veneers on the two faces of a
 ' panel) and borders (edge bands on its four edges), each kept in its own attribute set of the
 ' panel's element ("Cover_0", "Cover_1", "Border_0" … "Border_3").
+Imports ICAOCommon
 
 ''' <summary>What covers and borders share: material, thickness, price and display data.</summary>
 Public MustInherit Class CoveringBase
@@ -103,9 +104,9 @@ Public Class Cover
     End Property
 
     ''' <summary>The normal of the face the cover lies on, in the panel's frame.</summary>
-    Public ReadOnly Property FaceNormal As Object
+    Public ReadOnly Property FaceNormal As ICVector4d
         Get
-            Return Vectors.NewVector(0, 0, If(m_iIndex = 0, 1, -1))
+            Return New ICVector4d(0, 0, If(m_iIndex = 0, 1, -1))
         End Get
     End Property
 
@@ -184,18 +185,18 @@ Public Class Border
     End Sub
 
     ''' <summary>The outward normal of the edge's face, in the panel's frame.</summary>
-    Public ReadOnly Property FaceNormal As Object
+    Public ReadOnly Property FaceNormal As ICVector4d
         Get
             Select Case m_iIndex
-                Case 0 : Return Vectors.NewVector(0, -1, 0)
-                Case 1 : Return Vectors.NewVector(1, 0, 0)
-                Case 2 : Return Vectors.NewVector(0, 1, 0)
-                Case Else : Return Vectors.NewVector(-1, 0, 0)
+                Case 0 : Return New ICVector4d(0, -1, 0)
+                Case 1 : Return New ICVector4d(1, 0, 0)
+                Case 2 : Return New ICVector4d(0, 1, 0)
+                Case Else : Return New ICVector4d(-1, 0, 0)
             End Select
         End Get
     End Property
 
-    Public ReadOnly Property VecNormal As Object
+    Public ReadOnly Property VecNormal As ICVector4d
         Get
             Return FaceNormal
         End Get

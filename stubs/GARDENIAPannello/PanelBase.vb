@@ -11,11 +11,12 @@
 ' The panel's length, height and thickness (L, H, S) are those of its shape; the covers and borders
 ' lie on its faces and edges, in the panel's own frame (X along L, Y along H, Z along S).
 Imports System.Globalization
+Imports interop.ValvaVik
 
 Public MustInherit Class PanelBase
 
     Protected m_objShape As Object
-    Protected m_cIZElement As Object
+    Protected m_cIZElement As IZElement
     Protected m_cCovers(1) As Cover
     Protected m_cBorders(4) As Border
     Protected m_iHighlightedBorder As Integer = -1
@@ -59,13 +60,7 @@ Public MustInherit Class PanelBase
     End Sub
 
     Private Shared Function IsElement(ByVal obj As Object) As Boolean
-        If obj Is Nothing Then Return False
-        Try
-            Dim cMgr As Object = obj.AttributeMgr
-            Return True
-        Catch ex As Exception
-            Return False
-        End Try
+        Return TypeOf obj Is IZElement
     End Function
 
 #Region "Data"
@@ -112,7 +107,7 @@ Public MustInherit Class PanelBase
     End Property
 
     ''' <summary>The panel's element.</summary>
-    Public ReadOnly Property PanelIZElement As Object
+    Public ReadOnly Property PanelIZElement As IZElement
         Get
             Return m_cIZElement
         End Get

@@ -3,6 +3,8 @@
 ' in degrees), its anchor rotation (axis and angle) and its mirror state; its sizebox component holds
 ' length, width and height. Each variable has a value, an expression and a lock.
 Imports DordaTra
+Imports interop.ValvaVik
+Imports ICAOCommon
 
 Partial Public Module Utils
 
@@ -236,42 +238,60 @@ Partial Public Module Utils
     End Function
 
     ''' <summary>The unit normal of the plane through three points.</summary>
-    Public Function GetPlaneNormal(ByVal cPt1 As Object, ByVal cPt2 As Object, ByVal cPt3 As Object) As Object
-        Dim ux As Double = cPt2.X - cPt1.X, uy As Double = cPt2.Y - cPt1.Y, uz As Double = cPt2.Z - cPt1.Z
-        Dim vx As Double = cPt3.X - cPt1.X, vy As Double = cPt3.Y - cPt1.Y, vz As Double = cPt3.Z - cPt1.Z
-        Dim nx As Double = uy * vz - uz * vy
-        Dim ny As Double = uz * vx - ux * vz
-        Dim nz As Double = ux * vy - uy * vx
-        Dim dLen As Double = Math.Sqrt(nx * nx + ny * ny + nz * nz)
-        If dLen > 0 Then nx /= dLen : ny /= dLen : nz /= dLen
-        Dim cNormal As Object = Activator.CreateInstance(cPt1.GetType())
-        cNormal.SetPosition(nx, ny, nz)
+    Public Function GetPlaneNormal(ByVal cPt1 As ICVector4d, ByVal cPt2 As ICVector4d, ByVal cPt3 As ICVector4d) As ICVector4d
+        Dim cU As New ICVector4d(cPt2.X - cPt1.X, cPt2.Y - cPt1.Y, cPt2.Z - cPt1.Z)
+        Dim cV As New ICVector4d(cPt3.X - cPt1.X, cPt3.Y - cPt1.Y, cPt3.Z - cPt1.Z)
+        Dim cNormal As ICVector4d = cU.Cross(cV)
+        If cNormal.Length > 0 Then cNormal.Normalize()
         Return cNormal
     End Function
 
     ''' <summary>The transform of the shape's position in its parent.</summary>
-    Public Function PositionTransform(ByVal objShape As Object) As Object
-        Throw New NotImplementedException("PositionTransform: waits for the host's ICAOCommon")
+    Public Function PositionTransform(ByVal objShape As Object) As ICMatrix4d
+        Dim cShape As New ICShape
+        cShape.Shape = objShape
+        Return cShape.PositionTransform
     End Function
 
     ''' <summary>The rotation of the shape's anchor, as a matrix.</summary>
-    Public Function GetAnchorMtrx(ByVal objShape As Object) As Object
-        Throw New NotImplementedException("GetAnchorMtrx: waits for the host's ICAOCommon")
+    Public Function GetAnchorMtrx(ByVal objShape As Object) As ICMatrix4d
+        Dim dX, dY, dZ, dAngle As Double
+        GetShapeAnchorRotation(objShape, dX, dY, dZ, dAngle)
+        Dim cMatrix As New ICMatrix4d
+        If dAngle <> 0 AndAlso (dX <> 0 OrElse dY <> 0 OrElse dZ <> 0) Then
+            cMatrix.SetRotationAboutArbitraryAxis(New ICVector4d(dX, dY, dZ), dAngle, True)
+        End If
+        Return cMatrix
     End Function
 
-    ''' <summary>A matrix from the 16 values of a host matrix (row by row), its translation in the page's units.</summary>
-    Public Function GetMatrix4dFromArray(ByVal objData As Object, ByVal objPage As Object) As Object
-        Throw New NotImplementedException("GetMatrix4dFromArray: waits for the host's ICAOCommon")
+    ''' <summary>A matrix from the 16 values of a host matrix (row by row), its translation turned from the host's metres into the page's millimetres.</summary>
+    Public Function GetMatrix4dFromArray(ByVal objData As Object, ByVal objPage As Object) As ICMatrix4d
+        Dim cMatrix As New ICMatrix4d(CType(ZMathMatrix.FromObject(objData).Data, Double()))
+        Dim cUnits As New UnitUtils
+        Dim dX, dY, dZ As Double
+        cMatrix.GetTranslation(dX, dY, dZ)
+        cMatrix.SetTranslation(cUnits.ConvertUnits(objPage, dX, UnitUtils.ICUnit.icuMeter, UnitUtils.ICUnit.icuMillimeter),
+                               cUnits.ConvertUnits(objPage, dY, UnitUtils.ICUnit.icuMeter, UnitUtils.ICUnit.icuMillimeter),
+                               cUnits.ConvertUnits(objPage, dZ, UnitUtils.ICUnit.icuMeter, UnitUtils.ICUnit.icuMillimeter))
+        Return cMatrix
     End Function
 
-    ''' <summary>Mirrors the matrix: mode 1 in Y, 2 in X, 3 in Z (multiplied on the right).</summary>
-    Public Sub mirrorTheMatrix(ByRef cMatrix As Object, ByVal iMode As Long)
-        Throw New NotImplementedException("mirrorTheMatrix: waits for the host's ICAOCommon")
+    ''' <summary>Mirrors the matrix: mode 1 in Y, 2 in X, 3 in Z (the reflection multiplied on the right); other modes leave it as it is.</summary>
+    Public Sub mirrorTheMatrix(ByRef cMatrix As ICMatrix4d, ByVal iMode As Long)
+        If iMode < 1 OrElse iMode > 3 Then Return
+        Dim cMirror As New ICMatrix4d
+        Select Case iMode
+            Case 1 : cMirror(1, 1) = -1
+            Case 2 : cMirror(0, 0) = -1
+            Case 3 : cMirror(2, 2) = -1
+        End Select
+        cMatrix.MultiplySelfByMatrix(cMirror)
     End Sub
 
     ''' <summary>The ids of the vertices of the outer loop of a face of a body.</summary>
-    Public Function GetExternalVertex(ByVal cBodyFace As Object, ByVal lFaceID As Long) As Object
-        Throw New NotImplementedException("GetExternalVertex: waits for the host's body interfaces")
+    Public Function GetExternalVertex(ByVal cBodyFace As IZBodyFace, ByVal lFaceID As Long) As Object
+        Dim objBody As Object = cBodyFace
+        Return objBody.GetFaceVertexIds(CInt(lFaceID))
     End Function
 
 #End Region

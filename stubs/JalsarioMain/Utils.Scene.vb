@@ -2,28 +2,30 @@
 ' pages are the host's late-bound automation objects; elements are its API objects. A tree shape and
 ' its element share one id (tree shape tsid = element Id); a tree shape's instanceshape is the shape.
 Imports DordaTra
+Imports interop.ValvaVik
 
 Partial Public Module Utils
 
 #Region "Shape, tree shape and element"
 
     ''' <summary>The API element of a tree shape (Nothing for the scene root or when there is none).</summary>
-    Public Function XFormTShapeToIZElement(ByVal objTShape As Object) As Object
+    Public Function XFormTShapeToIZElement(ByVal objTShape As Object) As IZElement
         If objTShape Is Nothing Then Return Nothing
         Dim lID As Long = objTShape.tsid
         If lID = 0 Then Return Nothing
-        Dim cIZBaseApp As Object = GetIZBaseApp(objTShape.application)
-        Return cIZBaseApp.ActiveDoc.GetElementById(CInt(lID))
+        Dim cIZBaseApp As IZBaseApp = GetIZBaseApp(objTShape.application)
+        Dim cDocUtility As IZSceneDocUtility = CType(cIZBaseApp.ActiveDoc, IZSceneDocUtility)
+        Return cDocUtility.GetElementById(CInt(lID))
     End Function
 
     ''' <summary>The tree shape of an API element, searched in the page's scene tree.</summary>
-    Public Function XformIZElementToTShape(ByVal objPage As Object, ByVal cIZElement As Object) As Object
+    Public Function XformIZElementToTShape(ByVal objPage As Object, ByVal cIZElement As IZElement) As Object
         If cIZElement Is Nothing Then Return Nothing
         Return findTShapeById(objPage.shape.childshapes, CLng(cIZElement.Id))
     End Function
 
     ''' <summary>The API element of a shape.</summary>
-    Public Function XformShapeToIZElement(ByVal objShape As Object) As Object
+    Public Function XformShapeToIZElement(ByVal objShape As Object) As IZElement
         Return XFormTShapeToIZElement(XFormShapeToTreeShape(objShape))
     End Function
 
@@ -92,7 +94,7 @@ Partial Public Module Utils
     End Function
 
     ' The API application behind an automation application.
-    Private Function GetIZBaseApp(ByVal objApplication As Object) As Object
+    Private Function GetIZBaseApp(ByVal objApplication As Object) As IZBaseApp
         Try
             Return objApplication.ZIronCADApp
         Catch ex As Exception
@@ -178,21 +180,21 @@ Partial Public Module Utils
     End Sub
 
     ''' <summary>Exports an image of the scene as seen now to strFile (JPEG).</summary>
-    Public Sub ExportISOImage(ByVal cIZBaseApp As Object, ByVal objPage As Object, ByVal strFile As String)
+    Public Sub ExportISOImage(ByVal cIZBaseApp As IZBaseApp, ByVal objPage As Object, ByVal strFile As String)
         objPage.update()
-        Dim cIZSceneDoc As Object = cIZBaseApp.ActiveDoc
-        cIZSceneDoc.ExportImage2(strFile, 1, 1000, 1200, True, New Integer() {})
+        Dim cIZSceneDoc As IZSceneDoc = cIZBaseApp.ActiveDoc
+        cIZSceneDoc.ExportImage2(strFile, eZImageFormat.Z_IMAGE_JPG, 1200, 1000, True, Nothing)
     End Sub
 
 #End Region
 
 #Region "Paths and names"
 
-    ''' <summary>The names of the element and its parents, from the top: "Top\Cabinet\Panel\".</summary>
-    Public Function GetIZElementNamePath(ByVal cIZElement As Object) As String
+    ''' <summary>The names of the element and its parents, from the top of the scene: "Top\Cabinet\Panel\".</summary>
+    Public Function GetIZElementNamePath(ByVal cIZElement As IZElement) As String
         Dim strPath As String = ""
-        Dim cAct As Object = cIZElement
-        Do While cAct IsNot Nothing
+        Dim cAct As IZElement = cIZElement
+        Do While cAct IsNot Nothing AndAlso cAct.Type <> eZElementType.Z_ELEMENT_SESSION
             strPath = cAct.Name & "\" & strPath
             cAct = cAct.GetParent
         Loop
