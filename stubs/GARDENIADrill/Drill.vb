@@ -5,8 +5,8 @@
 ' feature of the part named "HOLE_HWDRILL_<n>", the piece of the drill axis inside the part, marked
 ' in its variable component with names 0 "IPRODrill", 1 "HWDrillHole", 2 the cabinet path, and
 ' numbers 0 = tsid of the hardware part whose feature made it, 1 = system id of the hardware
-' assembly, 21 = diameter, 22 = depth. The scene is the host stand-in's (HostScene); lengths are
-' its metres.
+' assembly, 21 = diameter, 22 = depth (in millimetres). The scene is the host stand-in's
+' (HostScene), whose lengths are metres.
 Imports DordaTra
 Imports interop.ValvaVik
 Imports HostScene
@@ -177,8 +177,8 @@ Public Class Drill
         objVariable.Variable(EyeVariableComponentVariables.triName, 2).Value = strCabPath
         objVariable.Variable(EyeVariableComponentVariables.triNumber, 0).Value = OwnerPart(cFeature).Id
         objVariable.Variable(EyeVariableComponentVariables.triNumber, 1).Value = cHW.Id
-        objVariable.Variable(EyeVariableComponentVariables.triNumber, 21).Value = dDiameter
-        objVariable.Variable(EyeVariableComponentVariables.triNumber, 22).Value = dDepth
+        objVariable.Variable(EyeVariableComponentVariables.triNumber, 21).Value = dDiameter * 1000
+        objVariable.Variable(EyeVariableComponentVariables.triNumber, 22).Value = dDepth * 1000
         Return True
     End Function
 

@@ -206,35 +206,37 @@ Partial Public Module Utils
         dX = rx : dY = ry : dZ = rz
     End Sub
 
-    ''' <summary>The depth of a hole feature (number slot 22 of the maker's holes), else its extrusion distance.</summary>
+    ''' <summary>The depth of a hole feature in millimetres: number slot 22 of the maker's holes, else the height of its sizebox.</summary>
     Public Function getHoleDepth(ByVal objShape As Object) As Double
         If GetShapeMarker(objShape, 0) = "JalsarioEng" OrElse GetShapeMarker(objShape, 0) = "IPRODrill" Then
             Dim objVariable As Object = objShape.Components(EyeShapeComponentTypes.triVariable).Item(1)
-            Dim dDepth As Double = objVariable.Variable(EyeVariableComponentVariables.triNumber, 22).Value
+            Dim dDepth As Double = Val(CStr(objVariable.Variable(EyeVariableComponentVariables.triNumber, 22).Value))
             If dDepth <> 0 Then Return dDepth
         End If
-        Try
-            Dim objSweeps As Object = objShape.Components(EyeShapeComponentTypes.triSweep)
-            If objSweeps.Count > 0 Then Return objSweeps.Item(1).Variable(EyeSolidComponentVariables.triExtrudeDistUp).Value
-        Catch ex As Exception
-        End Try
-        Return GetSizeboxDimension_H(objShape)
+        Return GetSizeboxDimension_H(objShape) * 1000
     End Function
 
-    ''' <summary>The height of the shape when it is a cylinder (a turned shape), else 0.</summary>
+    ''' <summary>The height in millimetres of the shape when it is a cylinder (a turned shape), else 0.</summary>
     Public Function IsThisShapeACylinder(ByVal objShape As Object) As Double
         If objShape.Type <> EyeShapeTypes.triTurnShape Then Return 0
-        Return GetSizeboxDimension_H(objShape)
+        Return GetSizeboxDimension_H(objShape) * 1000
     End Function
 
-    ''' <summary>True when the shape is a horizontal panel turned upside down (its thickness points down).</summary>
+    ''' <summary>True when the shape is a horizontal panel turned upside down (its thin side's axis points down).</summary>
     Public Function IsTopReversedInConfiguration4(ByVal objShape As Object) As Boolean
         If GetPanelOrientation(objShape) <> 2 Then Return False
+        Dim dSize(2) As Double
+        GetSizeboxDimension(objShape, dSize(0), dSize(1), dSize(2))
+        Dim iThin As Integer = 0
+        For i As Integer = 1 To 2
+            If dSize(i) < dSize(iThin) Then iThin = i
+        Next
+        Dim dN() As Double = {0, 0, 0}
+        dN(iThin) = 1
         Dim dAxX, dAxY, dAxZ, dAngle As Double
         GetShapeRotation(objShape, dAxX, dAxY, dAxZ, dAngle)
-        Dim dNx As Double = 0, dNy As Double = 0, dNz As Double = 1
-        RotateVector(dAxX, dAxY, dAxZ, dAngle, dNx, dNy, dNz)
-        Return dNz < 0
+        RotateVector(dAxX, dAxY, dAxZ, dAngle, dN(0), dN(1), dN(2))
+        Return dN(2) < 0
     End Function
 
     ''' <summary>The unit normal of the plane through three points.</summary>

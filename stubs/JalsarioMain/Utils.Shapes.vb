@@ -5,7 +5,11 @@
 ' "Hardware Assembly"; cabinets "OkeCabinet", "AngularCabinet", "AngularAssembly", "PROPanelXT"; and
 ' the assemblies "OkeTop", "OkeDoors", "OkeDrawers", "OkeFrame" (group shapes); PROActive elements
 ' have "PROACTIVE" in name 1, architectural parts "Architectural", draft features "OKEDRAFT".
-' A panel's length, height and thickness are its sizebox length, width and height (local X, Y, Z).
+' A panel's thickness (S) is the smallest side of its sizebox; where that side points in the panel's
+' parent gives its orientation: 0 along X (a side), 1 along Y (a back or front), 2 along Z
+' (horizontal), 3 slanted. Its length (L) and height (H) are the other two sides: L along X and H
+' along Y for a horizontal panel, L along Z and H along Y for a side, L along X and H along Z for a
+' back; for a slanted panel L is the longer one.
 Imports DordaTra
 
 Partial Public Module Utils
@@ -179,33 +183,72 @@ Partial Public Module Utils
 #Region "Panels"
 
     Public Function GetPanelValue_L(ByVal objShape As Object) As Double
-        Return GetSizeboxValue(objShape, EyeSizeboxComponentVariables.triLength)
+        Dim iOrient As Integer, dL, dH, dS As Double
+        GetPanelGeometry(objShape, iOrient, dL, dH, dS)
+        Return dL
     End Function
 
     Public Function GetPanelValue_H(ByVal objShape As Object) As Double
-        Return GetSizeboxValue(objShape, EyeSizeboxComponentVariables.triWidth)
+        Dim iOrient As Integer, dL, dH, dS As Double
+        GetPanelGeometry(objShape, iOrient, dL, dH, dS)
+        Return dH
     End Function
 
     Public Function GetPanelValue_S(ByVal objShape As Object) As Double
-        Return GetSizeboxValue(objShape, EyeSizeboxComponentVariables.triHeight)
+        Dim iOrient As Integer, dL, dH, dS As Double
+        GetPanelGeometry(objShape, iOrient, dL, dH, dS)
+        Return dS
     End Function
 
     ''' <summary>
-    ''' Where the panel's thickness (local Z) points in its parent: 0 along X (side), 1 along Y
-    ''' (back or front), 2 along Z (horizontal), 3 slanted; -1 when the shape is no panel.
+    ''' Where the panel's thickness points in its parent: 0 along X (side), 1 along Y (back or
+    ''' front), 2 along Z (horizontal), 3 slanted; -1 when the shape is no panel.
     ''' </summary>
     Public Function GetPanelOrientation(ByVal objShape As Object) As Integer
         If Not (IsShapeAPanel(objShape) OrElse IsShapeAGenericPanel(objShape) OrElse IsShapeACurvedPanel(objShape)) Then Return -1
+        Dim iOrient As Integer, dL, dH, dS As Double
+        GetPanelGeometry(objShape, iOrient, dL, dH, dS)
+        Return iOrient
+    End Function
+
+    ' The orientation and the length, height and thickness of a box-shaped part (see the top of the file).
+    Private Sub GetPanelGeometry(ByVal objShape As Object, ByRef iOrient As Integer, ByRef dL As Double, ByRef dH As Double, ByRef dS As Double)
+        Dim dSize(2) As Double
+        GetSizeboxDimension(objShape, dSize(0), dSize(1), dSize(2))
         Dim dAxX, dAxY, dAxZ, dAngle As Double
         GetShapeRotation(objShape, dAxX, dAxY, dAxZ, dAngle)
-        Dim dNx As Double = 0, dNy As Double = 0, dNz As Double = 1
-        RotateVector(dAxX, dAxY, dAxZ, dAngle, dNx, dNy, dNz)
-        Const EPS As Double = 0.000001
-        If Math.Abs(Math.Abs(dNz) - 1) < EPS Then Return 2
-        If Math.Abs(Math.Abs(dNx) - 1) < EPS Then Return 0
-        If Math.Abs(Math.Abs(dNy) - 1) < EPS Then Return 1
-        Return 3
-    End Function
+        ' For each side of the box: the parent axis it points along (0 X, 1 Y, 2 Z), -1 if none.
+        Dim iAlong(2) As Integer
+        For i As Integer = 0 To 2
+            Dim dV() As Double = {0, 0, 0}
+            dV(i) = 1
+            RotateVector(dAxX, dAxY, dAxZ, dAngle, dV(0), dV(1), dV(2))
+            iAlong(i) = -1
+            For j As Integer = 0 To 2
+                If Math.Abs(Math.Abs(dV(j)) - 1) < 0.000001 Then iAlong(i) = j
+            Next
+        Next
+        Dim iThin As Integer = 0
+        For i As Integer = 1 To 2
+            If dSize(i) < dSize(iThin) Then iThin = i
+        Next
+        dS = dSize(iThin)
+        Dim iOther1 As Integer = (iThin + 1) Mod 3, iOther2 As Integer = (iThin + 2) Mod 3
+        iOrient = If(iAlong(iThin) < 0, 3, iAlong(iThin))
+        ' The parent axis that the length runs along, for each orientation.
+        Dim iLengthAxis As Integer = -1
+        Select Case iOrient
+            Case 0 : iLengthAxis = 2
+            Case 1, 2 : iLengthAxis = 0
+        End Select
+        If iLengthAxis >= 0 AndAlso iAlong(iOther2) = iLengthAxis Then
+            dL = dSize(iOther2) : dH = dSize(iOther1)
+        ElseIf iLengthAxis >= 0 AndAlso iAlong(iOther1) = iLengthAxis Then
+            dL = dSize(iOther1) : dH = dSize(iOther2)
+        Else
+            dL = Math.Max(dSize(iOther1), dSize(iOther2)) : dH = Math.Min(dSize(iOther1), dSize(iOther2))
+        End If
+    End Sub
 
     ''' <summary>The panel of a front or other assembly: the shape itself or the first panel below it.</summary>
     Public Function GetShapePartPanel(ByVal objShape As Object) As Object
