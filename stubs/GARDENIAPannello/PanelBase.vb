@@ -109,8 +109,8 @@ Public MustInherit Class PanelBase
         End Get
     End Property
 
-    ''' <summary>The panel's element.</summary>
-    Public ReadOnly Property PanelIZElement As IZElement
+    ''' <summary>The panel's element (as Object: callers use it late-bound, e.g. the result of its SetDirtyFlag).</summary>
+    Public ReadOnly Property PanelIZElement As Object
         Get
             Return m_cIZElement
         End Get
