@@ -83,6 +83,16 @@ Partial Public Module Utils
         Return CLng(objShape1.SystemID) = CLng(objShape2.SystemID)
     End Function
 
+    ' A tree shape has child shapes and an instance shape; a shape has no child shapes.
+    Private Function IsTreeShape(ByVal obj As Object) As Boolean
+        Try
+            Dim objChildren As Object = obj.childshapes
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
     ' A page has a root shape; a collection of tree shapes has none.
     Private Function IsPage(ByVal obj As Object) As Boolean
         Try

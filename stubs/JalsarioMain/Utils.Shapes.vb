@@ -378,15 +378,11 @@ Partial Public Module Utils
         CloseAssemblies(objShape, AddressOf IsDoorsAssembly)
     End Sub
 
+    ' objShape is a shape or a tree shape (the page's root shape, as the callers pass it).
     Private Sub CloseAssemblies(ByVal objShape As Object, ByVal fTest As Func(Of Object, Boolean))
-        Dim objTShape As Object = XFormShapeToTreeShape(objShape)
-        Dim objChildShapes As Object
-        If objTShape Is Nothing Then
-            objChildShapes = objShape.childshapes   ' the page's root shape
-        Else
-            objChildShapes = objTShape.childshapes
-        End If
-        CloseAssembliesIn(objChildShapes, fTest)
+        Dim objTShape As Object = If(IsTreeShape(objShape), objShape, XFormShapeToTreeShape(objShape))
+        If objTShape Is Nothing Then Return
+        CloseAssembliesIn(objTShape.childshapes, fTest)
     End Sub
 
     Private Sub CloseAssembliesIn(ByVal objChildShapes As Object, ByVal fTest As Func(Of Object, Boolean))
