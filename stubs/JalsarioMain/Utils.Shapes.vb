@@ -258,9 +258,13 @@ Partial Public Module Utils
         Return arrPanels(0)
     End Function
 
-    ''' <summary>The panel shapes below a shape (assemblies searched through, hardware skipped).</summary>
+    ''' <summary>The shape itself when it is a panel, else the panel shapes below it (assemblies searched through, hardware skipped).</summary>
     Public Function GetShapesPanel(ByVal objShape As Object) As ArrayList
         Dim arrShapes As New ArrayList
+        If IsAnyPanel(objShape) Then
+            arrShapes.Add(objShape)
+            Return arrShapes
+        End If
         Dim objTShape As Object = XFormShapeToTreeShape(objShape)
         If objTShape Is Nothing Then Return arrShapes
         For Each objTPanel As Object In GetTShapesPanel(objTShape)
