@@ -273,14 +273,14 @@ Partial Public Module Utils
         Return arrShapes
     End Function
 
-    ''' <summary>The panel tree shapes below a tree shape (assemblies searched through, hardware skipped).</summary>
+    ''' <summary>The tree shape itself when it is a panel, else the panel tree shapes below it (assemblies searched through, hardware skipped).</summary>
     Public Function GetTShapesPanel(ByVal objTShape As Object) As ArrayList
         Dim arrList As New ArrayList
         CollectTShapes(objTShape, arrList, AddressOf IsAnyPanel)
         Return arrList
     End Function
 
-    ''' <summary>The parts (compound shapes that are no panel and no moulding) below a tree shape.</summary>
+    ''' <summary>The parts (compound shapes that are no panel and no moulding): the tree shape itself or those below it.</summary>
     Public Function GetTShapesParts(ByVal objTShape As Object) As ArrayList
         Dim arrList As New ArrayList
         CollectTShapes(objTShape, arrList, AddressOf IsPlainPart)
@@ -293,7 +293,7 @@ Partial Public Module Utils
         Return arrList
     End Function
 
-    ''' <summary>The hardware assemblies below a tree shape.</summary>
+    ''' <summary>The hardware assemblies: the tree shape itself or those below it.</summary>
     Public Function GetTShapesHW(ByVal objTShape As Object) As ArrayList
         Dim arrList As New ArrayList
         CollectTShapes(objTShape, arrList, AddressOf IsAssemblyHW)
@@ -308,9 +308,18 @@ Partial Public Module Utils
         Return IsCompound(objShape) AndAlso Not IsAnyPanel(objShape) AndAlso Not IsShapeAMouldingPart(objShape)
     End Function
 
-    ' Children matching fTest are collected; assemblies are searched through, except hardware.
+    ' The tree shape itself when it matches fTest, else the children below it that match;
+    ' assemblies are searched through, except hardware.
     Private Sub CollectTShapes(ByVal objTShape As Object, ByVal arrList As ArrayList, ByVal fTest As Func(Of Object, Boolean))
         If objTShape Is Nothing Then Return
+        If CLng(objTShape.tsid) <> 0 AndAlso fTest(objTShape.instanceshape) Then
+            arrList.Add(objTShape)
+            Return
+        End If
+        CollectChildTShapes(objTShape, arrList, fTest)
+    End Sub
+
+    Private Sub CollectChildTShapes(ByVal objTShape As Object, ByVal arrList As ArrayList, ByVal fTest As Func(Of Object, Boolean))
         Dim objChildShapes As Object = objTShape.childshapes
         For i As Integer = 1 To objChildShapes.Count
             Dim objChild As Object = objChildShapes.Item(i)
@@ -318,7 +327,7 @@ Partial Public Module Utils
             If fTest(objShape) Then
                 arrList.Add(objChild)
             ElseIf IsGroup(objShape) AndAlso Not IsAssemblyHW(objShape) Then
-                CollectTShapes(objChild, arrList, fTest)
+                CollectChildTShapes(objChild, arrList, fTest)
             End If
         Next
     End Sub
