@@ -79,7 +79,7 @@ namespace Infragistics.Win.UltraWinEditors
 
         public Control Control { get; set; }
         public bool IsDroppedDown => m_dropDown != null && m_dropDown.Visible;
-        internal override string Glyph => "▼";
+        internal override string Glyph => "";
 
         internal override void Click()
         {
@@ -227,6 +227,16 @@ namespace Infragistics.Win.UltraWinEditors
                 var btn = new Button { Text = eb.Glyph, Dock = DockStyle.Right, Width = eb.Width, FlatStyle = FlatStyle.Flat, TabStop = false };
                 btn.FlatAppearance.BorderSize = 0;
                 btn.Click += (s, e) => captured.Click();
+                if (eb is DropDownEditorButton)
+                {
+                    btn.Text = "";
+                    btn.Paint += (s, e) =>
+                    {
+                        var b = (Button)s;
+                        int cx = b.Width / 2, cy = b.Height / 2;
+                        e.Graphics.FillPolygon(SystemBrushes.ControlText, new[] { new Point(cx - 4, cy - 2), new Point(cx + 4, cy - 2), new Point(cx, cy + 3) });
+                    };
+                }
                 m_buttonControls.Add(btn);
                 Controls.Add(btn);
             }
