@@ -25,8 +25,6 @@ namespace Infragistics.Documents.Excel
     {
         internal ExcelPackage Package { get; }
 
-        public Workbook() : this(WorkbookFormat.Excel2007) { }
-
         public Workbook(WorkbookFormat format)
         {
             Package = new ExcelPackage();
@@ -79,24 +77,16 @@ namespace Infragistics.Documents.Excel
                 Package.SaveAs(fs);
         }
 
-        public void Save(Stream stream)
-        {
-            PrepareForSave();
-            Package.SaveAs(stream);
-        }
-
         private void PrepareForSave()
         {
             if ((CurrentFormat == WorkbookFormat.Excel2007MacroEnabled || CurrentFormat == WorkbookFormat.Excel2007MacroEnabledTemplate)
                 && Package.Workbook.VbaProject == null)
                 Package.Workbook.CreateVBAProject();
-            foreach (var ws in Worksheets) ws.PlaceImages();
+            foreach (var ws in Worksheets.All) ws.PlaceImages();
         }
-
-        public void SetCurrentFormat(WorkbookFormat format) { CurrentFormat = format; }
     }
 
-    public class WorksheetCollection : IEnumerable<Worksheet>
+    public class WorksheetCollection
     {
         private readonly Workbook m_book;
         private readonly List<Worksheet> m_items = new List<Worksheet>();
@@ -109,7 +99,6 @@ namespace Infragistics.Documents.Excel
 
         public int Count => m_items.Count;
         public Worksheet this[int index] => m_items[index];
-        public Worksheet this[string name] => m_items.Find(w => string.Equals(w.Name, name, StringComparison.OrdinalIgnoreCase));
 
         public Worksheet Add(string name)
         {
@@ -118,10 +107,7 @@ namespace Infragistics.Documents.Excel
             return ws;
         }
 
-        public bool Exists(string name) => this[name] != null;
-
-        public IEnumerator<Worksheet> GetEnumerator() => m_items.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => m_items.GetEnumerator();
+        internal IEnumerable<Worksheet> All => m_items;
     }
 
     public class WorkbookStyleCollection
@@ -141,7 +127,6 @@ namespace Infragistics.Documents.Excel
             StyleFormat = new CellFormat(style, null);
         }
 
-        public string Name => "Normal";
         public CellFormat StyleFormat { get; }
     }
 
@@ -154,30 +139,6 @@ namespace Infragistics.Documents.Excel
         internal CellFormat(ExcelStyle style, Action touch) { m_style = style; m_touch = touch; Font = new WorkbookFont(style, touch); }
 
         public WorkbookFont Font { get; }
-
-        public string FormatString
-        {
-            get => m_style?.Numberformat.Format;
-            set { m_touch?.Invoke(); if (m_style != null) m_style.Numberformat.Format = value; }
-        }
-
-        public bool WrapText
-        {
-            get => m_style?.WrapText ?? false;
-            set { m_touch?.Invoke(); if (m_style != null) m_style.WrapText = value; }
-        }
-
-        public Color FillPatternForegroundColor
-        {
-            get => Color.Empty;
-            set
-            {
-                m_touch?.Invoke();
-                if (m_style == null) return;
-                m_style.Fill.PatternType = ExcelFillStyle.Solid;
-                m_style.Fill.BackgroundColor.SetColor(value);
-            }
-        }
     }
 
     public class WorkbookFont
@@ -193,29 +154,11 @@ namespace Infragistics.Documents.Excel
             set { m_touch?.Invoke(); if (m_style != null && value != ExcelDefaultableBoolean.Default) m_style.Font.Bold = value == ExcelDefaultableBoolean.True; }
         }
 
-        public ExcelDefaultableBoolean Italic
-        {
-            get => m_style == null ? ExcelDefaultableBoolean.Default : m_style.Font.Italic ? ExcelDefaultableBoolean.True : ExcelDefaultableBoolean.False;
-            set { m_touch?.Invoke(); if (m_style != null && value != ExcelDefaultableBoolean.Default) m_style.Font.Italic = value == ExcelDefaultableBoolean.True; }
-        }
-
         /// <summary>Font height in twentieths of a point.</summary>
         public int Height
         {
             get => m_style == null ? 220 : (int)Math.Round(m_style.Font.Size * 20);
             set { m_touch?.Invoke(); if (m_style != null && value > 0) m_style.Font.Size = value / 20f; }
-        }
-
-        public string Name
-        {
-            get => m_style?.Font.Name;
-            set { m_touch?.Invoke(); if (m_style != null) m_style.Font.Name = value; }
-        }
-
-        public Color Color
-        {
-            get => Color.Empty;
-            set { m_touch?.Invoke(); m_style?.Font.Color.SetColor(value); }
         }
     }
 
@@ -236,13 +179,6 @@ namespace Infragistics.Documents.Excel
         public string Name { get => Sheet.Name; set => Sheet.Name = value; }
         public WorksheetRowCollection Rows { get; }
         public WorksheetShapeCollection Shapes { get; }
-        public int Index => Workbook.Worksheets == null ? -1 : IndexOf();
-
-        private int IndexOf()
-        {
-            for (int i = 0; i < Workbook.Worksheets.Count; i++) if (Workbook.Worksheets[i] == this) return i;
-            return -1;
-        }
 
         /// <summary>Puts the images added since the last save into the sheet's drawings.</summary>
         internal void PlaceImages()
@@ -286,8 +222,7 @@ namespace Infragistics.Documents.Excel
             CellFormat = new CellFormat(sheet.Sheet.Row(index + 1).Style, null);
         }
 
-        public int Index { get; }
-        public Worksheet Worksheet => m_sheet;
+        private int Index { get; }
         public WorksheetCellCollection Cells { get; }
         public CellFormat CellFormat { get; }
 
@@ -302,8 +237,6 @@ namespace Infragistics.Documents.Excel
                 r.CustomHeight = true;
             }
         }
-
-        public bool Hidden { get => m_sheet.Sheet.Row(Index + 1).Hidden; set => m_sheet.Sheet.Row(Index + 1).Hidden = value; }
     }
 
     public class WorksheetCellCollection
@@ -333,9 +266,9 @@ namespace Infragistics.Documents.Excel
 
         internal WorksheetCell(Worksheet sheet, int row, int column) { Worksheet = sheet; RowIndex = row; ColumnIndex = column; }
 
-        public Worksheet Worksheet { get; }
-        public int RowIndex { get; }
-        public int ColumnIndex { get; }
+        internal Worksheet Worksheet { get; }
+        internal int RowIndex { get; }
+        internal int ColumnIndex { get; }
 
         private ExcelRange Range => Worksheet.Sheet.Cells[RowIndex + 1, ColumnIndex + 1];
 
@@ -355,8 +288,6 @@ namespace Infragistics.Documents.Excel
                     r.Style.Numberformat.Format = "yyyy-mm-dd hh:mm:ss";
             }
         }
-
-        public string Formula => Range.Formula;
 
         public CellFormat CellFormat => m_format ?? (m_format = new CellFormat(Range.Style, null));
 
@@ -381,8 +312,6 @@ namespace Infragistics.Documents.Excel
                 r.Formula = text;
             }
         }
-
-        public override string ToString() => Value == null ? "" : Convert.ToString(Value);
     }
 
     public abstract class WorksheetShape
@@ -432,23 +361,18 @@ namespace Infragistics.Documents.Excel
         }
     }
 
-    public class WorksheetShapeCollection : IEnumerable<WorksheetShape>
+    public class WorksheetShapeCollection
     {
         private readonly Worksheet m_sheet;
         private readonly List<WorksheetShape> m_items = new List<WorksheetShape>();
 
         internal WorksheetShapeCollection(Worksheet sheet) { m_sheet = sheet; }
 
-        public int Count => m_items.Count;
-        public WorksheetShape this[int index] => m_items[index];
         public void Add(WorksheetShape shape) => m_items.Add(shape);
 
         internal IEnumerable<WorksheetImage> Images
         {
             get { foreach (var s in m_items) if (s is WorksheetImage i) yield return i; }
         }
-
-        public IEnumerator<WorksheetShape> GetEnumerator() => m_items.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => m_items.GetEnumerator();
     }
 }

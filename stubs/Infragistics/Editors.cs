@@ -17,7 +17,6 @@ namespace Infragistics.Win.UltraWinEditors
 
         public new Appearance Appearance { get; set; } = new Appearance();
         public Appearance CheckedAppearance { get; set; } = new Appearance();
-        public Appearance HotTrackAppearance { get; set; } = new Appearance();
         public UIElementButtonStyle ButtonStyle { get; set; }
         public Color BackColorInternal { get => BackColor; set => BackColor = value; }
 
@@ -58,12 +57,7 @@ namespace Infragistics.Win.UltraWinEditors
     /// <summary>A button at the side of an editor.</summary>
     public abstract class EditorButtonBase
     {
-        public string Key { get; set; }
-        public object Tag { get; set; }
-        public Appearance Appearance { get; set; } = new Appearance();
-        public int Width { get; set; } = 18;
         public UltraTextEditor Editor { get; internal set; }
-        internal abstract string Glyph { get; }
         internal abstract void Click();
     }
 
@@ -74,12 +68,8 @@ namespace Infragistics.Win.UltraWinEditors
         private Control m_oldParent;
         private Point m_oldLocation;
 
-        public DropDownEditorButton() { }
-        public DropDownEditorButton(string key) { Key = key; }
-
         public Control Control { get; set; }
         public bool IsDroppedDown => m_dropDown != null && m_dropDown.Visible;
-        internal override string Glyph => "";
 
         internal override void Click()
         {
@@ -87,7 +77,7 @@ namespace Infragistics.Win.UltraWinEditors
             DropDown();
         }
 
-        public void DropDown()
+        private void DropDown()
         {
             if (Editor == null || Control == null) return;
             var e = new BeforeEditorButtonDropDownEventArgs(this);
@@ -131,16 +121,6 @@ namespace Infragistics.Win.UltraWinEditors
         }
     }
 
-    /// <summary>An editor button that raises the editor's EditorButtonClick.</summary>
-    public class EditorButton : EditorButtonBase
-    {
-        public EditorButton() { }
-        public EditorButton(string key) { Key = key; }
-        public string Text { get; set; } = "...";
-        internal override string Glyph => Text;
-        internal override void Click() => Editor?.RaiseEditorButtonClick(new EditorButtonEventArgs(this));
-    }
-
     public class EditorButtonsCollection : IEnumerable<EditorButtonBase>
     {
         private readonly List<EditorButtonBase> m_items = new List<EditorButtonBase>();
@@ -150,7 +130,6 @@ namespace Infragistics.Win.UltraWinEditors
 
         public int Count => m_items.Count;
         public EditorButtonBase this[int index] => m_items[index];
-        public EditorButtonBase this[string key] => m_items.Find(b => b.Key == key);
 
         public int Add(EditorButtonBase button)
         {
@@ -160,16 +139,8 @@ namespace Infragistics.Win.UltraWinEditors
             return m_items.Count - 1;
         }
 
-        public void Clear() { m_items.Clear(); m_owner.RebuildButtons(); }
-
         public IEnumerator<EditorButtonBase> GetEnumerator() => m_items.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => m_items.GetEnumerator();
-    }
-
-    public class EditorButtonEventArgs : EventArgs
-    {
-        public EditorButtonEventArgs(EditorButtonBase button) { Button = button; }
-        public EditorButtonBase Button { get; }
     }
 
     public class BeforeEditorButtonDropDownEventArgs : CancelEventArgs
@@ -179,9 +150,8 @@ namespace Infragistics.Win.UltraWinEditors
     }
 
     public delegate void BeforeEditorButtonDropDownEventHandler(object sender, BeforeEditorButtonDropDownEventArgs e);
-    public delegate void EditorButtonEventHandler(object sender, EditorButtonEventArgs e);
 
-    /// <summary>A text box with optional buttons on its right.</summary>
+    /// <summary>A text box with buttons on its right.</summary>
     public class UltraTextEditor : UserControl, ISupportInitialize
     {
         private readonly TextBox m_text;
@@ -200,22 +170,16 @@ namespace Infragistics.Win.UltraWinEditors
         }
 
         public EditorButtonsCollection ButtonsRight { get; }
-        public Appearance Appearance { get; set; } = new Appearance();
 
         [Browsable(true), EditorBrowsable(EditorBrowsableState.Always)]
         public override string Text { get => m_text.Text; set => m_text.Text = value; }
 
         public bool ReadOnly { get => m_text.ReadOnly; set => m_text.ReadOnly = value; }
         public bool WordWrap { get => m_text.WordWrap; set => m_text.WordWrap = value; }
-        public bool Multiline { get => m_text.Multiline; set => m_text.Multiline = value; }
-        public HorizontalAlignment TextAlign { get => m_text.TextAlign; set => m_text.TextAlign = value; }
-        public TextBox TextBox => m_text;
 
         public event BeforeEditorButtonDropDownEventHandler BeforeEditorButtonDropDown;
-        public event EditorButtonEventHandler EditorButtonClick;
 
         internal void RaiseBeforeEditorButtonDropDown(BeforeEditorButtonDropDownEventArgs e) => BeforeEditorButtonDropDown?.Invoke(this, e);
-        internal void RaiseEditorButtonClick(EditorButtonEventArgs e) => EditorButtonClick?.Invoke(this, e);
 
         internal void RebuildButtons()
         {
@@ -224,12 +188,11 @@ namespace Infragistics.Win.UltraWinEditors
             foreach (var eb in ButtonsRight)
             {
                 var captured = eb;
-                var btn = new Button { Text = eb.Glyph, Dock = DockStyle.Right, Width = eb.Width, FlatStyle = FlatStyle.Flat, TabStop = false };
+                var btn = new Button { Dock = DockStyle.Right, Width = 18, FlatStyle = FlatStyle.Flat, TabStop = false };
                 btn.FlatAppearance.BorderSize = 0;
                 btn.Click += (s, e) => captured.Click();
                 if (eb is DropDownEditorButton)
                 {
-                    btn.Text = "";
                     btn.Paint += (s, e) =>
                     {
                         var b = (Button)s;
@@ -250,7 +213,6 @@ namespace Infragistics.Win.UltraWinEditors
     /// <summary>A drop-down list of items.</summary>
     public class UltraComboEditor : ComboBox, ISupportInitialize
     {
-        public Appearance Appearance { get; set; } = new Appearance();
         public void BeginInit() { }
         public void EndInit() { }
     }

@@ -16,15 +16,12 @@ namespace Infragistics.Win.Misc
         }
 
         public Panel ClientArea { get; }
-        public Appearance Appearance { get; set; } = new Appearance();
     }
 
-    /// <summary>A button that can drop down a control or menu.</summary>
+    /// <summary>A button with an image of a set size.</summary>
     public class UltraDropDownButton : Button, ISupportInitialize
     {
         public Size ImageSize { get; set; } = new Size(16, 16);
-        public new Appearance Appearance { get; set; } = new Appearance();
-        public Control PopupItem { get; set; }
 
         public void BeginInit() { }
         public void EndInit() { }
@@ -51,8 +48,5 @@ namespace Infragistics.Win.UltraWinProgressBar
                     : System.Windows.Forms.ProgressBarStyle.Blocks;
             }
         }
-
-        public Appearance Appearance { get; set; } = new Appearance();
-        public Appearance FillAppearance { get; set; } = new Appearance();
     }
 }

@@ -26,17 +26,9 @@ namespace Infragistics.Win.UltraWinTabControl
         private string m_text = "";
         private bool m_visible = true;
 
-        public UltraTab() { }
-        public UltraTab(string key, string text) { Key = key; m_text = text ?? ""; }
-
-        public string Key { get; set; }
-        public object Tag { get; set; }
-        public bool Enabled { get; set; } = true;
         public string ForceApplyResources { get; set; }
-        public string ToolTipText { get; set; }
         public Appearance Appearance { get; set; } = new Appearance();
         public Appearance ActiveAppearance { get; set; } = new Appearance();
-        public Appearance SelectedAppearance { get; set; } = new Appearance();
         public Appearance ClientAreaAppearance { get; set; } = new Appearance();
         public UltraTabControl TabControl { get; internal set; }
 
@@ -68,8 +60,6 @@ namespace Infragistics.Win.UltraWinTabControl
             get => TabControl != null && TabControl.SelectedTab == this;
             set { if (value && TabControl != null) TabControl.SelectedTab = this; }
         }
-
-        public bool Active { get => Selected; set => Selected = value; }
     }
 
     public class UltraTabsCollection : IEnumerable<UltraTab>
@@ -81,50 +71,22 @@ namespace Infragistics.Win.UltraWinTabControl
 
         public int Count => m_items.Count;
         public UltraTab this[int index] => m_items[index];
-        public UltraTab this[string key] => m_items.Find(t => t.Key == key);
 
-        public UltraTab Add(UltraTab tab)
+        public void AddRange(UltraTab[] tabs)
         {
-            tab.TabControl = m_owner;
-            m_items.Add(tab);
+            foreach (var tab in tabs)
+            {
+                tab.TabControl = m_owner;
+                m_items.Add(tab);
+            }
             m_owner.TabAdded();
-            return tab;
         }
-
-        public UltraTab Add(string key, string text) => Add(new UltraTab(key, text));
-        public UltraTab Add() => Add(new UltraTab());
-
-        public void AddRange(UltraTab[] tabs) { foreach (var t in tabs) Add(t); }
 
         public int IndexOf(UltraTab tab) => m_items.IndexOf(tab);
-        public bool Exists(string key) => this[key] != null;
-
-        public void Remove(UltraTab tab)
-        {
-            m_items.Remove(tab);
-            tab.TabControl = null;
-            if (m_owner.SelectedTab == tab) m_owner.SelectFirstVisible();
-            m_owner.LayoutPages();
-        }
-
-        public void Clear()
-        {
-            m_items.Clear();
-            m_owner.SelectedTab = null;
-        }
 
         public IEnumerator<UltraTab> GetEnumerator() => m_items.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => m_items.GetEnumerator();
     }
-
-    public class SelectedTabChangedEventArgs : EventArgs
-    {
-        public SelectedTabChangedEventArgs(UltraTab previous, UltraTab tab) { PreviousSelectedTab = previous; Tab = tab; }
-        public UltraTab PreviousSelectedTab { get; }
-        public UltraTab Tab { get; }
-    }
-
-    public delegate void SelectedTabChangedEventHandler(object sender, SelectedTabChangedEventArgs e);
 
     /// <summary>A tab control: a strip of tabs on one side, the selected tab's page beside it.</summary>
     public class UltraTabControl : Control, ISupportInitialize
@@ -141,11 +103,8 @@ namespace Infragistics.Win.UltraWinTabControl
         }
 
         public UltraTabsCollection Tabs { get; }
-        public Appearance Appearance { get; set; } = new Appearance();
         public Appearance ClientAreaAppearance { get; set; } = new Appearance();
-        public Appearance ActiveTabAppearance { get; set; } = new Appearance();
         public DefaultableBoolean UseFlatMode { get; set; }
-        public ImageList ImageList { get; set; }
 
         private TabOrientation m_orientation;
         public TabOrientation TabOrientation { get => m_orientation; set { m_orientation = value; LayoutPages(); } }
@@ -162,22 +121,9 @@ namespace Infragistics.Win.UltraWinTabControl
             set
             {
                 if (m_selected == value) return;
-                var previous = m_selected;
                 m_selected = value;
                 LayoutPages();
-                OnSelectedTabChanged(new SelectedTabChangedEventArgs(previous, value));
             }
-        }
-
-        public UltraTab ActiveTab { get => SelectedTab; set => SelectedTab = value; }
-
-        public event SelectedTabChangedEventHandler SelectedTabChanged;
-        public event SelectedTabChangedEventHandler ActiveTabChanged;
-
-        protected virtual void OnSelectedTabChanged(SelectedTabChangedEventArgs e)
-        {
-            SelectedTabChanged?.Invoke(this, e);
-            ActiveTabChanged?.Invoke(this, e);
         }
 
         internal void TabAdded()
@@ -203,7 +149,7 @@ namespace Infragistics.Win.UltraWinTabControl
         }
 
         /// <summary>The area the pages take.</summary>
-        public Rectangle ClientAreaRectangle
+        private Rectangle ClientAreaRectangle
         {
             get
             {
@@ -307,8 +253,8 @@ namespace Infragistics.Win.UltraWinTabControl
                     : sel ? SystemColors.Window : SystemColors.Control;
                 using (var b = new SolidBrush(back)) g.FillRectangle(b, rect);
                 g.DrawRectangle(sel ? SystemPens.ControlDarkDark : SystemPens.ControlDark, rect.X, rect.Y, rect.Width - 1, rect.Height - 1);
-                var textColor = t.Enabled && Enabled ? ForeColor : SystemColors.GrayText;
-                var img = t.Appearance?.ResolveImage(ImageList);
+                var textColor = Enabled ? ForeColor : SystemColors.GrayText;
+                var img = t.Appearance?.ResolveImage(null);
                 var textRect = rect;
                 if (img != null)
                 {
@@ -326,7 +272,7 @@ namespace Infragistics.Win.UltraWinTabControl
             base.OnMouseDown(e);
             if (!Enabled) return;
             foreach (var kv in TabRectangles())
-                if (kv.Value.Contains(e.Location) && kv.Key.Enabled) { SelectedTab = kv.Key; return; }
+                if (kv.Value.Contains(e.Location)) { SelectedTab = kv.Key; return; }
         }
 
         public void BeginInit() { }

@@ -39,9 +39,6 @@ namespace Infragistics.Win.UltraWinTree
         public ShowExpansionIndicator ShowExpansionIndicator { get; set; }
         public Appearance NodeAppearance { get; set; } = new Appearance();
         public Appearance ExpandedNodeAppearance { get; set; } = new Appearance();
-        public Appearance SelectedNodeAppearance { get; set; } = new Appearance();
-        public Appearance ActiveNodeAppearance { get; set; } = new Appearance();
-        public DefaultableBoolean HotTracking { get; set; }
 
         /// <summary>The column set the nodes show: the one set here, else the tree's set at ColumnSetIndex.</summary>
         public UltraTreeColumnSet ColumnSet
@@ -69,13 +66,7 @@ namespace Infragistics.Win.UltraWinTree
 
     public class UltraTreeNodeColumn
     {
-        public UltraTreeNodeColumn() { }
-        public UltraTreeNodeColumn(string key) { Key = key; }
-
         public string Key { get; set; }
-        public string Text { get; set; }
-        public bool Visible { get; set; } = true;
-        public object Tag { get; set; }
         public AllowCellEdit AllowCellEdit { get; set; }
         public GridBagLayoutAllowMoving AllowMoving { get; set; }
         public DefaultableBoolean AllowSorting { get; set; }
@@ -87,6 +78,8 @@ namespace Infragistics.Win.UltraWinTree
         public Type DataType { get; set; } = typeof(string);
         public object EditorComponent { get; set; }
         public ColumnLayoutInfo LayoutInfo { get; } = new ColumnLayoutInfo();
+        /// <summary>The header caption (set from the form's resources).</summary>
+        public string Text { get; set; }
         public UltraTreeColumnSet ColumnSet { get; internal set; }
 
         /// <summary>Whether the cells show as check boxes.</summary>
@@ -111,9 +104,6 @@ namespace Infragistics.Win.UltraWinTree
             return column;
         }
 
-        public UltraTreeNodeColumn Add(string key) => Add(new UltraTreeNodeColumn(key));
-        public bool Exists(string key) => this[key] != null;
-        public void Clear() => m_items.Clear();
 
         public IEnumerator<UltraTreeNodeColumn> GetEnumerator() => m_items.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => m_items.GetEnumerator();
@@ -122,10 +112,8 @@ namespace Infragistics.Win.UltraWinTree
     public class UltraTreeColumnSet
     {
         public UltraTreeColumnSet() { Columns = new UltraTreeNodeColumnsCollection(this); }
-        public UltraTreeColumnSet(string key) : this() { Key = key; }
 
         public string Key { get; set; }
-        public object Tag { get; set; }
         public AllowCellEdit AllowCellEdit { get; set; }
         public GridBagLayoutAllowMoving AllowColMoving { get; set; }
         public UltraTreeNodeColumnsCollection Columns { get; }
@@ -137,10 +125,7 @@ namespace Infragistics.Win.UltraWinTree
 
         public int Count => m_items.Count;
         public UltraTreeColumnSet this[int index] => m_items[index];
-        public UltraTreeColumnSet this[string key] => m_items.Find(c => c.Key == key);
         public UltraTreeColumnSet Add(UltraTreeColumnSet set) { m_items.Add(set); return set; }
-        public UltraTreeColumnSet Add(string key) => Add(new UltraTreeColumnSet(key));
-        public void Clear() => m_items.Clear();
 
         public IEnumerator<UltraTreeColumnSet> GetEnumerator() => m_items.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => m_items.GetEnumerator();
@@ -150,7 +135,6 @@ namespace Infragistics.Win.UltraWinTree
     {
         public Appearance ActiveCellAppearance { get; set; } = new Appearance();
         public AllowCellEdit AllowCellEdit { get; set; }
-        public ColumnAutoSizeMode ColumnAutoSizeMode { get; set; }
         public UltraTreeColumnSetsCollection ColumnSets { get; } = new UltraTreeColumnSetsCollection();
     }
 
@@ -198,9 +182,6 @@ namespace Infragistics.Win.UltraWinTree
                 return cell;
             }
         }
-
-        public UltraTreeNodeCell this[UltraTreeNodeColumn column] => this[column.Key];
-        public bool Exists(string key) => m_items.ContainsKey(key);
     }
 
     public class ImagesCollection : IEnumerable
@@ -210,11 +191,7 @@ namespace Infragistics.Win.UltraWinTree
 
         internal ImagesCollection(UltraTreeNode node) { m_node = node; }
 
-        public int Count => m_items.Count;
-        public object this[int index] { get => m_items[index]; set { m_items[index] = value; m_node.Control?.Invalidate(); } }
         public int Add(object image) { m_items.Add(image); m_node.Control?.Invalidate(); return m_items.Count - 1; }
-        public void Clear() { m_items.Clear(); m_node.Control?.Invalidate(); }
-        public void Remove(object image) { m_items.Remove(image); m_node.Control?.Invalidate(); }
         public IEnumerator GetEnumerator() => m_items.GetEnumerator();
     }
 
@@ -226,22 +203,18 @@ namespace Infragistics.Win.UltraWinTree
         private Override m_override;
         private UltraTree m_tree;
 
-        public UltraTreeNode() { Nodes = new TreeNodesCollection(this); LeftImages = new ImagesCollection(this); RightImages = new ImagesCollection(this); Cells = new UltraTreeNodeCellsCollection(this); }
+        public UltraTreeNode() { Nodes = new TreeNodesCollection(this); LeftImages = new ImagesCollection(this); Cells = new UltraTreeNodeCellsCollection(this); }
         public UltraTreeNode(string key) : this() { Key = key; }
         public UltraTreeNode(string key, string text) : this() { Key = key; m_text = text ?? ""; }
 
         public string Key { get; set; }
         public object DataKey { get; set; }
-        public bool Visible { get; set; } = true;
-        public bool Enabled { get; set; } = true;
         public string ForceApplyResources { get; set; }
         public TreeNodesCollection Nodes { get; }
         public UltraTreeNode Parent { get; internal set; }
-        public TreeNodesCollection ParentNodesCollection { get; internal set; }
+        internal TreeNodesCollection ParentNodesCollection { get; set; }
         public ImagesCollection LeftImages { get; }
-        public ImagesCollection RightImages { get; }
         public UltraTreeNodeCellsCollection Cells { get; }
-        public Appearance Appearance { get; set; } = new Appearance();
 
         public UltraTree Control
         {
@@ -274,12 +247,6 @@ namespace Infragistics.Win.UltraWinTree
             set
             {
                 if (m_checked == value) return;
-                if (m_tree != null)
-                {
-                    var before = new BeforeCheckEventArgs(this, value);
-                    m_tree.RaiseBeforeCheck(before);
-                    if (before.Cancel) return;
-                }
                 m_checked = value;
                 m_tree?.RaiseAfterCheck(new NodeEventArgs(this));
                 m_tree?.Invalidate();
@@ -292,18 +259,14 @@ namespace Infragistics.Win.UltraWinTree
             set
             {
                 if (m_expanded == value) return;
-                if (m_tree != null)
+                if (m_tree != null && value)
                 {
                     var e = new CancelableNodeEventArgs(this);
-                    if (value) m_tree.RaiseBeforeExpand(e); else m_tree.RaiseBeforeCollapse(e);
+                    m_tree.RaiseBeforeExpand(e);
                     if (e.Cancel) return;
                 }
                 m_expanded = value;
-                if (m_tree != null)
-                {
-                    if (value) m_tree.RaiseAfterExpand(new NodeEventArgs(this)); else m_tree.RaiseAfterCollapse(new NodeEventArgs(this));
-                    m_tree.LayoutChanged();
-                }
+                m_tree?.LayoutChanged();
             }
         }
 
@@ -313,16 +276,10 @@ namespace Infragistics.Win.UltraWinTree
             set { m_tree?.SetNodeSelected(this, value, true); }
         }
 
-        public bool IsActive => m_tree != null && m_tree.ActiveNode == this;
         public bool HasNodes => Nodes.Count > 0;
-        public int Index => ParentNodesCollection?.IndexOf(this) ?? -1;
-        public int Level => Parent == null ? 0 : Parent.Level + 1;
-        public bool IsRootLevelNode => Parent == null;
-        public string FullPath => Parent == null ? m_text : Parent.FullPath + "\\" + m_text;
 
         /// <summary>The next node shown below this one, in screen order.</summary>
         public UltraTreeNode NextVisibleNode => m_tree?.VisibleNeighbour(this, +1);
-        public UltraTreeNode PrevVisibleNode => m_tree?.VisibleNeighbour(this, -1);
 
         public void BringIntoView()
         {
@@ -331,20 +288,6 @@ namespace Infragistics.Win.UltraWinTree
         }
 
         public void Remove() => ParentNodesCollection?.Remove(this);
-
-        public void ExpandAll()
-        {
-            Expanded = true;
-            foreach (var n in Nodes) n.ExpandAll();
-        }
-
-        public void CollapseAll()
-        {
-            foreach (var n in Nodes) n.CollapseAll();
-            Expanded = false;
-        }
-
-        public void BeginEdit() => m_tree?.BeginLabelEdit(this);
 
         internal UltraTreeColumnSet ColumnSetResolved => m_override?.ColumnSet ?? m_tree?.Override.ColumnSet;
 
@@ -360,14 +303,12 @@ namespace Infragistics.Win.UltraWinTree
 
         private readonly UltraTree m_tree;
 
-        public UltraTreeNode ParentNode { get; }
-        public UltraTree Control => m_tree ?? ParentNode?.Control;
+        private UltraTreeNode ParentNode { get; }
+        private UltraTree Control => m_tree ?? ParentNode?.Control;
 
         public int Count => m_items.Count;
         public UltraTreeNode this[int index] => m_items[index];
-        public UltraTreeNode this[string key] => m_items.Find(n => n.Key == key);
 
-        public UltraTreeNode Add() => Add(new UltraTreeNode());
         public UltraTreeNode Add(string key) => Add(new UltraTreeNode(key));
         public UltraTreeNode Add(string key, string text) => Add(new UltraTreeNode(key, text));
 
@@ -379,9 +320,7 @@ namespace Infragistics.Win.UltraWinTree
 
         public void AddRange(UltraTreeNode[] nodes) { foreach (var n in nodes) Add(n); }
 
-        public UltraTreeNode Insert(int index, string key, string text) => Insert(index, new UltraTreeNode(key, text));
-
-        public UltraTreeNode Insert(int index, UltraTreeNode node)
+        private UltraTreeNode Insert(int index, UltraTreeNode node)
         {
             node.ParentNodesCollection?.Remove(node);
             node.Parent = ParentNode;
@@ -403,8 +342,6 @@ namespace Infragistics.Win.UltraWinTree
             tree?.LayoutChanged();
         }
 
-        public void RemoveAt(int index) => Remove(m_items[index]);
-
         public void Clear()
         {
             var tree = Control;
@@ -421,8 +358,6 @@ namespace Infragistics.Win.UltraWinTree
 
         public bool Exists(string key) => m_items.Exists(n => n.Key == key);
         public int IndexOf(string key) => m_items.FindIndex(n => n.Key == key);
-        public int IndexOf(UltraTreeNode node) => m_items.IndexOf(node);
-        public bool Contains(UltraTreeNode node) => m_items.Contains(node);
 
         public IEnumerator<UltraTreeNode> GetEnumerator() => m_items.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => m_items.GetEnumerator();
@@ -447,27 +382,12 @@ namespace Infragistics.Win.UltraWinTree
         private readonly List<UltraTreeNode> m_items = new List<UltraTreeNode>();
         private readonly UltraTree m_tree;
 
-        public SelectedNodesCollection() { }
+        internal SelectedNodesCollection() { }
         internal SelectedNodesCollection(UltraTree tree) { m_tree = tree; }
 
         public int Count => m_items.Count;
         public UltraTreeNode this[int index] => m_items[index];
-        public bool Contains(UltraTreeNode node) => m_items.Contains(node);
-        public int IndexOf(UltraTreeNode node) => m_items.IndexOf(node);
-
-        public void Add(UltraTreeNode node)
-        {
-            if (m_tree != null) m_tree.SetNodeSelected(node, true, false);
-            else if (!m_items.Contains(node)) m_items.Add(node);
-        }
-
-        public void AddRange(UltraTreeNode[] nodes) { foreach (var n in nodes) Add(n); }
-
-        public void Remove(UltraTreeNode node)
-        {
-            if (m_tree != null) m_tree.SetNodeSelected(node, false, false);
-            else m_items.Remove(node);
-        }
+        internal bool Contains(UltraTreeNode node) => m_items.Contains(node);
 
         public void Clear()
         {
@@ -491,12 +411,6 @@ namespace Infragistics.Win.UltraWinTree
     {
         public CancelableNodeEventArgs(UltraTreeNode node) { TreeNode = node; }
         public UltraTreeNode TreeNode { get; }
-    }
-
-    public class BeforeCheckEventArgs : CancelableNodeEventArgs
-    {
-        public BeforeCheckEventArgs(UltraTreeNode node, CheckState newValue) : base(node) { NewValue = newValue; }
-        public CheckState NewValue { get; }
     }
 
     public class SelectEventArgs : EventArgs
@@ -536,7 +450,6 @@ namespace Infragistics.Win.UltraWinTree
     public delegate void BeforeNodeSelectEventHandler(object sender, BeforeSelectEventArgs e);
     public delegate void AfterNodeChangedEventHandler(object sender, NodeEventArgs e);
     public delegate void BeforeNodeChangedEventHandler(object sender, CancelableNodeEventArgs e);
-    public delegate void BeforeCheckEventHandler(object sender, BeforeCheckEventArgs e);
     public delegate void BeforeCellActivateEventHandler(object sender, BeforeCellActivateEventArgs e);
     public delegate void BeforeCellEnterEditModeEventHandler(object sender, BeforeCellEnterEditModeEventArgs e);
     public delegate void CellValueChangedEventHandler(object sender, CellValueChangedEventArgs e);
@@ -544,20 +457,17 @@ namespace Infragistics.Win.UltraWinTree
     /// <summary>The part of the tree that shows a node's expansion sign (plus or minus).</summary>
     public class ExpansionIndicatorUIElement : UIElement
     {
-        public ExpansionIndicatorUIElement(Rectangle rect, UltraTreeNode node) : base(rect) { Node = node; }
-        public UltraTreeNode Node { get; }
+        public ExpansionIndicatorUIElement(Rectangle rect) : base(rect) { }
     }
 
     /// <summary>The part of the tree that shows one node.</summary>
     public class NodeUIElement : UIElement
     {
-        public NodeUIElement(Rectangle rect, UltraTreeNode node) : base(rect) { Node = node; }
-        public UltraTreeNode Node { get; }
+        public NodeUIElement(Rectangle rect) : base(rect) { }
     }
 
-    /// <summary>A list in which the user picks the columns a tree shows.</summary>
+    /// <summary>A list in which the user picks the columns a tree shows (only imported by the parts).</summary>
     public class UltraTreeColumnChooser : Control
     {
-        public UltraTree SourceTree { get; set; }
     }
 }

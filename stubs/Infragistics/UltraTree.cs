@@ -51,15 +51,13 @@ namespace Infragistics.Win.UltraWinTree
         public Color ImageTransparentColor { get; set; } = Color.Transparent;
         public int Indent { get; set; } = 16;
         public bool ShowRootLines { get; set; } = true;
-        public bool ShowLines { get; set; } = true;
         public bool HideSelection { get; set; } = true;
         public Color NodeConnectorColor { get; set; } = SystemColors.ControlDark;
         public NodeConnectorStyle NodeConnectorStyle { get; set; }
         public ScrollBarLook ScrollBarLook { get; set; } = new ScrollBarLook();
         public Size LeftImagesSize { get; set; } = new Size(16, 16);
-        public Appearance Appearance { get; set; } = new Appearance();
-        public UltraTreeNode ActiveNode { get; set; }
-        public UltraTreeNodeCell ActiveCell { get; private set; }
+        private UltraTreeNode ActiveNode { get; set; }
+        private UltraTreeNodeCell ActiveCell { get; set; }
         public bool IsUpdating => m_updateCount > 0;
 
         public Override Override
@@ -74,24 +72,15 @@ namespace Infragistics.Win.UltraWinTree
         public event AfterNodeSelectEventHandler AfterSelect;
         public event BeforeNodeSelectEventHandler BeforeSelect;
         public event AfterNodeChangedEventHandler AfterCheck;
-        public event BeforeCheckEventHandler BeforeCheck;
         public event BeforeNodeChangedEventHandler BeforeExpand;
-        public event AfterNodeChangedEventHandler AfterExpand;
-        public event BeforeNodeChangedEventHandler BeforeCollapse;
-        public event AfterNodeChangedEventHandler AfterCollapse;
         public event BeforeNodeChangedEventHandler BeforeLabelEdit;
         public event AfterNodeChangedEventHandler AfterLabelEdit;
-        public event AfterNodeChangedEventHandler AfterActivate;
         public event BeforeCellActivateEventHandler BeforeCellActivate;
         public event BeforeCellEnterEditModeEventHandler BeforeCellEnterEditMode;
         public event CellValueChangedEventHandler CellValueChanged;
 
-        internal void RaiseBeforeCheck(BeforeCheckEventArgs e) => BeforeCheck?.Invoke(this, e);
         internal void RaiseAfterCheck(NodeEventArgs e) => AfterCheck?.Invoke(this, e);
         internal void RaiseBeforeExpand(CancelableNodeEventArgs e) => BeforeExpand?.Invoke(this, e);
-        internal void RaiseAfterExpand(NodeEventArgs e) => AfterExpand?.Invoke(this, e);
-        internal void RaiseBeforeCollapse(CancelableNodeEventArgs e) => BeforeCollapse?.Invoke(this, e);
-        internal void RaiseAfterCollapse(NodeEventArgs e) => AfterCollapse?.Invoke(this, e);
 
         public void BeginUpdate() { m_updateCount++; }
 
@@ -128,11 +117,6 @@ namespace Infragistics.Win.UltraWinTree
             return i < 0 ? null : Rows[i].Node;
         }
 
-        public UltraTreeNode GetNodeFromPoint(int x, int y) => GetNodeFromPoint(new Point(x, y));
-
-        public void ExpandAll() { foreach (var n in Nodes) n.ExpandAll(); }
-        public void CollapseAll() { foreach (var n in Nodes) n.CollapseAll(); }
-
         // ---------------------------------------------------------------- selection
 
         internal void ClearSelection()
@@ -163,11 +147,7 @@ namespace Infragistics.Win.UltraWinTree
             if (before.Cancel) return;
             SelectedNodes.Items.Clear();
             SelectedNodes.Items.AddRange(next.Items);
-            if (selected)
-            {
-                ActiveNode = node;
-                AfterActivate?.Invoke(this, new NodeEventArgs(node));
-            }
+            if (selected) ActiveNode = node;
             var after = new SelectedNodesCollection();
             after.Items.AddRange(next.Items);
             AfterSelect?.Invoke(this, new SelectEventArgs(after));
@@ -225,7 +205,6 @@ namespace Infragistics.Win.UltraWinTree
         {
             foreach (var n in SortedChildren(parent, nodes))
             {
-                if (!n.Visible) continue;
                 rows.Add(new Row { Node = n, Level = level });
                 if (n.Expanded) AddRows(rows, n, n.Nodes, level + 1);
             }
@@ -408,7 +387,7 @@ namespace Infragistics.Win.UltraWinTree
             }
             if (ShowsColumns(n))
             {
-                foreach (var col in n.ColumnSetResolved.Columns.Where(c => c.Visible).OrderBy(c => c.LayoutInfo.OriginY).ThenBy(c => c.LayoutInfo.OriginX))
+                foreach (var col in n.ColumnSetResolved.Columns.OrderBy(c => c.LayoutInfo.OriginY).ThenBy(c => c.LayoutInfo.OriginX))
                 {
                     int w = ColumnWidth(col);
                     lay.Cells.Add(new KeyValuePair<UltraTreeNodeColumn, Rectangle>(col, new Rectangle(x, bounds.Y, w, bounds.Height)));
@@ -538,7 +517,7 @@ namespace Infragistics.Win.UltraWinTree
                     g.FillRectangle(SystemBrushes.ControlDark, Rectangle.Inflate(lay.Check, -3, -3));
             }
             foreach (var kv in lay.Images) g.DrawImage(kv.Key, kv.Value);
-            var fore = Enabled && n.Enabled ? ForeColor : SystemColors.GrayText;
+            var fore = Enabled ? ForeColor : SystemColors.GrayText;
             if (lay.Cells.Count == 0)
             {
                 if (selected) g.FillRectangle(SystemBrushes.Highlight, lay.Text);
@@ -779,8 +758,6 @@ namespace Infragistics.Win.UltraWinTree
             m_editBox.SelectAll();
         }
 
-        public bool IsInEditMode => m_editBox != null;
-
         private void EndLabelEdit(bool keep)
         {
             if (m_editBox == null) return;
@@ -810,8 +787,8 @@ namespace Infragistics.Win.UltraWinTree
             {
                 if (!Rect.Contains(point)) return null;
                 var hit = m_tree.HitTest(point, out var node, out _, out var part);
-                if (hit == HitPart.Indicator) return new ExpansionIndicatorUIElement(part, node) { Parent = this };
-                if (hit != HitPart.None) return new NodeUIElement(part, node) { Parent = this };
+                if (hit == HitPart.Indicator) return new ExpansionIndicatorUIElement(part);
+                if (hit != HitPart.None) return new NodeUIElement(part);
                 return this;
             }
         }

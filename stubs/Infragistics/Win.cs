@@ -33,34 +33,19 @@ namespace Infragistics.Win
     public class FontData
     {
         public DefaultableBoolean Bold { get; set; }
-        public DefaultableBoolean Italic { get; set; }
-        public DefaultableBoolean Underline { get; set; }
-        public string Name { get; set; }
-        public float SizeInPoints { get; set; }
     }
 
     /// <summary>Colours, image and font of an element. Image is an Image or an index into the
     /// owning control's image list.</summary>
     public class Appearance
     {
-        public Appearance() { }
-        public Appearance(string key) { Key = key; }
-
-        public string Key { get; set; }
         public Color BackColor { get; set; } = Color.Empty;
-        public Color BackColor2 { get; set; } = Color.Empty;
         public Color BackColorDisabled { get; set; } = Color.Empty;
-        public Color ForeColor { get; set; } = Color.Empty;
-        public Color ForeColorDisabled { get; set; } = Color.Empty;
-        public Color BorderColor { get; set; } = Color.Empty;
         public object Image { get; set; }
         public HAlign ImageHAlign { get; set; }
         public VAlign ImageVAlign { get; set; }
-        public HAlign TextHAlign { get; set; }
-        public VAlign TextVAlign { get; set; }
         public Alpha ThemedElementAlpha { get; set; }
         public Alpha BorderAlpha { get; set; }
-        public Alpha ImageAlpha { get; set; }
         public FontData FontData { get; } = new FontData();
 
         /// <summary>The image itself: an Image, or the entry of the list at the index held.</summary>
@@ -77,23 +62,11 @@ namespace Infragistics.Win
     public class UIElement
     {
         public UIElement(Rectangle rect) { Rect = rect; }
-        public UIElement() { }
 
-        public Rectangle Rect { get; set; }
-        public UIElement Parent { get; set; }
-        public System.Collections.Generic.List<UIElement> ChildElements { get; } = new System.Collections.Generic.List<UIElement>();
+        public Rectangle Rect { get; }
 
         /// <summary>The innermost element under the point.</summary>
-        public virtual UIElement ElementFromPoint(Point point)
-        {
-            if (!Rect.Contains(point)) return null;
-            foreach (var child in ChildElements)
-            {
-                var hit = child.ElementFromPoint(point);
-                if (hit != null) return hit;
-            }
-            return this;
-        }
+        public virtual UIElement ElementFromPoint(Point point) => Rect.Contains(point) ? this : null;
     }
 }
 

@@ -17,9 +17,7 @@ namespace devDept.Eyeshot.Entities
         public Color Color { get; set; } = Color.Black;
         public colorMethodType ColorMethod { get; set; } = colorMethodType.byLayer;
         public string MaterialName { get; set; }
-        public string LayerName { get; set; }
         public bool Visible { get; set; } = true;
-        public object EntityData { get; set; }
 
         public virtual object Clone() => MemberwiseClone();
 
@@ -65,13 +63,10 @@ namespace devDept.Eyeshot.Entities
             Transformation.ThenTranslate(x, y, z);
         }
 
-        public BlockReference(string blockName) : this(0, 0, 0, blockName, 0) { }
-
         public string BlockName { get; set; }
-        public Transformation Transformation { get; private set; } = new Transformation();
+        internal Transformation Transformation { get; private set; } = new Transformation();
 
         public void Rotate(double angleInRadians, Vector3D axis, Point3D center) => Transformation.ThenRotate(angleInRadians, axis, center);
-        public void Translate(double dx, double dy, double dz) => Transformation.ThenTranslate(dx, dy, dz);
 
         public override object Clone()
         {

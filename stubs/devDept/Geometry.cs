@@ -5,30 +5,25 @@ namespace devDept.Geometry
 {
     public class Point3D
     {
-        public Point3D() { }
         public Point3D(double x, double y, double z) { X = x; Y = y; Z = z; }
 
         public double X { get; set; }
         public double Y { get; set; }
         public double Z { get; set; }
-
-        public override string ToString() => $"{X}, {Y}, {Z}";
     }
 
     public class Vector3D
     {
-        public Vector3D() { }
         public Vector3D(double x, double y, double z) { X = x; Y = y; Z = z; }
 
         public double X { get; set; }
         public double Y { get; set; }
         public double Z { get; set; }
-        public double Length => Math.Sqrt(X * X + Y * Y + Z * Z);
+        internal double Length => Math.Sqrt(X * X + Y * Y + Z * Z);
     }
 
     public class Quaternion
     {
-        public Quaternion() { W = 1; }
         public Quaternion(double x, double y, double z, double w) { X = x; Y = y; Z = z; W = w; }
 
         public double X { get; set; }
@@ -38,7 +33,7 @@ namespace devDept.Geometry
     }
 
     /// <summary>A rotation and translation of 3D points (row-major 3x4).</summary>
-    public class Transformation
+    internal class Transformation
     {
         internal readonly double[,] M = { { 1, 0, 0, 0 }, { 0, 1, 0, 0 }, { 0, 0, 1, 0 } };
 
