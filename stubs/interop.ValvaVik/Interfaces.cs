@@ -11,7 +11,7 @@ namespace interop.ValvaVik
 {
     public interface IZBaseApp
     {
-        IZSceneDoc ActiveDoc { get; }
+        IZSceneDoc ActiveDoc { get; set; }
         string ApplicationVersion { get; }
         IZAttributeMgr AttributeMgr { get; }
         IZFrame Frame { get; }

@@ -49,7 +49,12 @@ namespace HostScene
         public SceneDoc ActiveSceneDoc { get => active; set => active = value; }
 
         // ---- IZBaseApp ----
-        public IZSceneDoc ActiveDoc => active;
+        /// <summary>The active document; setting it activates an open document.</summary>
+        public IZSceneDoc ActiveDoc
+        {
+            get => active;
+            set { if (value is SceneDoc d && docs.Contains(d)) active = d; }
+        }
         public string ApplicationVersion => "25.0";
         public IZAttributeMgr AttributeMgr { get; }
         public IZFrame Frame => frame;
