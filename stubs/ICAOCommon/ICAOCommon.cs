@@ -1,7 +1,8 @@
 // Stand-in for the host helper library ICAOCommon: vectors, 4x4 matrices, transforms, shape
 // frames, unit conversion and scene helpers, as real maths over the host stand-in's scene.
 // Matrices map column vectors (p' = M * p) with the translation in column 3, like the host's
-// ZMathMatrix; A.MultiplySelfByMatrix(B) makes A "A, then B" (A := B * A). Angles are degrees.
+// ZMathMatrix; A.MultiplySelfByMatrix(B) makes A "A, then B" (A := B * A). Angles are degrees;
+// lengths millimetres, like the automation objects the parts combine these with.
 using System;
 using System.Runtime.CompilerServices;
 using HostScene;
@@ -147,18 +148,28 @@ namespace ICAOCommon
             m[12] = m[13] = m[14] = 0; m[15] = 1;
         }
 
-        /// <summary>Sets the rotation about a main axis (1 x, 2 y, 3 z) by degrees, keeping the translation.</summary>
-        public void SetRotation(int axis, double degrees, bool keepTranslation = true)
+        /// <summary>Rotates about a main axis (1 x, 2 y, 3 z) by degrees: with combine (the
+        /// default) the turn follows the rotation the matrix has, else it replaces it. The
+        /// translation stays.</summary>
+        public void SetRotation(int axis, double degrees, bool combine = true)
         {
             var a = new ICVector4d(axis == 1 ? 1 : 0, axis == 2 ? 1 : 0, axis == 3 ? 1 : 0);
-            SetRotationAboutArbitraryAxis(a, degrees, keepTranslation);
+            SetRotationAboutArbitraryAxis(a, degrees, combine);
         }
 
-        /// <summary>Sets the rotation about an axis through the origin by degrees, keeping the translation.</summary>
-        public void SetRotationAboutArbitraryAxis(ICVector4d axis, double degrees, bool keepTranslation = true)
+        /// <summary>Rotates about an axis through the origin by degrees: with combine (the
+        /// default) the turn follows the rotation the matrix has, else it replaces it. The
+        /// translation stays.</summary>
+        public void SetRotationAboutArbitraryAxis(ICVector4d axis, double degrees, bool combine = true)
         {
-            var r = Component.AxisAngleMatrix(axis.X, axis.Y, axis.Z, degrees);
-            SetRotationPart((double[])r.Data);
+            var r = (double[])Component.AxisAngleMatrix(axis.X, axis.Y, axis.Z, degrees).Data;
+            if (combine)
+            {
+                var cur = (double[])m.Clone();
+                cur[3] = cur[7] = cur[11] = 0;
+                r = Mul(r, cur);
+            }
+            SetRotationPart(r);
         }
 
         /// <summary>The rigid transform taking point p1 to p2 and direction v1 to v2.</summary>
@@ -179,7 +190,7 @@ namespace ICAOCommon
                 else { axis = new ICVector4d(0, 0, 1); angle = 0; }
             }
             m = Identity();
-            SetRotationAboutArbitraryAxis(axis, angle);
+            SetRotationAboutArbitraryAxis(axis, angle, false);
             var rp = MultiplyByVector(p1);
             SetTranslation(p2.X - rp.X, p2.Y - rp.Y, p2.Z - rp.Z);
         }
@@ -232,7 +243,7 @@ namespace ICAOCommon
 
         public void SetPosition(double x, double y, double z) => m.SetTranslation(x, y, z);
         public void GetPosition(ref double x, ref double y, ref double z) => m.GetTranslation(ref x, ref y, ref z);
-        public void SetRotation(double x, double y, double z, double angle) => m.SetRotationAboutArbitraryAxis(new ICVector4d(x, y, z), angle);
+        public void SetRotation(double x, double y, double z, double angle) => m.SetRotationAboutArbitraryAxis(new ICVector4d(x, y, z), angle, false);
         public void GetRotation(ref double x, ref double y, ref double z, ref double angle) => m.GetAxisAndAngle(ref x, ref y, ref z, ref angle);
 
         /// <summary>The frame's axis (1 x, 2 y, 3 z) in the parent frame.</summary>
@@ -264,7 +275,8 @@ namespace ICAOCommon
         }
     }
 
-    /// <summary>A scene shape's frame relative to its parent.</summary>
+    /// <summary>A scene shape's frame relative to its parent, with the translation in millimetres
+    /// like the other automation values.</summary>
     public class ICShape
     {
         private SceneElement element;
@@ -276,7 +288,16 @@ namespace ICAOCommon
             set => element = SceneUtils.ElementOf(value);
         }
 
-        public ICMatrix4d SizeboxToParentTransform => element == null ? new ICMatrix4d() : new ICMatrix4d((double[])element.Position.Data);
+        public ICMatrix4d SizeboxToParentTransform
+        {
+            get
+            {
+                if (element == null) return new ICMatrix4d();
+                var v = (double[])element.Position.Data;
+                v[3] *= 1000; v[7] *= 1000; v[11] *= 1000;
+                return new ICMatrix4d(v);
+            }
+        }
         public ICMatrix4d PositionTransform => SizeboxToParentTransform;
     }
 

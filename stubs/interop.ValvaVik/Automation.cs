@@ -4,6 +4,8 @@
 // these carry the names the code uses. Collections are 1-based, with a default Item and
 // For Each. Members the code assigns with an argument (ParameterValue(id) = v) are properties
 // returning an indexer, which the VB late binder indexes.
+// Lengths here are millimetres, as the parts expect of the automation objects (positions,
+// size-box values, hit and pick points); the API interfaces (IZ*) use metres.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -176,11 +178,11 @@ namespace HostScene
         public void Update() { UpdateCount++; if (Element.Doc != null) Element.Doc.Modified = true; }
         public void MarkGraphicsDirty() { UpdateCount++; }
 
-        /// <summary>Moves the shape by (x, y, z) in its parent's frame.</summary>
+        /// <summary>Moves the shape by (x, y, z) millimetres in its parent's frame.</summary>
         public void shift(double x, double y, double z, bool local = false)
         {
             var m = Element.Position;
-            m[0, 3] += x; m[1, 3] += y; m[2, 3] += z;
+            m[0, 3] += x / 1000; m[1, 3] += y / 1000; m[2, 3] += z / 1000;
             Element.SetPositionTransform(m);
         }
 
@@ -305,13 +307,13 @@ namespace HostScene
             if (e != null && Kind == EyeShapeComponentTypes.triPosition && k >= 1 && k <= 7)
                 return new VariableSlot(store, () => PositionValue(e, k), v => SetPositionValue(e, k, Convert.ToDouble(v)));
             if (e != null && Kind == EyeShapeComponentTypes.triSizeBox && k >= 1 && k <= 3 && e.Size != null)
-                return new VariableSlot(store, () => e.Size[k - 1], v => { e.Size[k - 1] = Convert.ToDouble(v); if (e.Doc != null) e.Doc.Modified = true; });
+                return new VariableSlot(store, () => e.Size[k - 1] * 1000, v => { e.Size[k - 1] = Convert.ToDouble(v) / 1000; if (e.Doc != null) e.Doc.Modified = true; });
             return new VariableSlot(store);
         }
 
         private object PositionValue(SceneElement e, int k)
         {
-            if (k <= 3) return e.Position[k - 1, 3];
+            if (k <= 3) return e.Position[k - 1, 3] * 1000;
             return Rotation(e)[k - 4];
         }
 
@@ -335,7 +337,7 @@ namespace HostScene
         private void SetPositionValue(SceneElement e, int k, double v)
         {
             var m = e.Position.Copy();
-            if (k <= 3) m[k - 1, 3] = v;
+            if (k <= 3) m[k - 1, 3] = v / 1000;
             else
             {
                 var r = Rotation(e);
@@ -488,15 +490,33 @@ namespace HostScene
         public Page Page => Doc.Page;
         public Hit HitElement { get; set; }
         public EyeHitElementTypes HitElementType { get; set; } = EyeHitElementTypes.triElementHitTypeNone;
-        /// <summary>Hit point (global, metres) per level of the shape path.</summary>
+        /// <summary>Hit point and face normal, global, in metres and unit length.</summary>
         public double[] HitPoint { get; set; } = new double[3];
         public double[] HitNormal { get; set; } = { 0, 0, 1 };
-        public Indexed HitPointX => new Indexed(i => HitPoint[0], null);
-        public Indexed HitPointY => new Indexed(i => HitPoint[1], null);
-        public Indexed HitPointZ => new Indexed(i => HitPoint[2], null);
-        public Indexed HitNormalX => new Indexed(i => HitNormal[0], null);
-        public Indexed HitNormalY => new Indexed(i => HitNormal[1], null);
-        public Indexed HitNormalZ => new Indexed(i => HitNormal[2], null);
+
+        /// <summary>The hit point (mm) in the frame of level i of the shape path: 0 global,
+        /// 1 the top element, ShapePath.Count the hit element.</summary>
+        public Indexed HitPointX => new Indexed(i => Local(i, HitPoint, true)[0], null);
+        public Indexed HitPointY => new Indexed(i => Local(i, HitPoint, true)[1], null);
+        public Indexed HitPointZ => new Indexed(i => Local(i, HitPoint, true)[2], null);
+        /// <summary>The face normal in the frame of level i of the shape path.</summary>
+        public Indexed HitNormalX => new Indexed(i => Local(i, HitNormal, false)[0], null);
+        public Indexed HitNormalY => new Indexed(i => Local(i, HitNormal, false)[1], null);
+        public Indexed HitNormalZ => new Indexed(i => Local(i, HitNormal, false)[2], null);
+
+        private double[] Local(object level, double[] v, bool point)
+        {
+            var path = HitElement?.Element == null ? new List<SceneElement>() : PathTo(HitElement.Element).ToList();
+            int i = Math.Max(0, Math.Min(Convert.ToInt32(level), path.Count));
+            double x = v[0], y = v[1], z = v[2];
+            if (i > 0)
+            {
+                var inv = path[i - 1].GlobalTransform().Inverse();
+                if (point) inv.TransformPoint(ref x, ref y, ref z); else inv.TransformVector(ref x, ref y, ref z);
+            }
+            return point ? new[] { x * 1000, y * 1000, z * 1000 } : new[] { x, y, z };
+        }
+
         public ItemList ShapePath => new ItemList(HitElement?.Element == null ? Enumerable.Empty<object>()
             : PathTo(HitElement.Element).Select(e => (object)e.TreeShape));
         public bool RightButtonDown { get; set; }
@@ -513,7 +533,8 @@ namespace HostScene
         }
     }
 
-    /// <summary>The element a drop hit: its part, the picked point (global) and persistent id of the face.</summary>
+    /// <summary>The element a drop hit: its part, the picked point (mm, in the hit element's
+    /// frame, where its body lies) and the persistent id of the hit face.</summary>
     public class Hit
     {
         public Hit(SceneElement element) { Element = element; }

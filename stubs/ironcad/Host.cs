@@ -18,7 +18,8 @@
 // Host.App (SceneApp), Host.Doc (SceneDoc) and Host.Find(idOrName) (SceneElement) give the scene;
 // Host.CreateObject(progIdOrClsid) makes an add-in class; Host.AddinFolders lists where add-in
 // assemblies are looked for besides the loaded ones (the exe's folder is always searched).
-// Lengths are metres in the API (millimetres in scene files).
+// Lengths are metres in the API (IZ*, Host.Hook's point) and millimetres in scene files and in the
+// automation objects (shape positions, size boxes, hit and pick points).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -110,7 +111,9 @@ namespace IronCADHost
             }
             hook.HitPoint = p;
             hook.HitNormal = n;
-            hook.HitElement.PickPointX = p[0]; hook.HitElement.PickPointY = p[1]; hook.HitElement.PickPointZ = p[2];
+            double lx = p[0], ly = p[1], lz = p[2];
+            g.Inverse().TransformPoint(ref lx, ref ly, ref lz);
+            hook.HitElement.PickPointX = lx * 1000; hook.HitElement.PickPointY = ly * 1000; hook.HitElement.PickPointZ = lz * 1000;
             return hook;
         }
 
