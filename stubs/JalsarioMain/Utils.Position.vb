@@ -218,7 +218,7 @@ Partial Public Module Utils
 
     ''' <summary>The height in millimetres of the shape when it is a cylinder (a turned shape), else 0.</summary>
     Public Function IsThisShapeACylinder(ByVal objShape As Object) As Double
-        If objShape.Type <> EyeShapeTypes.triTurnShape Then Return 0
+        If CInt(objShape.Type) <> EyeShapeTypes.triTurnShape Then Return 0
         Return GetSizeboxDimension_H(objShape) * 1000
     End Function
 

@@ -130,7 +130,7 @@ Partial Public Module Utils
         Dim objTShape As Object = XFormShapeToTreeShape(objShape)
         If objTShape Is Nothing Then Return False
         Dim objChildShapes As Object = objTShape.childshapes
-        If objChildShapes.Count <> 1 Then Return False
+        If CInt(objChildShapes.Count) <> 1 Then Return False
         Dim objChild As Object = objChildShapes.Item(1).instanceshape
         Return IsShapeAPanel(objChild) OrElse IsShapeAGenericPanel(objChild) OrElse IsShapeACurvedPanel(objChild)
     End Function
