@@ -8,15 +8,13 @@
 '                 CodeExpression, DescrExpression, chamfers and the curved panel's arc values;
 '   "Cover_0", "Cover_1" (front/top, back/bottom face) and "Border_0" … "Border_3" (bottom, right,
 '                 top, left edge): the cover and border data.
-' The panel's length, height and thickness (L, H, S) are those of its shape, in millimetres (the
-' host scene counts in metres); the covers and borders lie on its faces and edges, in the panel's
-' own frame (X along L, Y along H, Z along S), in millimetres too.
+' The panel's length, height and thickness (L, H, S) are those of its shape, in millimetres (as the
+' host's automation objects give them); the covers and borders lie on its faces and edges, in the
+' panel's own frame (X along L, Y along H, Z along S), in millimetres too.
 Imports System.Globalization
 Imports interop.ValvaVik
 
 Public MustInherit Class PanelBase
-
-    Private Const MM_PER_HOST_UNIT As Double = 1000
 
     Protected m_objShape As Object
     Protected m_cIZElement As IZElement
@@ -126,21 +124,21 @@ Public MustInherit Class PanelBase
     Public ReadOnly Property L As Double
         Get
             If m_objShape Is Nothing Then Return 0
-            Return Utils.GetPanelValue_L(m_objShape) * MM_PER_HOST_UNIT
+            Return Utils.GetPanelValue_L(m_objShape)
         End Get
     End Property
 
     Public ReadOnly Property H As Double
         Get
             If m_objShape Is Nothing Then Return 0
-            Return Utils.GetPanelValue_H(m_objShape) * MM_PER_HOST_UNIT
+            Return Utils.GetPanelValue_H(m_objShape)
         End Get
     End Property
 
     Public ReadOnly Property S As Double
         Get
             If m_objShape Is Nothing Then Return 0
-            Return Utils.GetPanelValue_S(m_objShape) * MM_PER_HOST_UNIT
+            Return Utils.GetPanelValue_S(m_objShape)
         End Get
     End Property
 

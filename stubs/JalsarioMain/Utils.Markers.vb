@@ -2,6 +2,7 @@
 ' in the scene (the assembly that gathers placed hardware, arrows, the origin marker). They are
 ' made as elements of the host stand-in's scene, beside (or inside) the shape given: arrows are thin
 ' boxes along their Z axis, the origin marker an assembly of three such boxes along X, Y and Z.
+' Sizes are given in millimetres, as the automation objects count; elements count in metres.
 Imports interop.ValvaVik
 Imports HostScene
 
@@ -41,8 +42,8 @@ Partial Public Module Utils
     ' A thin box part dLength long along the axis (1 X, 2 Y, 3 Z), its colour kept in its variables.
     Private Function NewMarkerPart(ByVal cDoc As SceneDoc, ByVal cParent As SceneElement, ByVal strName As String, ByVal dWidth As Double, ByVal dLength As Double, ByVal iAxis As Integer, ByVal lRGB As Integer) As SceneElement
         Dim cMarker As New SceneElement(eZElementType.Z_ELEMENT_PART, strName)
-        cMarker.Size = New Double() {dWidth, dWidth, dWidth}
-        cMarker.Size(iAxis - 1) = dLength
+        cMarker.Size = New Double() {dWidth / 1000, dWidth / 1000, dWidth / 1000}
+        cMarker.Size(iAxis - 1) = dLength / 1000
         cDoc.Add(cParent, cMarker)
         Dim objVariable As Object = cMarker.Shape.Components(DordaTra.EyeShapeComponentTypes.triVariable).Add
         objVariable.Variable(DordaTra.EyeVariableComponentVariables.triName, 1).Value = "Marker"

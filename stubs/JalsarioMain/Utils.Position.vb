@@ -1,7 +1,8 @@
 ' Stand-in for JalsarioMain.Utils (see Utils.vb): positions, rotations, expressions, sizebox and
 ' geometry. A shape's position component holds its position (X, Y, Z), its rotation (axis and angle
 ' in degrees), its anchor rotation (axis and angle) and its mirror state; its sizebox component holds
-' length, width and height. Each variable has a value, an expression and a lock.
+' length, width and height. Each variable has a value, an expression and a lock. Lengths of the
+' host's automation objects are millimetres; its API (elements, matrices) counts in metres.
 Imports DordaTra
 Imports interop.ValvaVik
 Imports ICAOCommon
@@ -213,13 +214,13 @@ Partial Public Module Utils
             Dim dDepth As Double = Val(CStr(objVariable.Variable(EyeVariableComponentVariables.triNumber, 22).Value))
             If dDepth <> 0 Then Return dDepth
         End If
-        Return GetSizeboxDimension_H(objShape) * 1000
+        Return GetSizeboxDimension_H(objShape)
     End Function
 
     ''' <summary>The height in millimetres of the shape when it is a cylinder (a turned shape), else 0.</summary>
     Public Function IsThisShapeACylinder(ByVal objShape As Object) As Double
         If CInt(objShape.Type) <> EyeShapeTypes.triTurnShape Then Return 0
-        Return GetSizeboxDimension_H(objShape) * 1000
+        Return GetSizeboxDimension_H(objShape)
     End Function
 
     ''' <summary>True when the shape is a horizontal panel turned upside down (its thin side's axis points down).</summary>
