@@ -10,14 +10,7 @@ Partial Public Class Hardware
 
 #Region "Private Declarations - 2.0"
 
-    Private m_objTShapePart As Object
-    Private m_iIdxSelectedFace As Integer
-    Private m_lSelectedFace As Long
-    Private m_iOppositeFace As Integer
-    Private m_iOppositeVertex As Integer
-    Private m_cIZBody As interop.ValvaVik.IZBody
-    Private m_cFaceOriginPoint As ICAOCommon.ICVector4d
-    Private m_iFeaturesIdx As Integer
+    ' The fields of this block are declared once, in Hardware.vb.
 
     Private Function getOppositeFaceAndVertex() As Boolean
 

@@ -15,9 +15,6 @@ Imports IC = GARDENIAIronCADLib.DordaTra
 Partial Public Class dlgHWReplacement
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents TreeLibrary As Infragistics.Win.UltraWinTree.UltraTree
-    Friend WithEvents ImageListTree As System.Windows.Forms.ImageList
-
     Private Sub populateTreeLibrary()
 
         TreeLibrary.Nodes.Clear()
