@@ -32,15 +32,12 @@ Partial Public Class dlgHWPlacement
     End Sub
 
     ''' <summary>
-    ''' Shows the hardware's current settings (type, drilling, mirror, opposite side, height)
-    ''' for a new placement.
+    ''' Shows the hardware's current settings (type, drilling, height) for a new placement.
     ''' </summary>
     Private Sub getSettings(ByVal cConf As HWConfiguration)
         m_bDontUpdateItems = True
         ComboHWType.SelectedIndex = m_cHardware.TypeOfHardware
         ToggleDrill.Checked = m_cHardware.ApplyDrills
-        ToggleMirror.Checked = m_cHardware.ApplyMirrorToComponent
-        ToggleOppositeSide.Checked = m_cHardware.ApplyOnOppositeSide
         txtConfZ.Text = cConf.ZPosition
         m_bDontUpdateItems = False
     End Sub
