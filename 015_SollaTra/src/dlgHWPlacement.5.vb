@@ -150,7 +150,7 @@ Partial Public Class dlgHWPlacement
         For i As Integer = 0 To m_cHardware.Configurations.Count - 1
             Dim cConf As HWConfiguration = m_cHardware.Item(i)
             Dim strTh As String = If(cConf.Thickness = 0, My.Resources.SN_ALL, CStr(cConf.Thickness))
-            Dim strLen As String = If(cConf.Length >= Hardware.MAXLEN, My.Resources.SN_ENDOFPANEL, CStr(cConf.Length))
+            Dim strLen As String = If(cConf.Length >= Global.SollaTra.Hardware.MAXLEN, My.Resources.SN_ENDOFPANEL, CStr(cConf.Length))
             Dim strMode As String = ""
             If cConf.Mode >= 0 And cConf.Mode < ComboCMode.Items.Count Then strMode = ComboCMode.Items(cConf.Mode)
             Dim strRot As String = cConf.RotationX & ";" & cConf.RotationY & ";" & cConf.RotationZ & ";" & cConf.AngleRotation

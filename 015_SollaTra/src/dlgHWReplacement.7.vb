@@ -13,8 +13,8 @@ Partial Public Class dlgHWReplacement
         End Set
     End Property
 
-    Public WriteOnly Property ICBaseApp() As interop.IZBaseApp
-        Set(ByVal value As interop.IZBaseApp)
+    Public WriteOnly Property ICBaseApp() As interop.ValvaVik.IZBaseApp
+        Set(ByVal value As interop.ValvaVik.IZBaseApp)
             m_cIZBaseApp = value
         End Set
     End Property

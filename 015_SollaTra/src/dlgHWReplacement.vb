@@ -1,5 +1,4 @@
 Imports System.Windows.Forms
-Imports interop = Interop.ValvaVik
 Imports Infragistics.Win.UltraWinTree
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -63,7 +62,7 @@ Partial Public Class dlgHWReplacement
     ''' Both arrays stay Nothing until assigned; check them before reading Length.
     ''' </summary>
     Private m_objSelectedTShapes() As Object
-    Private m_LinkedElements() As interop.IZElement
+    Private m_LinkedElements() As interop.ValvaVik.IZElement
 
     Private m_cNodeHWTypeStructured As UltraTreeNode
     Private m_cNodeHWTypeCosmetic As UltraTreeNode
@@ -72,7 +71,7 @@ Partial Public Class dlgHWReplacement
     Private m_cNodeHWReloadStructured As UltraTreeNode
     Private m_cNodeHWReloadCosmetic As UltraTreeNode
 
-    Private m_cIZBaseApp As interop.IZBaseApp
+    Private m_cIZBaseApp As interop.ValvaVik.IZBaseApp
 
 #End Region
 
