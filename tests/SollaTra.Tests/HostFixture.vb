@@ -14,6 +14,7 @@ Public MustInherit Class HostTest
     Protected Sub New(Optional ByVal strScene As String = "hardware.scene.xml")
         ' The host finds the add-in classes among the loaded assemblies.
         Dim tAddIn As Type = GetType(Global.SollaTra.Hardware)
+        TestLibrary.Use()
         App = Host.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strScene))
     End Sub
 
