@@ -316,9 +316,7 @@ Partial Class dlgHWPlacement
         'TabPage1
         '
         resources.ApplyResources(Me.TabPage1, "TabPage1")
-        Me.ErrorProvider.SetError(Me.TabPage1, resources.GetString("TabPage1.Error"))
-        Me.ErrorProvider.SetIconAlignment(Me.TabPage1, CType(resources.GetObject("TabPage1.IconAlignment"), System.Windows.Forms.ErrorIconAlignment))
-        Me.ErrorProvider.SetIconPadding(Me.TabPage1, CType(resources.GetObject("TabPage1.IconPadding"), Integer))
+        ' No error icon on the tab page: under Mono the icon's window would have to sit in the TabControl.
         Me.TabPage1.Name = "TabPage1"
         Me.ToolTip.SetToolTip(Me.TabPage1, resources.GetString("TabPage1.ToolTip"))
         Me.TabPage1.UseVisualStyleBackColor = True

@@ -2,21 +2,83 @@ Imports IronCADHost
 Imports HostScene
 Imports interop.ValvaVik
 
-''' <summary>The jobs the host calls on SollaTra.Hardware.</summary>
+''' <summary>The jobs the host calls on SollaTra.Hardware, on the sample cabinet and hinge.</summary>
 Public Class HardwareTests
     Inherits HostTest
 
+    Private Function Attribute(ByVal e As SceneElement, ByVal strSet As String, ByVal strName As String) As Object
+        Dim cIZElement As IZElement = e
+        Return cIZElement.AttributeMgr.GetAttributeSet(strSet).Item(strName).AttributeValue
+    End Function
+
+    Private Function Holes(ByVal e As SceneElement) As Integer
+        Return e.Children.Where(Function(c) c.Name.StartsWith("HOLE_HWDRILL")).Count()
+    End Function
+
+    ''' <summary>Drops the catalog hinge on the inner face of the left side.</summary>
+    Private Function DropHinge(Optional ByVal bShift As Boolean = False, Optional ByVal bAlt As Boolean = False) As SceneElement
+        Host.DropOnShape("20", Host.Hook("Side left", shift:=bShift, alt:=bAlt, face:=6))
+        Return Elem("20")
+    End Function
+
     <Fact>
     Public Sub DropHook_PlacesTheHardwareOnThePanelFace()
-        Dim hook = Host.Hook("Side left", face:=6)
-        Host.DropOnShape("Hinge", hook)
+        Dim hinge = DropHinge()
 
-        Dim hinge = Elem("Hinge")
         Assert.Same(Elem("Base cabinet 600"), hinge.Parent)
-        Dim cIZHinge As IZElement = hinge
-        Dim set1 = cIZHinge.AttributeMgr.GetAttributeSet("SollaTra")
-        Assert.Equal(2L, CLng(set1.Item("IDPart").AttributeValue))
+        Assert.Equal("Hinge [2]", hinge.Name)
+        Assert.Equal(2, CInt(Attribute(hinge, "SollaTra", "IDPart")))
+        Assert.Equal(5, CInt(Attribute(hinge, "SollaTra", "IDFace")))
         Assert.Equal(2, hinge.Children.Count)
+        Assert.All(hinge.Children, Sub(c) Assert.Equal("Hinge", c.Name))
+        ' The panel knows its hardware.
+        Dim side = Elem("Side left")
+        Assert.Equal(20, CInt(side.Shape.Components(DordaTra.EyeShapeComponentTypes.triVariable)(1).Variable(DordaTra.EyeVariableComponentVariables.triNumber, 2000).Value))
+        Assert.Equal(0, Holes(side))
+    End Sub
+
+    <Fact>
+    Public Sub DropHook_WithShift_DrillsThePanel()
+        DropHinge(bShift:=True)
+        Assert.Equal(2, Holes(Elem("Side left")))
+    End Sub
+
+    <Fact>
+    Public Sub DropHook_WithAlt_PlacesACopyOnTheOppositeFace()
+        Dim hinge = DropHinge(bAlt:=True)
+        Dim copies = Elem("Base cabinet 600").Children.Where(Function(c) c IsNot hinge AndAlso c.Name.StartsWith("Hinge")).ToList()
+        Dim copy = Assert.Single(copies)
+        Assert.Equal(2, CInt(Attribute(copy, "SollaTra", "IDPart")))
+        Assert.Equal(4, CInt(Attribute(copy, "SollaTra", "IDFace")))
+    End Sub
+
+    <Fact>
+    Public Sub DropHook_OffAFace_RemovesTheDroppedHardware()
+        Host.DropOnShape("20", Host.Hook())
+        Assert.Null(App.ActiveSceneDoc.Find(20))
+    End Sub
+
+    <Fact>
+    Public Sub DblClick_OpensThePlacementDialogOnTheHardware()
+        DropHinge()
+        Host.DoubleClick("20")
+        Dim dlg = OpenForm(Of Global.SollaTra.dlgHWPlacement)()
+        Assert.NotNull(dlg)
+        Assert.Equal("Hinge", dlg.txtHWName.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ReloadComponent_RebuildsTheHardwareFromItsConfiguration()
+        Dim hinge = DropHinge()
+        Dim cHardware As New Global.SollaTra.Hardware
+        hinge.Children(0).Remove()
+        Assert.Equal(1, hinge.Children.Count)
+
+        cHardware.ApplyDrills = True
+        cHardware.ReloadComponent(hinge.TreeShape)
+
+        Assert.Equal(2, hinge.Children.Count)
+        Assert.Equal(2, Holes(Elem("Side left")))
     End Sub
 
 End Class
