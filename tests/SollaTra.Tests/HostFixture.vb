@@ -39,7 +39,7 @@ Public MustInherit Class HostTest
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                        If f.GetType().Name = "MessageBoxForm" Then
-                                           texts.Add(String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)) & " " & GetMessageText(f))
+                                           texts.Add(GetMessageText(f))
                                            f.Close()
                                        End If
                                    Next
