@@ -164,7 +164,7 @@ Partial Class dlgLibraryMgr
         Me.MinimumSize = New System.Drawing.Size(600, 400)
         Me.Name = "dlgLibraryMgr"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Library"
         Me.SplitContainer.Panel1.ResumeLayout(False)
         Me.SplitContainer.Panel2.ResumeLayout(False)

@@ -107,7 +107,7 @@ Partial Class dlgLibrarySave
         Me.MinimumSize = New System.Drawing.Size(300, 250)
         Me.Name = "dlgLibrarySave"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Save to library"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -72,7 +72,7 @@ Partial Class dlgSaveToLibrary
         Me.MinimizeBox = False
         Me.Name = "dlgSaveToLibrary"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Save to library"
         Me.ResumeLayout(False)
 
