@@ -235,18 +235,19 @@ Public Class ExportTests
         Assert.StartsWith("Impiallacciatura0|1|Oak veneer|Veneer|0.6|1|A|", lines(iCovers + 1))
         Assert.StartsWith("Impiallacciatura1|0|", lines(iCovers + 2))
         Dim iBorders = Array.IndexOf(lines, "[Bordature]")
+        ' Along the panel's 560 mm edge at its origin, then the opposite edge; the first is the
+        ' reference edge.
         Assert.Equal("NElementi|2", lines(iBorders + 1))
-        Assert.StartsWith("Bordo0|", lines(iBorders + 2))
-        Assert.EndsWith("|ABS oak|ABS|1|0|1|a|", lines(iBorders + 2))
-        Assert.StartsWith("Bordo2|", lines(iBorders + 3))
-        Assert.StartsWith("LatoAppoggio|", lines(iBorders + 4))
-        ' The row of three shelf holes, 5 mm wide and 12 mm deep.
+        Assert.Equal("Bordo0|0.000000|0.000000|0.000000|560.000000|0.000000|0.000000|2.000000|0.0000000000|-1.0000000000|0.0000000000|ABS oak|ABS|1|0|1|a|", lines(iBorders + 2))
+        Assert.Equal("Bordo2|560.000000|720.000000|0.000000|0.000000|720.000000|0.000000|1.000000|0.0000000000|1.0000000000|0.0000000000|ABS oak|ABS|2|0|0|c|", lines(iBorders + 3))
+        Assert.StartsWith("LatoAppoggio|0.000000|0.000000|0.000000|560.000000|0.000000|0.000000|", lines(iBorders + 4))
+        ' The row of three shelf holes, 5 mm wide and 12 mm deep, 32 mm apart from 37,300 on the
+        ' panel's top face.
         Dim iHoles = Array.IndexOf(lines, "#IShape Name :|Shelf holes")
         Assert.Equal("NSerieFori|1", lines(iHoles + 1))
         Assert.StartsWith("DefForo|0|32.000000|", lines(iHoles + 2))
         Assert.EndsWith("|5.000000|-1.0000000000|0.0000000000|0.0000000000|3", lines(iHoles + 2))
-        Assert.StartsWith("Serie_1|", lines(iHoles + 3))
-        Assert.EndsWith("|3|12.000000", lines(iHoles + 3))
+        Assert.Equal("Serie_1|37.000000|300.000000|18.000000|37.000000|364.000000|18.000000|3|12.000000", lines(iHoles + 3))
         Assert.Equal("#End Of File", lines.Last(Function(l) l <> ""))
     End Sub
 
