@@ -89,7 +89,7 @@ Public Class dlgMaterialMgr
         cboType.Items.Clear()
     End Sub
 
-    Private Sub cboMaterial_ValueChanged(sender As Object, e As EventArgs) Handles cboMaterial.ValueChanged
+    Private Sub cboMaterial_TextChanged(sender As Object, e As EventArgs) Handles cboMaterial.TextChanged
         DataUtils.populateComboTypes(GetSelectedCategory(), cboMaterial.Text, cboType)
     End Sub
 
