@@ -442,25 +442,8 @@ Partial Public Class dlgBOM
         Return Not Val(GetSetting("JalsarioEng-BOMMaterialSetting", strSection, strKey, 1)) = 0
     End Function
 
-    ''' <summary>
-    ''' Splits a stored material name "category\name" into its category and file name.
-    ''' </summary>
-    Private Shared Sub SplitMaterialName(ByVal strMaterial As String, ByRef strCategory As String, ByRef strFile As String)
-        Dim iPos As Integer = strMaterial.LastIndexOf("\")
-        If iPos < 0 Then
-            strCategory = ""
-            strFile = strMaterial
-        Else
-            strCategory = strMaterial.Substring(0, iPos)
-            strFile = strMaterial.Substring(iPos + 1)
-        End If
-    End Sub
-
     Private Function UpdatePanelMaterial(ByVal cPanel As GARDENIAPannello.Pannello, ByVal bGrainDirection As Boolean) As Boolean
-        Dim strCategory As String = ""
-        Dim strFile As String = ""
         If cPanel.Materiale = "" Then Return False
-        SplitMaterialName(cPanel.Materiale, strCategory, strFile)
 
         ' What the settings keep is saved first and put back after the file is read.
         Dim dPrice As Double = cPanel.UnitPrice
@@ -472,7 +455,7 @@ Partial Public Class dlgBOM
         Dim iOptH = cPanel.OverdimOptionH, iOptL = cPanel.OverdimOptionL, iOptS = cPanel.OverdimOptionS
         Dim strValH As String = cPanel.OverdimValueH, strValL As String = cPanel.OverdimValueL, strValS As String = cPanel.OverdimValueS
 
-        Dim bRead As Boolean = DataUtils.populatePanelInformations(strCategory, strFile, cPanel.MaterialType, cPanel)
+        Dim bRead As Boolean = DataUtils.populatePanelInformations(cPanel.MaterialCategory, cPanel.Materiale, cPanel.MaterialType, cPanel)
         If bRead Then
             If Not GetOverwriteFlag("Overwrite", "Price") Then cPanel.UnitPrice = dPrice
             If Not GetOverwriteFlag("Overwrite", "UOM") Then cPanel.UnitOfMeasure = iUOM
@@ -495,11 +478,10 @@ Partial Public Class dlgBOM
             For Each cBorder As GARDENIAPannello.Border In cBorders
                 If cBorder Is Nothing Then Continue For
                 If Not cBorder.IsActive Or cBorder.Materiale = "" Then Continue For
-                SplitMaterialName(cBorder.Materiale, strCategory, strFile)
                 Dim dBPrice As Double = cBorder.UnitPrice
                 Dim iBUOM = cBorder.UnitOfMeasure
                 Dim dBDiscard = cBorder.Discard
-                If DataUtils.populateBorderInformations(strCategory, strFile, cBorder) Then
+                If DataUtils.populateBorderInformations(cBorder.MaterialCategory, cBorder.Materiale, cBorder) Then
                     If Not GetOverwriteFlag("OverwriteBorders", "Price") Then cBorder.UnitPrice = dBPrice
                     If Not GetOverwriteFlag("OverwriteBorders", "UOM") Then cBorder.UnitOfMeasure = iBUOM
                     If Not GetOverwriteFlag("OverwriteBorders", "Discard") Then cBorder.Discard = dBDiscard
@@ -512,12 +494,11 @@ Partial Public Class dlgBOM
             Dim cCover As GARDENIAPannello.Cover = cPanel.Cover(iCover)
             If cCover Is Nothing Then Continue For
             If Not cCover.IsActive() Or cCover.Materiale = "" Then Continue For
-            SplitMaterialName(cCover.Materiale, strCategory, strFile)
             Dim dCPrice As Double = cCover.UnitPrice
             Dim iCUOM = cCover.UnitOfMeasure
             Dim dCDiscard = cCover.Discard
             Dim iCGrain = cCover.GrainDirection
-            If DataUtils.populateCoverInformations(strCategory, strFile, cCover) Then
+            If DataUtils.populateCoverInformations(cCover.MaterialCategory, cCover.Materiale, cCover) Then
                 If Not GetOverwriteFlag("OverwriteCovers", "Price") Then cCover.UnitPrice = dCPrice
                 If Not GetOverwriteFlag("OverwriteCovers", "UOM") Then cCover.UnitOfMeasure = iCUOM
                 If Not GetOverwriteFlag("OverwriteCovers", "Discard") Then cCover.Discard = dCDiscard

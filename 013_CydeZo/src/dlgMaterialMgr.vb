@@ -101,8 +101,6 @@ Public Class dlgMaterialMgr
         If cboMaterial.Text = "" Then Exit Sub
 
         Dim strCategory As String = GetSelectedCategory()
-        Dim strMaterial As String = cboMaterial.Text
-        If strCategory <> "" Then strMaterial = strCategory & "\" & cboMaterial.Text
 
         Cursor.Current = Cursors.WaitCursor
         For Each cRow As DataGridViewRow In GridPanels.SelectedRows
@@ -111,7 +109,8 @@ Public Class dlgMaterialMgr
             Try
                 Dim cIZelm As IZElement = Utils.XFormTShapeToIZElement(objTShape)
                 Dim cPanel As New GARDENIAPannello.Pannello(cIZelm, objTShape.instanceshape)
-                cPanel.Materiale = strMaterial
+                cPanel.MaterialCategory = strCategory
+                cPanel.Materiale = cboMaterial.Text
                 cPanel.MaterialType = cboType.Text
                 DataUtils.populatePanelInformations(strCategory, cboMaterial.Text, cboType.Text, cPanel)
                 cPanel.ApplyTexture = True
