@@ -418,12 +418,12 @@ Partial Public Class dlgBOM
     Private Sub UpdateNodeMaterials(ByVal cNode As UltraTreeNode, ByVal bGrainDirection As Boolean, ByRef iUpdated As Integer)
         If cNode.CheckedState = CheckState.Unchecked Then Exit Sub
 
-        If cNode.Tag = "Panel" And Not cNode.DataKey Is Nothing Then
+        If Not cNode.DataKey Is Nothing Then
             Try
                 Dim objTShape As Object = cNode.DataKey
                 Dim objShape As Object = objTShape.instanceshape
-                Dim cIZelm As IZElement = Utils.XFormTShapeToIZElement(objTShape)
                 If Utils.IsShapeAPanel(objShape) Then
+                    Dim cIZelm As IZElement = Utils.XFormTShapeToIZElement(objTShape)
                     Dim cPanel As New GARDENIAPannello.Pannello(cIZelm, objShape)
                     If UpdatePanelMaterial(cPanel, bGrainDirection) Then iUpdated += 1
                     cPanel.ApplyTexture = True

@@ -60,7 +60,7 @@ Public Class dlgMaterialMgr
 
     Private Sub addPanelRows(ByVal cNode As UltraTreeNode)
         If cNode.CheckedState = CheckState.Unchecked Then Exit Sub
-        If cNode.Tag = "Panel" And Not cNode.DataKey Is Nothing Then
+        If Not cNode.DataKey Is Nothing AndAlso Utils.IsShapeAPanel(cNode.DataKey.instanceshape) Then
             Try
                 Dim objTShape As Object = cNode.DataKey
                 Dim cIZelm As IZElement = Utils.XFormTShapeToIZElement(objTShape)
