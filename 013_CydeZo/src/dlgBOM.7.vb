@@ -231,6 +231,7 @@ Partial Public Class dlgBOM
     ''' </summary>
     Private Sub exportBOMFile(ByVal strFile As String, ByVal cNode As UltraTreeNode, ByVal bDrawersOnly As Boolean)
         Dim swOutFile As StreamWriter = Nothing
+        m_bEleborateUnmarkedParts = Utils.GetElaborateUnmarkedElementsSetting()
         Try
             swOutFile = New StreamWriter(strFile, False, System.Text.Encoding.Default)
 
@@ -296,7 +297,8 @@ Partial Public Class dlgBOM
             If Not m_bEleborateUnmarkedParts Then
                 If GetCustomPropValue(cIZelm, "GARDENIA_ID") = "" Then Exit Sub
             End If
-            exportPartData(swOutFile, strParentName, cIZelm, objTShape, iLevel)
+            ' Parts are read through their shape, hardware through its tree shape.
+            exportPartData(swOutFile, strParentName, cIZelm, objTShape.instanceshape, iLevel)
         End If
         iCount += 1
     End Sub

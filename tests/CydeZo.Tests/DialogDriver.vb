@@ -30,7 +30,8 @@ Friend Class DialogDriver
     ''' <summary>Accepts the next save-file dialog with the file name it suggests, or with strFile.</summary>
     Public Function AcceptSave(Optional ByVal strFile As String = Nothing) As DialogDriver
         m_cAnswers.Add(Function(f As Form)
-                           If Not f.GetType().Name.Contains("FileDialog") Then Return False
+                           ' Under Mono the common dialogs show in a CommonDialog+DialogForm.
+                           If Not f.GetType().FullName.Contains("CommonDialog") Then Return False
                            Dim cCombo = FindControls(Of ComboBox)(f).FirstOrDefault(Function(c) c.Visible AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
                            If strFile IsNot Nothing AndAlso cCombo IsNot Nothing Then cCombo.Text = strFile
                            Dim cButton = FindControls(Of Button)(f).First(Function(b) b.Text.Replace("&", "") = "Save")

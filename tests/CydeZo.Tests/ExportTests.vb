@@ -1,0 +1,131 @@
+Imports IronCADHost
+Imports Infragistics.Documents.Excel
+Imports Infragistics.Win.UltraWinTree
+
+Public Class ExportTests
+    Inherits KitchenTest
+
+    ''' <summary>Clicks Create BOM on the root, answering the settings dialog with "elaborate all".</summary>
+    Private Function CreateTextBOM(ByVal dlg As Global.CydeZo.dlgBOM) As String
+        SelectNode(dlg, dlg.TreeList.Nodes(0))
+        Using driver As New DialogDriver()
+            driver.Answer(Of Global.CydeZo.dlgBOMSetting)(Sub(f)
+                                                              f.ToggleElaborateAll.Checked = True
+                                                              f.btnOk.PerformClick()
+                                                          End Sub)
+            dlg.tsBtnCreateBOM.PerformClick()
+        End Using
+        Return File.ReadAllText(Path.Combine(Folder, "Kitchen.BOM"))
+    End Function
+
+    <Fact>
+    Public Sub TextBOM_WritesPartsAndPricedHardware()
+        Dim strBOM = CreateTextBOM(OpenBOM())
+
+        Assert.Contains("ExportVersion = 20.0", strBOM)
+        ' 11 parts: every checked part and panel of the tree; hardware apart.
+        Assert.Equal(11, CountOf(strBOM, "[StartPart]"))
+        Assert.Equal(CountOf(strBOM, "[StartPart]"), CountOf(strBOM, "[EndPart]"))
+        Assert.Contains("Name = Door" & vbCrLf & "PartNumber = DOOR-596", strBOM.Replace(vbLf, vbCrLf).Replace(vbCr & vbCrLf, vbCrLf))
+        ' Hardware: the items of an expanded assembly, with its part number, the price from the
+        ' library's price list and the user-set count (1 without one).
+        Dim strHinge = Block(strBOM, "PartNumber = HW-HINGE-110")
+        Assert.Contains("Name = Hinge cup [2]", strHinge)
+        Assert.Contains("Quantity = 2", strHinge)
+        Assert.Contains("UnitPrice = 4.2", strHinge)
+        Assert.Contains("Parent = Base 600", strHinge)
+        Assert.Contains("Quantity = 1", Block(strBOM, "PartNumber = HW-HANDLE-128"))
+    End Sub
+
+    <Fact>
+    Public Sub TextBOM_LeavesOutWhatIsNotInTheBOM()
+        Dim dlg = OpenBOM()
+        ' Unchecking a part in the tree excludes it ("-" before its name); the handle is taken
+        ' out of the BOM through its own flag.
+        Dim cPlinth = FindNode(dlg.TreeList.Nodes, "Plinth")
+        cPlinth.CheckedState = CheckState.Unchecked
+        Assert.Equal("-Plinth", Elem("-Plinth").Name)
+        Elem("Handle").IncludedInBOM = False
+
+        Dim strBOM = CreateTextBOM(dlg)
+        Assert.DoesNotContain("Plinth", strBOM)
+        Assert.DoesNotContain("HW-HANDLE-128", strBOM)
+        Assert.Contains("HW-HINGE-110", strBOM)
+    End Sub
+
+    <Fact>
+    Public Sub DrawersBOM_WritesOnlyTheDrawers()
+        ' Unmarked parts are written too (the BOM settings' "elaborate all").
+        JalsarioMain.Utils.SetElaborateUnmarkedElementsSetting(1)
+        Dim dlg = OpenBOM()
+        SelectNode(dlg, dlg.TreeList.Nodes(0))
+        dlg.tsBtnCreateBOMDrawers.PerformClick()
+        Dim strBOM = File.ReadAllText(Path.Combine(Folder, "Kitchen_Drawers.bomd"))
+        Assert.Contains("Name = Drawer front", strBOM)
+        Assert.Contains("PartNumber = HW-SLIDE-450", strBOM)
+        Assert.DoesNotContain("Name = Door", strBOM)
+        Assert.False(File.Exists(Path.Combine(Folder, "Kitchen.BOM")))
+    End Sub
+
+    <Theory>
+    <InlineData("QPlan")>
+    <InlineData("QNest")>
+    Public Sub Planner_GetsTheBOMAndTheDialogCloses(ByVal strTool As String)
+        Dim strExe = Path.Combine(BinFolder, strTool & ".exe")
+        Dim strRecord = Path.Combine(BinFolder, strTool & ".handed.txt")
+        File.Delete(strRecord)
+        SaveSetting("JalsarioEng-BOM", "Tools", strTool, strExe)
+
+        Dim dlg = OpenBOM()
+        SelectNode(dlg, dlg.TreeList.Nodes(0))
+        If strTool = "QPlan" Then dlg.tsbtnStartQPlan.PerformClick() Else dlg.tsbtnStartQNest.PerformClick()
+
+        Assert.True(dlg.IsDisposed Or Not dlg.Visible)
+        Dim sw = Stopwatch.StartNew()
+        While Not File.Exists(strRecord) And sw.ElapsedMilliseconds < 20000
+            Threading.Thread.Sleep(100)
+        End While
+        Dim strHanded = File.ReadAllText(strRecord)
+        ' The planner was handed the BOM file, and it existed with its lines.
+        Assert.Matches("Kitchen\.BOM \(\d+ lines\)", strHanded)
+    End Sub
+
+    <Fact>
+    Public Sub ExcelReports_AreWrittenFromTheTree()
+        Dim dlg = OpenBOM()
+        ' The host's document has no folder, so each report is saved beside the scene by hand.
+        Using driver As New DialogDriver()
+            driver.AcceptSave(Path.Combine(Folder, "Kitchen_HW.xlsx"))
+            dlg.ExportHardwareBOMToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(Folder, "Kitchen.xlsx"))
+            dlg.ExportCabinetBOMToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(Folder, "CAB-Kitchen.xlsx"))
+            dlg.ExportCabinetListToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(Folder, "Kitchen_Covers.xlsx"))
+            dlg.ExportCoverListToolStripMenuItem.PerformClick()
+        End Using
+
+        Dim cHW = Workbook.Load(Path.Combine(Folder, "Kitchen_HW.xlsx")).Worksheets(0)
+        Dim cCodes = Enumerable.Range(0, 40).Select(Function(r) CStr(cHW.Rows(r).Cells(1).Value)).ToList()
+        Assert.Contains("HW-HINGE-110", cCodes)
+        Assert.Contains("HW-SLIDE-450", cCodes)
+        Assert.True(File.Exists(Path.Combine(Folder, "Kitchen.xlsx")))
+        Assert.True(File.Exists(Path.Combine(Folder, "CAB-Kitchen.xlsx")))
+        Assert.True(File.Exists(Path.Combine(Folder, "Kitchen_Covers.xlsx")))
+    End Sub
+
+    Private Shared Function CountOf(ByVal s As String, ByVal strWhat As String) As Integer
+        Return (s.Length - s.Replace(strWhat, "").Length) \ strWhat.Length
+    End Function
+
+    ''' <summary>The [Start…]…[End…] block of the BOM that holds strLine.</summary>
+    Private Shared Function Block(ByVal s As String, ByVal strLine As String) As String
+        Dim i = s.IndexOf(strLine)
+        Assert.True(i >= 0, strLine)
+        Dim iStart = s.LastIndexOf("[Start", i)
+        Dim iEnd = s.IndexOf("[End", i)
+        Dim iClose = s.IndexOf("]", s.IndexOf("[EndHardware", i))
+        Return s.Substring(iStart, iClose - iStart)
+    End Function
+
+End Class
