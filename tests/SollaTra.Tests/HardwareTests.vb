@@ -25,7 +25,7 @@ Public Class HardwareTests
     Public Sub DropHook_PlacesTheHardwareOnThePanelFace()
         Dim hinge = DropHinge()
 
-        Assert.Same(Elem("Base cabinet 600"), hinge.Parent)
+        Assert.Same(Elem("Side left panel"), hinge.Parent)
         Assert.Equal("Hinge [2]", hinge.Name)
         Assert.Equal(2, CInt(Attribute(hinge, "SollaTra", "IDPart")))
         Assert.Equal(5, CInt(Attribute(hinge, "SollaTra", "IDFace")))
@@ -46,7 +46,7 @@ Public Class HardwareTests
     <Fact>
     Public Sub DropHook_WithAlt_PlacesACopyOnTheOppositeFace()
         Dim hinge = DropHinge(bAlt:=True)
-        Dim copies = Elem("Base cabinet 600").Children.Where(Function(c) c IsNot hinge AndAlso c.Name.StartsWith("Hinge")).ToList()
+        Dim copies = hinge.Parent.Children.Where(Function(c) c IsNot hinge AndAlso c.Name.StartsWith("Hinge")).ToList()
         Dim copy = Assert.Single(copies)
         Assert.Equal(2, CInt(Attribute(copy, "SollaTra", "IDPart")))
         Assert.Equal(4, CInt(Attribute(copy, "SollaTra", "IDFace")))
