@@ -1,0 +1,70 @@
+Imports IronCADHost
+Imports HostScene
+Imports SollaTra
+
+''' <summary>
+''' The dialogs the licence-gated catalog entries open once their check passes, opened on the
+''' sample scene as those entries open them.
+''' </summary>
+Public Class DialogTests
+    Inherits HostTest
+
+    Private Function DropHinge() As SceneElement
+        Host.DropOnShape("20", Host.Hook("Side left", face:=6))
+        Return Elem("20")
+    End Function
+
+    <Fact>
+    Public Sub Copy_CopiesTheHardwareToTheCheckedPanels()
+        Dim hinge = DropHinge()
+        ' As OnDragDrop_CopyHW: the selected hardware, its panel and the assembly above its cabinet.
+        Dim dlg As New dlgHWCopy
+        dlg.SollaTra = New Hardware(hinge.Shape)
+        dlg.ICBaseApp = App
+        dlg.SelectedAssembly = hinge.TreeShape.Parent.Parent
+        dlg.SelectedPart = Elem("Side left").TreeShape
+        dlg.ArraySelectedHW = New ArrayList From {hinge.TreeShape}
+        dlg.Show(Host.Frame)
+        Application.DoEvents()
+
+        Assert.Equal({"Side right", "Bottom", "Top"}, dlg.ListParts.Items.Cast(Of String)().ToArray())
+        dlg.ListParts.SetItemChecked(0, True)
+        dlg.btnOk.PerformClick()
+
+        Dim copy = Elem("Side right panel").Children.Single(Function(c) New Hardware().IsAssemblyHW(c.Shape))
+        Assert.Equal(2, copy.Children.Count)
+        Assert.Equal(copy.Id, CInt(Elem("Side right").Shape.Components(DordaTra.EyeShapeComponentTypes.triVariable)(1).Variable(DordaTra.EyeVariableComponentVariables.triNumber, 2000).Value))
+        Assert.False(dlg.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Replacement_ListsTheHardwareOfTheScene()
+        Dim hinge = DropHinge()
+        ' As OnDragDropStartHWReplacement.
+        Dim dlg As New dlgHWReplacement
+        dlg.Hardware = New Hardware(hinge.Shape)
+        dlg.ICBaseApp = App
+        dlg.Show(Host.Frame)
+        Application.DoEvents()
+
+        Dim structural = dlg.TreeHWComp.Nodes(0)
+        Assert.Equal("HWStructural", structural.Key)
+        Assert.True(structural.Nodes.Count > 0)
+        Assert.Equal("REMOVE_HW", dlg.TreeLibrary.Nodes(0).Key)
+    End Sub
+
+    <Fact>
+    Public Sub LibraryManager_ShowsTheHardwareLibrary()
+        ' As OnDragDropStartHWLibraryManager.
+        Dim dlg As New dlgHWLibraryMgr
+        dlg.IronCADApplication = App
+        dlg.PlaceSelectedHW = False
+        dlg.Hardware = New Hardware(Elem("Side left").Shape)
+        dlg.Show(Host.Frame)
+        Application.DoEvents()
+
+        Dim lib1 = dlg.TreeLibrary.Nodes(0).Nodes(0)
+        Assert.Contains("Hinges", lib1.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text))
+    End Sub
+
+End Class
