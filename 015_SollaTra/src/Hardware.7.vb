@@ -308,7 +308,7 @@ Partial Public Class Hardware
             If strReadable.Contains("[") Then
                 Dim objMainTShapeAssembly As Object
                 objMainTShapeAssembly = Utils.GetCabinetAssembly(Me.m_objTShapePart)
-                strExpression = Parser.ConvertReadableToPositionalExpression(objMainTShapeAssembly, Me.m_objTShapePart.instanceshape, strReadable)
+                strExpression = Parser.ConvertReadableToPositionalExpression(objMainTShapeAssembly.instanceshape, Me.m_objTShapePart.instanceshape, strReadable)
                 Return strExpression
             End If
 
@@ -345,7 +345,7 @@ Partial Public Class Hardware
         If strExpression <> "" Then
             Dim objMainTShapeAssembly As Object
             objMainTShapeAssembly = Utils.GetCabinetAssembly(Me.m_objTShapePart)
-            strExpression = Parser.ConvertPositionalExpressionToReadable(objMainTShapeAssembly, Me.m_objTShapePart.instanceshape, strExpression)
+            strExpression = Parser.ConvertPositionalExpressionToReadable(objMainTShapeAssembly.instanceshape, Me.m_objTShapePart.instanceshape, strExpression)
 
         End If
 

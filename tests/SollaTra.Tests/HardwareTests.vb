@@ -65,6 +65,12 @@ Public Class HardwareTests
         Dim dlg = OpenForm(Of Global.SollaTra.dlgHWPlacement)()
         Assert.NotNull(dlg)
         Assert.Equal("Hinge", dlg.txtHWName.Text)
+
+        ' Closing places the hardware again and lets it go.
+        dlg.Close()
+        Application.DoEvents()
+        Assert.Equal(2, Elem("20").Children.Count)
+        Assert.Equal("Hinge [2]", Elem("20").Name)
     End Sub
 
     <Fact>
