@@ -89,7 +89,7 @@ Public Class ConvertLibrary
                             cProperty = dso.CustomProperties.Add("GARDENIAUnitPrice", strUnitPrice)
                             cProperty = dso.CustomProperties.Add("GARDENIADescription", strDescription)
                             cProperty = dso.CustomProperties.Add("GARDENIAPartNumber", strPartNumber)
-                            cProperty = dso.CustomProperties.Add("GARDENIAPartNotes", strNotes)
+                            cProperty = dso.CustomProperties.Add("GARDENIANotes", strNotes)
                             dso.Save()
                             dso.Close()
                         Catch ex As Exception

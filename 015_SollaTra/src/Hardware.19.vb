@@ -379,7 +379,7 @@ Partial Public Class Hardware
 
                     ReDim Preserve arrIntIdAssociate(k)
 
-                    arrIntIdAssociate(k) = arrIntIdAssociate
+                    arrIntIdAssociate(k) = objSiblingPart
 
                     k = k + 1
 
