@@ -50,8 +50,16 @@ Partial Public Class Hardware
         End If
         If Not My.Computer.FileSystem.FileExists(strFile) Then Exit Sub
 
-        Dim cIZParent As IZAssembly = Utils.XformShapeToIZElement(m_objShapeParent)
-        Dim cIZElement As IZElement = cIZParent.AddChildFromExternalFile(strFile, False)
+        ' On the page the element is imported into the scene, in a selected group it is added to
+        ' the group.
+        Dim cIZElement As IZElement
+        If m_objShapeParent Is m_objPage.shape Then
+            Dim cIZSceneDoc As IZSceneDoc = m_cIZBaseApp.ActiveDoc
+            cIZElement = cIZSceneDoc.ImportModel(strFile, False)
+        Else
+            Dim cIZParent As IZAssembly = Utils.XformShapeToIZElement(m_objShapeParent)
+            cIZElement = cIZParent.AddChildFromExternalFile(strFile, False)
+        End If
         If cIZElement Is Nothing Then Exit Sub
 
         AddFileAttributes(strFile, cIZElement)

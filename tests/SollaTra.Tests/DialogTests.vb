@@ -67,4 +67,27 @@ Public Class DialogTests
         Assert.Contains("Hinges", lib1.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text))
     End Sub
 
+    <Fact>
+    Public Sub LibraryManager_PlacesTheChosenElementAtTheDrop()
+        ' What OnDragDropStartHWLibraryManager keeps of a drop in empty space before it opens
+        ' the manager: the page, its root shape as parent, the hit point and no rotation.
+        Dim cHardware As New Hardware(Elem("Side left").Shape)
+        Dim cPosition As New ICAOCommon.ICVector4d
+        cPosition.SetPosition(300, 280, 900)
+        Dim tHardware As Type = GetType(Hardware)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        tHardware.GetField("m_cIZBaseApp", flags).SetValue(cHardware, App)
+        tHardware.GetField("m_objShapeParent", flags).SetValue(cHardware, App.ActiveSceneDoc.Page.shape)
+        tHardware.GetField("m_cVecPosition", flags).SetValue(cHardware, cPosition)
+        tHardware.GetField("m_cVecRotation", flags).SetValue(cHardware, New ICAOCommon.ICVector4d)
+
+        cHardware.PlaceSingleHW("Hinges", "Hinge.ics")
+
+        Dim placed = App.ActiveSceneDoc.Root.Children.Last()
+        Assert.Equal("Hinge", placed.Name)
+        Assert.Equal("HNG-35", placed.BOMPartNumber)
+        Assert.Equal(300.0, JalsarioMain.Utils.GetShapePositionX(placed.Shape), 6)
+        Assert.Equal(900.0, JalsarioMain.Utils.GetShapePositionZ(placed.Shape), 6)
+    End Sub
+
 End Class
