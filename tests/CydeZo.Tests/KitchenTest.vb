@@ -19,6 +19,12 @@ Public MustInherit Class KitchenTest
     Protected Shared ReadOnly BinFolder As String = AppDomain.CurrentDomain.BaseDirectory
 
     Shared Sub New()
+        ' Under Mono the current user's registry is one folder for every process of the user; the
+        ' tests keep theirs beside them, so that other test runs don't change their settings.
+        Dim tKeyHandler As Type = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
+        Dim fStore = tKeyHandler?.GetField("user_store", BindingFlags.NonPublic Or BindingFlags.Static)
+        If fStore IsNot Nothing Then fStore.SetValue(Nothing, Path.Combine(BinFolder, "registry"))
+
         ' Opening a written workbook with its program goes through xdg-open under Mono; a
         ' stand-in that does nothing keeps the exports from reporting a missing program.
         Dim strTools As String = Path.Combine(Path.GetTempPath(), "cydezo-tools")
