@@ -109,7 +109,11 @@ Public Class ExportTests
         Dim cCodes = Enumerable.Range(0, 40).Select(Function(r) CStr(cHW.Rows(r).Cells(1).Value)).ToList()
         Assert.Contains("HW-HINGE-110", cCodes)
         Assert.Contains("HW-SLIDE-450", cCodes)
-        Assert.True(File.Exists(Path.Combine(Folder, "Kitchen.xlsx")))
+        ' The cabinet BOM prices panels from the material price list (Oak 32.5, White 18).
+        Dim cCab = Workbook.Load(Path.Combine(Folder, "Kitchen.xlsx")).Worksheets(0)
+        Dim cPrices = Enumerable.Range(0, 40).Select(Function(r) cCab.Rows(r).Cells(19).Value).Where(Function(v) IsNumeric(v)).Select(Function(v) CDbl(v)).ToList()
+        Assert.Contains(32.5, cPrices)
+        Assert.Contains(18.0, cPrices)
         Assert.True(File.Exists(Path.Combine(Folder, "CAB-Kitchen.xlsx")))
         Assert.True(File.Exists(Path.Combine(Folder, "Kitchen_Covers.xlsx")))
     End Sub

@@ -24,15 +24,6 @@ Public MustInherit Class KitchenTest
         Dim tKeyHandler As Type = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
         Dim fStore = tKeyHandler?.GetField("user_store", BindingFlags.NonPublic Or BindingFlags.Static)
         If fStore IsNot Nothing Then fStore.SetValue(Nothing, Path.Combine(BinFolder, "registry"))
-
-        ' Opening a written workbook with its program goes through xdg-open under Mono; a
-        ' stand-in that does nothing keeps the exports from reporting a missing program.
-        Dim strTools As String = Path.Combine(Path.GetTempPath(), "cydezo-tools")
-        Directory.CreateDirectory(strTools)
-        Dim strOpen As String = Path.Combine(strTools, "xdg-open")
-        File.WriteAllText(strOpen, "#!/bin/sh" & vbLf & "exit 0" & vbLf)
-        Process.Start("chmod", "+x " & strOpen).WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", strTools & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
     End Sub
 
     Protected Sub New()
