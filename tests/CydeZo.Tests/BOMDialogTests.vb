@@ -32,6 +32,15 @@ Public Class BOMDialogTests
         dlg.ToggleCount.Checked = False
         dlg.txtTitle.Text = "New kitchen"
 
+        ' A manual count starts at 1 and takes the typed quantity.
+        SelectNode(dlg, FindNode(cRoot.Nodes, "Plinth"))
+        dlg.ToggleCountMan.Checked = True
+        Assert.Equal(1, Elem("Plinth").UserSetBOMQuantity)
+        dlg.txtQty.Text = "3"
+        Validate(dlg.txtQty)
+        Assert.True(Elem("Plinth").UseUserSetBOMQuantity)
+        Assert.Equal(3, Elem("Plinth").UserSetBOMQuantity)
+
         Dim door = Elem("Door")
         Assert.Equal("DOOR-OAK", door.BOMPartNumber)
         Assert.Equal("Oak door", door.BOMDescription)
