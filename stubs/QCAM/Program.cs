@@ -16,10 +16,14 @@ namespace QCAM
             string arg = string.Join(" ", args);
             string path = arg.Replace('\\', Path.DirectorySeparatorChar);
             string[] inis = new string[0];
-            if (Directory.Exists(path))
-                inis = Directory.GetFiles(path, "*.ini", SearchOption.AllDirectories);
-            else if (File.Exists(path))
-                inis = new[] { path };
+            try
+            {
+                if (Directory.Exists(path))
+                    inis = Directory.GetFiles(path, "*.ini", SearchOption.AllDirectories);
+                else if (File.Exists(path))
+                    inis = new[] { path };
+            }
+            catch (IOException) { }   // the folder went away meanwhile: the argument is still recorded
             File.AppendAllText(record, "ARG " + arg + Environment.NewLine
                 + string.Concat(inis.OrderBy(f => f, StringComparer.Ordinal).Select(f => "INI " + f + Environment.NewLine)));
             return 0;

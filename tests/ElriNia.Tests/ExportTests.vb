@@ -15,12 +15,19 @@ Public Class ExportTests
 
     Private Const SETTINGS As String = "Software\Prirevo\JalsarioEng"
     Private ReadOnly m_strBin As String = AppDomain.CurrentDomain.BaseDirectory
-    Private ReadOnly m_strOut As String = Path.Combine(Path.GetTempPath(), "ElriNia.Tests")
+    Private ReadOnly m_strOut As String = Path.Combine(Path.GetTempPath(), "ElriNia.Tests-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_strIni As String
     Private ReadOnly m_strRecord As String
 
+    Shared Sub New()
+        ' Under Mono the current user's registry is one folder for every process of the user; these
+        ' tests keep theirs beside them, so that other test runs don't change their settings.
+        Dim tKeyHandler As Type = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
+        Dim fStore = tKeyHandler?.GetField("user_store", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        If fStore IsNot Nothing Then fStore.SetValue(Nothing, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "registry"))
+    End Sub
+
     Public Sub New()
-        If Directory.Exists(m_strOut) Then Directory.Delete(m_strOut, True)
         Directory.CreateDirectory(m_strOut)
         m_strIni = Path.Combine(m_strOut, "ini")
         m_strRecord = Path.Combine(m_strBin, "QCAM.received.txt")
@@ -31,12 +38,19 @@ Public Class ExportTests
             k.SetValue("ExportImageFolder", Path.Combine(m_strOut, "img"))
             k.SetValue("Command", Path.Combine(m_strBin, "QCAM.exe"))
         End Using
+        Using k = Registry.CurrentUser.CreateSubKey(SETTINGS)
+            k.SetValue("ApplDir", m_strOut)
+        End Using
         Host.Start(Path.Combine(m_strBin, "sample", "kitchen.scene.xml"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Host.Stop()
         Registry.CurrentUser.DeleteSubKeyTree(SETTINGS & "\QCAM", False)
+        Try
+            Directory.Delete(m_strOut, True)
+        Catch ex As IOException
+        End Try
     End Sub
 
     ''' <summary>Runs the export behind the licence check, the dialog answered by act.</summary>
@@ -75,18 +89,11 @@ Public Class ExportTests
     <Fact>
     Public Sub DragDropStart_RefusesWithoutAValidLicence()
         ' A licence file the verifier refuses, in the application folder.
-        Dim strAppFolder = JalsarioMain.Utils.GetAppFolder().TrimEnd("\"c, "/"c)
-        Directory.CreateDirectory(strAppFolder)
-        Dim strLicence = Path.Combine(strAppFolder, "JalsarioEng.lic")
-        File.WriteAllText(strLicence, "not a licence")
-        Try
-            Using driver As New DialogDriver
-                Host.Drop("ElriNia.ExportToQCAM", "OnDragDropStartExport2QCAM", Host.Hook())
-                Assert.Contains(driver.Messages, Function(m) m.StartsWith("LicenseFile is not valid !"))
-            End Using
-        Finally
-            File.Delete(strLicence)
-        End Try
+        File.WriteAllText(Path.Combine(m_strOut, "JalsarioEng.lic"), "not a licence")
+        Using driver As New DialogDriver
+            Host.Drop("ElriNia.ExportToQCAM", "OnDragDropStartExport2QCAM", Host.Hook())
+            Assert.Contains(driver.Messages, Function(m) m.StartsWith("LicenseFile is not valid !"))
+        End Using
         Assert.Empty(IniFiles())
     End Sub
 
