@@ -115,7 +115,9 @@ namespace HostScene
     {
         public Dictionary<EyeShapeComponentTypes, List<Component>> Components { get; } = new Dictionary<EyeShapeComponentTypes, List<Component>>();
         public string SystemName { get; set; }
-        public int KernelType { get; set; } = (int)EyeShapeKernelTypes.triACIS;
+        // The stand-in's bodies measure in metres, as Parasolid bodies do (the hardware placement
+        // scales Parasolid body positions by 1000 and ACIS ones by 10): shapes are Parasolid shapes.
+        public int KernelType { get; set; } = (int)EyeShapeKernelTypes.triParasolid;
 
         public List<Component> Of(EyeShapeComponentTypes kind)
         {
