@@ -306,12 +306,8 @@ namespace ICAOCommon
         public static SceneElement ElementOf(object o) =>
             o is SceneElement e ? e : o is HostScene.Shape s ? s.Element : o is TreeShape t ? t.Element : null;
 
-        /// <summary>The parent shape, or Nothing at the top of the scene.</summary>
-        public object GetShapeParent(object shape)
-        {
-            var p = ElementOf(shape)?.Parent;
-            return p == null || p.Parent == null ? null : p.Shape;
-        }
+        /// <summary>The parent shape: the scene's own shape (SystemID 0) for a top-level shape, Nothing for the scene's.</summary>
+        public object GetShapeParent(object shape) => ElementOf(shape)?.Parent?.Shape;
 
         public void DeleteShape(object shape) => ElementOf(shape)?.Remove();
     }

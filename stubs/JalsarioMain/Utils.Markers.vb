@@ -9,16 +9,15 @@ Imports HostScene
 Partial Public Module Utils
 
     ''' <summary>
-    ''' A new empty hardware assembly beside the part's shape, to hold the hardware placed on it:
-    ''' a group component for its shapes and a variable component marking it (name 0 "JalsarioEng",
-    ''' name 1 "HWAssembly", as the hardware readers look for it).
+    ''' A new empty hardware assembly beside the part's shape, to hold the hardware placed on it (in
+    ''' its group component): a variable component marks it (name 0 "JalsarioEng", name 1
+    ''' "HWAssembly"), as the hardware readers look for it.
     ''' </summary>
     Public Function CreateElementsAssembly(ByVal objPartShape As Object) As Object
         Dim cPart As SceneElement = ICAOCommon.SceneUtils.ElementOf(objPartShape)
         Dim cAssembly As New SceneElement(eZElementType.Z_ELEMENT_ASSEMBLY, "HW Elements")
         cPart.Doc.Add(cPart.Parent, cAssembly)
         Dim objShape As Object = cAssembly.Shape
-        objShape.Components(DordaTra.EyeShapeComponentTypes.triGroup).Add()
         Dim objVariable As Object = objShape.Components(DordaTra.EyeShapeComponentTypes.triVariable).Add
         objVariable.Variable(DordaTra.EyeVariableComponentVariables.triName, 0).Value = "JalsarioEng"
         objVariable.Variable(DordaTra.EyeVariableComponentVariables.triName, 1).Value = "HWAssembly"

@@ -8,11 +8,10 @@ Partial Public Module Utils
 
 #Region "Shape, tree shape and element"
 
-    ''' <summary>The API element of a tree shape (Nothing for the scene root or when there is none).</summary>
+    ''' <summary>The API element of a tree shape (the scene's top element for its root, id 0; Nothing when there is none).</summary>
     Public Function XFormTShapeToIZElement(ByVal objTShape As Object) As IZElement
         If objTShape Is Nothing Then Return Nothing
         Dim lID As Long = objTShape.tsid
-        If lID = 0 Then Return Nothing
         Dim cIZBaseApp As IZBaseApp = GetIZBaseApp(objTShape.application)
         Dim cDocUtility As IZSceneDocUtility = CType(cIZBaseApp.ActiveDoc, IZSceneDocUtility)
         Return cDocUtility.GetElementById(CInt(lID))

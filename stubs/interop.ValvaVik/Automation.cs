@@ -165,12 +165,13 @@ namespace HostScene
             }
         }
 
-        /// <summary>The components of one kind. Position and size-box always have one.</summary>
+        /// <summary>The components of one kind. Position and size-box always have one, group shapes (the scene's included) their group.</summary>
         public ComponentList Components(EyeShapeComponentTypes kind)
         {
             var list = Data.Of(kind);
             if (list.Count == 0 && (kind == EyeShapeComponentTypes.triPosition || kind == EyeShapeComponentTypes.triSizeBox
-                || kind == EyeShapeComponentTypes.triHistory || kind == EyeShapeComponentTypes.triShapeFinish))
+                || kind == EyeShapeComponentTypes.triHistory || kind == EyeShapeComponentTypes.triShapeFinish
+                || kind == EyeShapeComponentTypes.triGroup && Type == EyeShapeTypes.triGroupShape))
                 list.Add(new Component(kind));
             foreach (var c in list) c.Owner = this;
             return new ComponentList(this, kind, list);

@@ -290,7 +290,8 @@ namespace HostScene
         private static bool HasData(Component c) =>
             c.Variables.Count > 0 || c.Parameters.Count > 0 || c.SurfaceFinish.Transparency != 0
             || !(c.Kind == EyeShapeComponentTypes.triPosition || c.Kind == EyeShapeComponentTypes.triSizeBox
-                 || c.Kind == EyeShapeComponentTypes.triHistory || c.Kind == EyeShapeComponentTypes.triShapeFinish);
+                 || c.Kind == EyeShapeComponentTypes.triHistory || c.Kind == EyeShapeComponentTypes.triShapeFinish
+                 || c.Kind == EyeShapeComponentTypes.triGroup);
 
         private static XElement WriteShape(ShapeData d)
         {

@@ -29,6 +29,20 @@ Public Class PositionTests
         Assert.Equal({rx, ry, rz, 90.0}, {cRot.X, cRot.Y, cRot.Z, dAngle}, New RoundedComparer)
     End Sub
 
+    ''' <summary>Dropped in the scene itself, the placement goes up the hit part's parents to global coordinates.</summary>
+    <Fact>
+    Public Sub SetPositionOnShape_InTheScene_GoesToTheGlobalPoint()
+        Dim hook = Host.Hook("Side right", face:=2)
+        Dim objPage As Object = Host.Find("Side right").Shape.Page
+        Dim cPos As New ICVector4d, cRot As New ICVector4d, dAngle As Double
+        Dim args() As Object = {hook, objPage.shape, cPos, cRot, dAngle}
+        GetType(LibraryMgr).GetMethod("setPositionOnShape", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(New LibraryMgr, args)
+        cPos = args(2)
+
+        ' Side right stands 582 mm along X in the cabinet.
+        Assert.Equal({hook.HitElement.PickPointX + 582, hook.HitElement.PickPointY, hook.HitElement.PickPointZ}, {cPos.X, cPos.Y, cPos.Z}, New RoundedComparer)
+    End Sub
+
     Private Class RoundedComparer
         Implements IEqualityComparer(Of Double)
         Public Overloads Function Equals(a As Double, b As Double) As Boolean Implements IEqualityComparer(Of Double).Equals
