@@ -5,7 +5,7 @@ Partial Public Class dlgHWReplacement
 #Region "Type Change"
 
 
-    Private Sub TreeHW_BeforeCellActivate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellActivateEventArgs)
+    Private Sub TreeHW_BeforeCellActivate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellActivateEventArgs) Handles TreeHWComp.BeforeCellActivate
 
 
         btnPreview.Visible = False
@@ -28,7 +28,7 @@ Partial Public Class dlgHWReplacement
         End If
     End Sub
 
-    Private Sub TreeHWType_BeforeCellActivate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellActivateEventArgs)
+    Private Sub TreeHWType_BeforeCellActivate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellActivateEventArgs) Handles TreeHWType.BeforeCellActivate
         btnPreviewType.Visible = False
         ComboHWType.Visible = False
 
@@ -60,7 +60,7 @@ Partial Public Class dlgHWReplacement
 
 
 #Region "Reload"
-    Private Sub TreeHWReload_BeforeCellActivate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellActivateEventArgs)
+    Private Sub TreeHWReload_BeforeCellActivate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellActivateEventArgs) Handles TreeHWReload.BeforeCellActivate
         btnPreviewReload.Visible = False
         ' The Reload tab hides the same combo as the Type tab, since only one instance exists.
         ComboHWType.Visible = False
@@ -80,7 +80,7 @@ Partial Public Class dlgHWReplacement
         End If
     End Sub
 
-    Private Sub TreeHWReload_CellValueChanged(sender As Object, e As Infragistics.Win.UltraWinTree.CellValueChangedEventArgs)
+    Private Sub TreeHWReload_CellValueChanged(sender As Object, e As Infragistics.Win.UltraWinTree.CellValueChangedEventArgs) Handles TreeHWReload.CellValueChanged
         Dim pCell As Infragistics.Win.UltraWinTree.UltraTreeNodeCell = e.Cell
         For i As Integer = 0 To pCell.Node.Nodes.Count - 1
             Dim pNode As Infragistics.Win.UltraWinTree.UltraTreeNode = pCell.Node.Nodes(i)
@@ -91,7 +91,7 @@ Partial Public Class dlgHWReplacement
 #End Region
 
 #Region "Change Component"
-    Private Sub TreeHW_BeforeCellEnterEditMode(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellEnterEditModeEventArgs)
+    Private Sub TreeHW_BeforeCellEnterEditMode(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellEnterEditModeEventArgs) Handles TreeHWComp.BeforeCellEnterEditMode
 
 
         Me.txtNewElement.Visible = False
@@ -112,7 +112,7 @@ Partial Public Class dlgHWReplacement
 #End Region
 
 #Region "Change Type"
-    Private Sub TreeHWType_BeforeCellEnterEditMode(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellEnterEditModeEventArgs)
+    Private Sub TreeHWType_BeforeCellEnterEditMode(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.BeforeCellEnterEditModeEventArgs) Handles TreeHWType.BeforeCellEnterEditMode
         btnPreviewType.Visible = False
         ComboHWType.Visible = False
 
@@ -141,7 +141,7 @@ Partial Public Class dlgHWReplacement
 
     End Sub
 
-    Private Sub ComboHWType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ComboHWType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboHWType.SelectedIndexChanged
         If Not Me.ComboHWType.Tag Is Nothing Then
             Dim pCell As Infragistics.Win.UltraWinTree.UltraTreeNodeCell = CType(Me.ComboHWType.Tag, Infragistics.Win.UltraWinTree.UltraTreeNodeCell)
             ' Writing only on a real change keeps an unchanged selection from overwriting the
@@ -163,7 +163,7 @@ Partial Public Class dlgHWReplacement
     End Sub
 #End Region
 
-    Private Sub txtNewElement_BeforeEditorButtonDropDown(sender As Object, e As Infragistics.Win.UltraWinEditors.BeforeEditorButtonDropDownEventArgs)
+    Private Sub txtNewElement_BeforeEditorButtonDropDown(sender As Object, e As Infragistics.Win.UltraWinEditors.BeforeEditorButtonDropDownEventArgs) Handles txtNewElement.BeforeEditorButtonDropDown
         Dim pStartSearch As String = ""
 
         pStartSearch = Me.txtNewElement.Text
@@ -192,7 +192,7 @@ Partial Public Class dlgHWReplacement
     End Sub
 
 
-    Private Sub TreeLibrary_BeforeExpand(sender As Object, e As Infragistics.Win.UltraWinTree.CancelableNodeEventArgs)
+    Private Sub TreeLibrary_BeforeExpand(sender As Object, e As Infragistics.Win.UltraWinTree.CancelableNodeEventArgs) Handles TreeLibrary.BeforeExpand
         ' Skipped during an update block, so expanding nodes while the tree is loading does not
         ' fill in categories.
         If Me.TreeLibrary.IsUpdating Then Exit Sub
@@ -203,7 +203,7 @@ Partial Public Class dlgHWReplacement
         End If
     End Sub
 
-    Private Sub TreeLibrary_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub TreeLibrary_MouseUp(sender As Object, e As MouseEventArgs) Handles TreeLibrary.MouseUp
         Dim tree As Infragistics.Win.UltraWinTree.UltraTree = DirectCast(sender, Infragistics.Win.UltraWinTree.UltraTree)
 
         Dim point As Point = New Point(e.X, e.Y)
@@ -229,7 +229,7 @@ Partial Public Class dlgHWReplacement
         End If
     End Sub
 
-    Private Sub TreeLibrary_Click(sender As Object, e As EventArgs)
+    Private Sub TreeLibrary_Click(sender As Object, e As EventArgs) Handles TreeLibrary.Click
         If Me.TreeLibrary.SelectedNodes.Count > 0 Then
             Dim pNode As Infragistics.Win.UltraWinTree.UltraTreeNode = Me.TreeLibrary.SelectedNodes(0)
 
@@ -251,7 +251,7 @@ Partial Public Class dlgHWReplacement
         End If
     End Sub
 
-    Private Sub TreeLibrary_AfterSelect(sender As Object, e As Infragistics.Win.UltraWinTree.SelectEventArgs)
+    Private Sub TreeLibrary_AfterSelect(sender As Object, e As Infragistics.Win.UltraWinTree.SelectEventArgs) Handles TreeLibrary.AfterSelect
         Dim pBtn As Infragistics.Win.UltraWinEditors.DropDownEditorButton = CType(Me.txtNewElement.ButtonsRight(0), Infragistics.Win.UltraWinEditors.DropDownEditorButton)
 
         If pBtn.IsDroppedDown Then
@@ -268,7 +268,7 @@ Partial Public Class dlgHWReplacement
     End Sub
 
 
-    Private Sub btnApply_Click(sender As Object, e As EventArgs)
+    Private Sub btnApply_Click(sender As Object, e As EventArgs) Handles btnApply.Click
         Me.ApplyChanges()
 
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
@@ -283,12 +283,12 @@ Partial Public Class dlgHWReplacement
 
     End Sub
 
-    Private Sub btnOk_Click(sender As Object, e As EventArgs)
+    Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
         Me.ApplyChanges()
         Me.Close()
     End Sub
 
-    Private Sub btnCancel_Click(sender As Object, e As EventArgs)
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 

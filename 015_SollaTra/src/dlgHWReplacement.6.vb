@@ -304,7 +304,7 @@ Partial Public Class dlgHWReplacement
 #End Region
 
 #Region "Preview button management"
-    Private Sub btnPreview_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnPreview_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPreview.Click
         Dim strObjPathModels As String = GetLibraryFolder()
         If Not strObjPathModels.EndsWith("\") Then
             strObjPathModels += "\"
@@ -375,7 +375,7 @@ Partial Public Class dlgHWReplacement
     ''' <summary>
     ''' Handles only source cells. Any other cell key does nothing.
     ''' </summary>
-    Private Sub btnPreviewType_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnPreviewType_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPreviewType.Click
         Dim strObjPathModels As String = GetLibraryFolder()
         If Not strObjPathModels.EndsWith("\") Then
             strObjPathModels += "\"
@@ -409,7 +409,7 @@ Partial Public Class dlgHWReplacement
 
     End Sub
 
-    Private Sub btnPreviewTypeReload_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnPreviewTypeReload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPreviewReload.Click
         Dim strObjPathModels As String = GetLibraryFolder()
         If Not strObjPathModels.EndsWith("\") Then
             strObjPathModels += "\"
@@ -444,7 +444,7 @@ Partial Public Class dlgHWReplacement
     End Sub
 #End Region
 
-    Private Sub btnInfo_Click(ByVal sender As Object, e As EventArgs)
+    Private Sub btnInfo_Click(ByVal sender As Object, e As EventArgs) Handles btnInfo.Click
         Dim clicInfo As JalsarioMain.JalsarioLic
         clicInfo = New JalsarioMain.JalsarioLic
         ' The version string is Major.Minor.Revision. The build number is left out.
