@@ -56,7 +56,9 @@ Partial Public Class dlgHWPlacement
         If iMode < 0 Then Exit Sub
 
         Dim cConfig As HWConfiguration = m_cHardware.Item(TabConfigs.SelectedIndex)
-        If Not m_bDontUpdateItems And cConfig IsNot Nothing Then cConfig.Mode = iMode
+        ' While the form fills its combos (m_bOnInit) the configuration keeps its own mode.
+        Dim bUpdate As Boolean = Not m_bDontUpdateItems And Not m_bOnInit And cConfig IsNot Nothing
+        If bUpdate Then cConfig.Mode = iMode
 
         txtD0.Visible = (iMode <> 1)
         txtCalcD0.Visible = (iMode = 1)
@@ -78,7 +80,7 @@ Partial Public Class dlgHWPlacement
             Case 4 : PicPreview.Image = My.Resources.Mode4
         End Select
 
-        If Not m_bDontUpdateItems And cConfig IsNot Nothing Then UpdateItemValues(cConfig)
+        If bUpdate Then UpdateItemValues(cConfig)
     End Sub
 
     ''' <summary>
