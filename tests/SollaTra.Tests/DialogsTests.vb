@@ -1,0 +1,248 @@
+Imports System.IO
+Imports IronCADHost
+Imports HostScene
+Imports SollaTra
+
+''' <summary>
+''' The hardware dialogs, opened as the program opens them: the placement dialog from a
+''' double-click on placed hardware, the replacement dialog and the library manager from just
+''' behind their licence check (the drop handler's start, with the page of the scene).
+''' </summary>
+Public Class DialogsTests
+    Inherits HostTest
+    Implements IDisposable
+
+    Private ReadOnly m_strData As String = Path.Combine(TestLibrary.BinFolder, "Library", "Hardware", "Data")
+    Private ReadOnly m_strHinges As String = Path.Combine(TestLibrary.BinFolder, "Library", "Hardware", "Models", "Hinges")
+    Private ReadOnly m_cCleanup As New List(Of String)
+
+    ''' <summary>Closes the host, then removes the library files a test wrote.</summary>
+    Private Sub DisposeTest() Implements IDisposable.Dispose
+        MyBase.Dispose()
+        For Each strFile As String In m_cCleanup
+            If File.Exists(strFile) Then File.Delete(strFile)
+        Next
+    End Sub
+
+    ''' <summary>Raises a protected event method of a control, as the user's action does.</summary>
+    Private Shared Sub Raise(ByVal ctl As Control, ByVal strMethod As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(strMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, {e})
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Key(ByVal ctl As Control, ByVal c As Char) As Boolean
+        Dim e As New KeyPressEventArgs(c)
+        Raise(ctl, "OnKeyPress", e)
+        Return e.Handled
+    End Function
+
+    ''' <summary>Drops the hinge on the left side and opens the placement dialog on it.</summary>
+    Private Function EditHinge(ByRef dlg As dlgHWPlacement) As Hardware
+        Host.DropOnShape("20", Host.Hook("Side left", face:=6))
+        Dim cHardware As Hardware = Host.DoubleClick("20")
+        dlg = OpenForm(Of dlgHWPlacement)()
+        Assert.NotNull(dlg)
+        Return cHardware
+    End Function
+
+    <Fact>
+    Public Sub Placement_ConfigurationSavedAndLoadedAgain()
+        m_cCleanup.Add(Path.Combine(m_strData, "HWConfigurationsV14.xml"))
+        m_cCleanup.Add(Path.Combine(m_strData, "HWConfigurationsV14.xsd"))
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+
+        ' A new grid of two configurations, saved under a name.
+        dlg.btnAddNewConfig.PerformClick()
+        Assert.True(dlg.GroupConfig.Visible)
+        dlg.btnAddNewRecord.PerformClick()
+        cHardware.Item(1).Thickness = 19
+        dlg.txtConfigName.Text = "Doors"
+        dlg.btnSaveConfig.PerformClick()
+        Assert.Equal("Doors", dlg.ComboConfig.Text)
+
+        ' Back to one configuration, then the saved one is picked.
+        dlg.BtnCloseConfig.PerformClick()
+        Assert.False(dlg.GroupConfig.Visible)
+        cHardware.Configurations.RemoveAt(1)
+        dlg.ComboConfig.SelectedItem = "Doors"
+
+        Assert.True(dlg.GroupConfig.Visible)
+        Assert.Equal(2, cHardware.Configurations.Count)
+        Assert.Equal(19, cHardware.Item(1).Thickness)
+        Assert.Equal(2, dlg.GridConfig.Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Placement_ConfigurationFileSavedAndLoadedAgain()
+        m_cCleanup.Add(Path.Combine(m_strData, "Configurations", "Hinges 3.xmls"))
+        m_cCleanup.Add(Path.Combine(m_strData, "Configurations", "Hinges 3.xsds"))
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+        dlg.btnAddNewConfig.PerformClick()
+        cHardware.Item(0).StartDistance = 80
+
+        dlg.btnSaveAsConfig.PerformClick()
+        dlg.txtNewConfigName.Text = "Hinges 3"
+        dlg.btnOKSave.PerformClick()
+        Assert.False(dlg.GroupSaveConfig.Visible)
+
+        cHardware.Item(0).StartDistance = 10
+        dlg.btnLoadConfig.PerformClick()
+        dlg.ComboLoadConfig.SelectedItem = "Hinges 3"
+        dlg.btnOKSave.PerformClick()
+
+        Assert.Equal(80, cHardware.Item(0).StartDistance)
+        Assert.Equal("Hinges 3", dlg.txtConfigName.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Placement_NumericFieldsAcceptOnlyNumbers()
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+
+        ' Elements: digits only.
+        dlg.txtN.Text = ""
+        Assert.False(Key(dlg.txtN, "5"c))
+        Assert.True(Key(dlg.txtN, "."c))
+        Assert.True(Key(dlg.txtN, "a"c))
+        ' Distances: one separator, no minus; positions may be negative.
+        dlg.txtD0.Text = "12,5"
+        Assert.True(Key(dlg.txtD0, "."c))
+        Assert.True(Key(dlg.txtD0, "-"c))
+        dlg.txtX.Text = "3"
+        Assert.False(Key(dlg.txtX, "-"c))
+        Assert.False(Key(dlg.txtX, ChrW(Keys.Back)))
+
+        ' Enter writes the value into the configuration, a comma being a decimal point.
+        dlg.txtD0.Text = "150,5"
+        Assert.True(Key(dlg.txtD0, ChrW(Keys.Enter)))
+        Assert.Equal(150.5, cHardware.Item(0).StartDistance)
+        dlg.txtN.Text = "4"
+        Key(dlg.txtN, ChrW(Keys.Enter))
+        Assert.Equal(4, cHardware.Item(0).Elements)
+    End Sub
+
+    <Fact>
+    Public Sub Placement_GridCellsTakeAllAndEndOfPanel()
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+        dlg.btnAddNewConfig.PerformClick()
+        cHardware.Item(0).Thickness = 18
+        cHardware.Item(0).Length = 400
+
+        ' Thickness "all" fits any panel: 0.
+        dlg.GridConfig.CurrentCell = dlg.GridConfig.Rows(0).Cells("Thickness")
+        Raise(dlg.GridConfig, "OnClick", EventArgs.Empty)
+        Assert.True(dlg.ComboTh.Visible)
+        Assert.True(Key(dlg.ComboTh, "x"c))
+        dlg.ComboTh.Text = Global.SollaTra.My.Resources.SN_ALL
+        Raise(dlg.ComboTh, "OnValidated", EventArgs.Empty)
+        Assert.Equal(0, cHardware.Item(0).Thickness)
+        Assert.False(dlg.ComboTh.Visible)
+
+        ' Length "end of panel" fits any length.
+        dlg.GridConfig.CurrentCell = dlg.GridConfig.Rows(0).Cells("Length")
+        Raise(dlg.GridConfig, "OnClick", EventArgs.Empty)
+        dlg.ComboLen.Text = Global.SollaTra.My.Resources.SN_ENDOFPANEL
+        Raise(dlg.ComboLen, "OnValidated", EventArgs.Empty)
+        Assert.Equal(CDbl(Hardware.MAXLEN), cHardware.Item(0).Length)
+
+        ' A step typed in the grid.
+        dlg.GridConfig.CurrentCell = dlg.GridConfig.Rows(0).Cells("Step")
+        Raise(dlg.GridConfig, "OnClick", EventArgs.Empty)
+        dlg.ComboCStep.Text = "64"
+        Raise(dlg.ComboCStep, "OnValidated", EventArgs.Empty)
+        Assert.Equal(64, cHardware.Item(0).StepDist)
+    End Sub
+
+    <Fact>
+    Public Sub Placement_RotationButtonsTurnTheHardwareByQuarters()
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+        cHardware.Item(0).SetRotation(0, 0, 1, 0)
+
+        dlg.btnRotZ.PerformClick()
+        Assert.Equal(90, cHardware.Item(0).AngleRotation, 6)
+        Assert.Equal(1, cHardware.Item(0).RotationZ, 6)
+        dlg.btnRotZ.PerformClick()
+        Assert.Equal(180, cHardware.Item(0).AngleRotation, 6)
+        Assert.Equal("180", dlg.btnRotZ.Tag)
+    End Sub
+
+    <Fact>
+    Public Sub Replacement_ReplacesTheHardwareWithAnotherElement()
+        Dim strNewFile As String = Path.Combine(m_strHinges, "Hinge B.ics")
+        File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), strNewFile, True)
+        m_cCleanup.Add(strNewFile)
+        Host.DropOnShape("20", Host.Hook("Side left", face:=6))
+
+        ' What the replacement drop starts once its licence check passed.
+        Dim dlg As New dlgHWReplacement
+        dlg.Hardware = New Hardware(Elem("20").Shape)
+        dlg.ICBaseApp = App
+        dlg.Show()
+        Application.DoEvents()
+
+        ' The hinge's row in the structural hardware; its new element is picked in the library.
+        Dim cGroup = dlg.TreeHWComp.Nodes(0).Nodes(0)
+        Assert.Equal("Hinge", cGroup.Cells("Element").Value)
+        dlg.txtNewElement.Tag = cGroup.Cells("NewElement")
+        dlg.txtNewElement.Visible = True
+        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
+        cCategory.Expanded = True
+        dlg.txtNewElement.Controls.OfType(Of Button)().First().PerformClick()
+        Application.DoEvents()
+        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge B").Selected = True
+        Assert.Equal("Hinge B", cGroup.Cells("NewElement").Value)
+
+        dlg.btnOk.PerformClick()
+
+        Dim hinge = Elem("20")
+        Assert.Equal("Hinge B[2]", hinge.Name)
+        Assert.All(hinge.Children, Sub(c) Assert.Equal("Hinge B", c.Name))
+        Dim cIZElement As interop.ValvaVik.IZElement = hinge
+        Assert.Equal("Hinge B.ics", cIZElement.AttributeMgr.GetAttributeSet("HWConfig_0").Item("FileName").AttributeValue)
+    End Sub
+
+    <Fact>
+    Public Sub LibraryManager_SavesAndReadsBackTheElementsProperties()
+        Dim strHinge As String = Path.Combine(m_strHinges, "Hinge.ics")
+        m_cCleanup.Add(strHinge & ".dsoprops")
+
+        Dim dlg = OpenLibraryManager()
+        SelectHinge(dlg)
+        dlg.txtPartNumber.Text = "HNG-35B"
+        dlg.txtPrice.Text = "2,40"
+        dlg.txtDescription.Text = "Hinge 35 mm, soft close"
+        dlg.ComboHWType.SelectedIndex = 1
+        dlg.btnOKSaveHWInfo.PerformClick()
+        dlg.Close()
+
+        dlg = OpenLibraryManager()
+        SelectHinge(dlg)
+        Assert.Equal("HNG-35B", dlg.txtPartNumber.Text)
+        Assert.Equal("2,40", dlg.txtPrice.Text)
+        Assert.Equal("Hinge 35 mm, soft close", dlg.txtDescription.Text)
+        Assert.Equal(1, dlg.ComboHWType.SelectedIndex)
+    End Sub
+
+    ''' <summary>What the library manager's drop starts once its licence check passed.</summary>
+    Private Function OpenLibraryManager() As dlgHWLibraryMgr
+        Dim dlg As New dlgHWLibraryMgr
+        dlg.IronCADApplication = App
+        dlg.PlaceSelectedHW = False
+        dlg.Hardware = New Hardware
+        dlg.Show()
+        Application.DoEvents()
+        Return dlg
+    End Function
+
+    Private Sub SelectHinge(ByVal dlg As dlgHWLibraryMgr)
+        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
+        cCategory.Expanded = True
+        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge").Selected = True
+        Application.DoEvents()
+    End Sub
+
+End Class
