@@ -296,6 +296,8 @@ Public Class dlgHWPreview
     Private Sub UpdatePreviewMode()
         ' Does nothing while the viewport is hidden.
         If (ViewportLayout1.Visible = True) Then
+            ' Nothing is loaded yet (the designer checks a mode before the Load).
+            If ViewportLayout1.Entities.Count = 0 Then Exit Sub
             Dim blkComponent As BlockReference
             Dim blkLightOff As BlockReference
             Dim blkGrillRef As BlockReference
