@@ -196,6 +196,16 @@ Partial Public Class Hardware
             End Try
         End If
 
+        ' The hardware placed or edited keeps its configurations and its link to the part.
+        If m_cIZAssElements IsNot Nothing And m_objTShapePart IsNot Nothing Then
+            Try
+                SetAttributesToHWAssembly(m_cIZAssElements)
+                SetAttributesToPart()
+                SetEditBehaviorToAssembly()
+            Catch ex As Exception
+            End Try
+        End If
+
         m_bOnEdit = False
         m_objAssElements = Nothing
         m_cIZAssElements = Nothing

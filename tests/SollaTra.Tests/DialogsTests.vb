@@ -46,6 +46,22 @@ Public Class DialogsTests
     End Function
 
     <Fact>
+    Public Sub Placement_EditConfirmedWithOk_PlacesAndKeepsTheNewValues()
+        Dim dlg As dlgHWPlacement = Nothing
+        EditHinge(dlg)
+        dlg.txtN.Text = "3"
+        Key(dlg.txtN, ChrW(Keys.Enter))
+        dlg.btnOk.PerformClick()
+
+        Dim hinge = Elem("20")
+        Assert.Equal(3, hinge.Children.Count)
+        Assert.Equal("Hinge [3]", hinge.Name)
+        ' Opened again, the dialog shows what was confirmed.
+        Host.DoubleClick("20")
+        Assert.Equal("3", OpenForm(Of dlgHWPlacement)().txtN.Text)
+    End Sub
+
+    <Fact>
     Public Sub Placement_ConfigurationSavedAndLoadedAgain()
         m_cCleanup.Add(Path.Combine(m_strData, "HWConfigurationsV14.xml"))
         m_cCleanup.Add(Path.Combine(m_strData, "HWConfigurationsV14.xsd"))
