@@ -164,10 +164,16 @@ Partial Public Class dlgHWPlacement
     ''' Grid layout: the configuration group is shown over the placement fields.
     ''' </summary>
     Private Sub SetItemsPositionForConfig()
+        ' Laid over the placement fields; its own place (the bottom of the form, which sets the
+        ' form's height without the grid) is restored when the grid closes.
+        If m_iGroupConfigTop = 0 Then m_iGroupConfigTop = GroupConfig.Top
+        GroupConfig.Top = PanelHW.Top + PanelPlacement.Top
         GroupConfig.Visible = True
         GroupConfig.BringToFront()
         txtConfigName.Text = ComboConfig.Text
     End Sub
+
+    Private m_iGroupConfigTop As Integer
 
     ''' <summary>
     ''' Marks the row of the configuration that was placed on the panel.

@@ -524,6 +524,7 @@ Partial Public Class dlgHWPlacement
     Private Sub CloseGridConfig()
         HideGridEditors()
         GroupConfig.Visible = False
+        If m_iGroupConfigTop > 0 Then GroupConfig.Top = m_iGroupConfigTop
         GroupSaveConfig.Visible = False
         txtConfigName.Text = ""
         For Each cConf As HWConfiguration In m_cHardware.Configurations
