@@ -462,7 +462,7 @@ Public Class dlgHWLibraryMgr
                 strHWDir = strLibDir & "Hardware\Models\"
                 ' Library C:\Lib and file C:\Lib\Hardware\Models\Hinges\Cup\H1.ics give
                 ' "Hinges\Cup".
-                m_strSelectedHWDir = System.IO.Path.GetDirectoryName(m_strSelectedHWFile).Replace(strHWDir, "")
+                m_strSelectedHWDir = System.IO.Path.GetDirectoryName(m_strSelectedHWFile).Replace(strHWDir.Replace("\", IO.Path.DirectorySeparatorChar), "")
 
                 PopulateFileProperties(m_strSelectedHWFile)
                 TabProperties.Enabled = True
@@ -504,7 +504,7 @@ Public Class dlgHWLibraryMgr
                             strLibDir = Utils.GetLibraryFolder()
                             If Not (strLibDir.EndsWith("\")) Then strLibDir = strLibDir & "\"
                             strHWDir = strLibDir & "Hardware\Models\"
-                            m_strSelectedHWDir = System.IO.Path.GetDirectoryName(m_strSelectedHWFile).Replace(strHWDir, "")
+                            m_strSelectedHWDir = System.IO.Path.GetDirectoryName(m_strSelectedHWFile).Replace(strHWDir.Replace("\", IO.Path.DirectorySeparatorChar), "")
 
                             m_bAccepted = True
                             Me.Close()
@@ -1240,8 +1240,8 @@ Public Class dlgHWLibraryMgr
                 ' CAT_C:\Lib, then CAT_C:\Lib\Hardware and so on. Only the keys that exist (from
                 ' ...\Models\Hinges onward) fill their children, and then FILE_ plus the full path
                 ' is selected.
-                cDir = strFileFind.Split("\")
-                strNewPath = cDir(0) & "\"
+                cDir = strFileFind.Split(IO.Path.DirectorySeparatorChar)
+                strNewPath = cDir(0) & IO.Path.DirectorySeparatorChar
                 For iCont = 1 To cDir.Length - 1
                     strNewPath = strNewPath & cDir(iCont)
                     If iCont < cDir.Length - 1 Then
@@ -1258,7 +1258,7 @@ Public Class dlgHWLibraryMgr
                             cNodeFile.Selected = True
                         End If
                     End If
-                    strNewPath = strNewPath & "\"
+                    strNewPath = strNewPath & IO.Path.DirectorySeparatorChar
                 Next iCont
             End If
             SearchFile = True

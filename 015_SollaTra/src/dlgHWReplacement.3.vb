@@ -211,7 +211,7 @@ Partial Public Class dlgHWReplacement
                     ' Keys other than REMOVE_HW hold a 5-character prefix followed by the model's
                     ' full path. The folder is made relative to the library's Hardware\Models
                     ' root. For example, ...\Hardware\Models\Bolts\x gives Bolts.
-                    strrelativeFold = IO.Path.GetDirectoryName(cNodeLib.Key.Substring(5)).Replace(strModelsFold, "")
+                    strrelativeFold = IO.Path.GetDirectoryName(cNodeLib.Key.Substring(5)).Replace(strModelsFold.Replace("\", IO.Path.DirectorySeparatorChar), "")
 
                     Dim nodeParent As UltraTreeNode = cNodeLinkCell.Node
                     Dim strOldElement As String = nodeParent.Cells("Element").Value

@@ -325,7 +325,7 @@ Partial Public Class dlgHWReplacement
             If Not My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Dim strResult As String = m_cHardware.SearchFileInHWLibrary(strObjPathModels, strNewFile & ".ics")
                 If strResult <> "" Then
-                    strSrcDir = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels, "")
+                    strSrcDir = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels.Replace("\", IO.Path.DirectorySeparatorChar), "")
                 Else
                     Return
                 End If
@@ -352,7 +352,7 @@ Partial Public Class dlgHWReplacement
                     If strResult <> "" Then
                         ' The corrected folder is written back into the node's HWToReplace object,
                         ' so later steps use the found location.
-                        cHWToReplace.HWFolder = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels, "")
+                        cHWToReplace.HWFolder = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels.Replace("\", IO.Path.DirectorySeparatorChar), "")
                     Else
                         Return
                     End If
@@ -391,7 +391,7 @@ Partial Public Class dlgHWReplacement
             If Not My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Dim strResult As String = m_cHardware.SearchFileInHWLibrary(strObjPathModels, strNewFile & ".ics")
                 If strResult <> "" Then
-                    strSrcDir = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels, "")
+                    strSrcDir = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels.Replace("\", IO.Path.DirectorySeparatorChar), "")
                 Else
                     Return
                 End If
@@ -425,7 +425,7 @@ Partial Public Class dlgHWReplacement
             If Not My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Dim strResult As String = m_cHardware.SearchFileInHWLibrary(strObjPathModels, strNewFile & ".ics")
                 If strResult <> "" Then
-                    strSrcDir = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels, "")
+                    strSrcDir = IO.Path.GetDirectoryName(strResult).Replace(strObjPathModels.Replace("\", IO.Path.DirectorySeparatorChar), "")
                 Else
                     Return
                 End If

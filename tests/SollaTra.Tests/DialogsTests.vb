@@ -218,7 +218,9 @@ Public Class DialogsTests
         Assert.Equal("Hinge B[2]", hinge.Name)
         Assert.All(hinge.Children, Sub(c) Assert.Equal("Hinge B", c.Name))
         Dim cIZElement As interop.ValvaVik.IZElement = hinge
-        Assert.Equal("Hinge B.ics", cIZElement.AttributeMgr.GetAttributeSet("HWConfig_0").Item("FileName").AttributeValue)
+        Dim cConfig = cIZElement.AttributeMgr.GetAttributeSet("HWConfig_0")
+        Assert.Equal("Hinge B.ics", cConfig.Item("FileName").AttributeValue)
+        Assert.Equal("Hinges", cConfig.Item("LibDirName").AttributeValue)
     End Sub
 
     <Fact>
@@ -241,6 +243,18 @@ Public Class DialogsTests
         Assert.Equal("2,40", dlg.txtPrice.Text)
         Assert.Equal("Hinge 35 mm, soft close", dlg.txtDescription.Text)
         Assert.Equal(1, dlg.ComboHWType.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub LibraryManager_SearchSelectsTheElementInItsFolder()
+        Dim dlg = OpenLibraryManager()
+        ' The folders are not open yet: the search opens them.
+        dlg.ComboSearch.Text = "ing"
+        dlg.btnSearch.PerformClick()
+
+        Assert.Equal("Hinge", dlg.SelectedHW)
+        Assert.Equal("Hinges", dlg.SelectedHWDir)
+        Assert.Contains("ing", dlg.ComboSearch.Items.Cast(Of String)())
     End Sub
 
     ''' <summary>What the library manager's drop starts once its licence check passed.</summary>
