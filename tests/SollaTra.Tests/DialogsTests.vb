@@ -36,6 +36,27 @@ Public Class DialogsTests
         Return e.Handled
     End Function
 
+    ''' <summary>
+    ''' Runs the action on the next dialog of type T once it is open (the dialogs a button shows
+    ''' modally), as the user answering it.
+    ''' </summary>
+    Private Shared Sub WhenOpen(Of T As Form)(ByVal action As Action(Of T))
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                   If f Is Nothing OrElse Not f.Visible Then Exit Sub
+                                   timer.Stop()
+                                   timer.Dispose()
+                                   action(f)
+                               End Sub
+        timer.Start()
+    End Sub
+
+    Private Shared Function LastNode(ByVal tree As Infragistics.Win.UltraWinTree.UltraTree) As Infragistics.Win.UltraWinTree.UltraTreeNode
+        Dim root = tree.Nodes(0)
+        Return root.Nodes(root.Nodes.Count - 1)
+    End Function
+
     ''' <summary>Drops the hinge on the left side and opens the placement dialog on it.</summary>
     Private Function EditHinge(ByRef dlg As dlgHWPlacement) As Hardware
         Host.DropOnShape("20", Host.Hook("Side left", face:=6))
@@ -59,6 +80,83 @@ Public Class DialogsTests
         ' Opened again, the dialog shows what was confirmed.
         Host.DoubleClick("20")
         Assert.Equal("3", OpenForm(Of dlgHWPlacement)().txtN.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Placement_SettingSavedAndTakenBack()
+        m_cCleanup.Add(Path.Combine(m_strData, "HWSettingListV14.xml"))
+        m_cCleanup.Add(Path.Combine(m_strData, "HWSettingListV14.xsd"))
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+        cHardware.Item(0).Mode = 0
+        cHardware.Item(0).StepDist = 48
+
+        ' Saved as a new setting; the list shows it.
+        Dim nSettings As Integer
+        WhenOpen(Of dlgSettingList)(Sub(f)
+                                         nSettings = f.TreeLibrary.Nodes(0).Nodes.Count
+                                         f.btnCancel.PerformClick()
+                                     End Sub)
+        dlg.BtnAddNewSetting.PerformClick()
+        Assert.Equal(1, nSettings)
+
+        ' Picked from the list, it sets the values of the configuration again.
+        cHardware.Item(0).StepDist = 96
+        WhenOpen(Of dlgSettingList)(Sub(f)
+                                         LastNode(f.TreeLibrary).Selected = True
+                                         f.btnOk.PerformClick()
+                                     End Sub)
+        dlg.BtnOpenSettingList.PerformClick()
+        Assert.Equal(48, cHardware.Item(0).StepDist)
+        Assert.Equal("48", dlg.ComboStep.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Placement_UserListSavedAndOpenedAgain()
+        m_cCleanup.Add(Path.Combine(m_strData, "UserList", "Two hinges.xml"))
+        m_cCleanup.Add(Path.Combine(m_strData, "UserList", "Two hinges.xsd"))
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+        dlg.BtnNewConf.PerformClick()
+        Assert.Equal(2, cHardware.Configurations.Count)
+
+        WhenOpen(Of dlgSetName)(Sub(f)
+                                     f.txtName.Text = "Two hinges"
+                                     f.btnOk.PerformClick()
+                                 End Sub)
+        dlg.BtnAddNewUserList.PerformClick()
+        dlg.BtnRemoveConf.PerformClick()
+        Assert.Equal(1, cHardware.Configurations.Count)
+
+        WhenOpen(Of dlgHWUserList)(Sub(f)
+                                        LastNode(f.TreeLibrary).Selected = True
+                                        f.btnOk.PerformClick()
+                                    End Sub)
+        dlg.btnOpenHWList.PerformClick()
+        Assert.Equal(2, cHardware.Configurations.Count)
+        Assert.Equal(2, dlg.TabConfigs.TabPages.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Placement_BrowsePicksTheHardwareInTheLibrary()
+        Dim strNewFile As String = Path.Combine(m_strHinges, "Hinge B.ics")
+        File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), strNewFile, True)
+        m_cCleanup.Add(strNewFile)
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+
+        WhenOpen(Of dlgHWLibraryMgr)(Sub(f)
+                                          Dim cCategory = f.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
+                                          cCategory.Expanded = True
+                                          cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge B").Selected = True
+                                          f.BtnTreeOk.PerformClick()
+                                      End Sub)
+        dlg.btnBrowseComponent.PerformClick()
+
+        Assert.Equal("Hinge B", cHardware.Item(0).HWName)
+        Assert.Equal("Hinge B.ics", cHardware.Item(0).HWFileName)
+        Assert.Equal("Hinges", cHardware.Item(0).HWDir)
+        Assert.Equal("Hinge B", dlg.txtHWName.Text)
     End Sub
 
     <Fact>
