@@ -102,9 +102,20 @@ Partial Public Class dlgHWPlacement
         Cursor.Current = Cursors.Default
     End Sub
 
+    ''' <summary>
+    ''' Load first shows the last choice (registry), then an edited hardware's own; the choice is
+    ''' the hardware's once the form is on screen.
+    ''' </summary>
     Private Sub ToggleAddToBOM_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToggleAddToBOM.CheckedChanged
-        If m_cHardware Is Nothing Then Exit Sub
+        If m_cHardware Is Nothing Or Not m_bShown Then Exit Sub
         m_cHardware.AddToBOM = ToggleAddToBOM.Checked
+    End Sub
+
+    Private m_bShown As Boolean
+
+    Private Sub dlgHWPlacement_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        m_bShown = True
+        If m_cHardware IsNot Nothing Then m_cHardware.AddToBOM = ToggleAddToBOM.Checked
     End Sub
 
     Private Sub ComboApplyTo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboApplyTo.SelectedIndexChanged
