@@ -321,6 +321,56 @@ Public Class DialogsTests
         Assert.Equal("Hinges", cConfig.Item("LibDirName").AttributeValue)
     End Sub
 
+    ''' <summary>Opens the replacement dialog on the dropped hinge, on tab iTab (0 replace, 1 reload, 2 type).</summary>
+    Private Function OpenReplacement(ByVal iTab As Integer, Optional ByVal beforeOpen As Action = Nothing) As dlgHWReplacement
+        Host.DropOnShape("20", Host.Hook("Side left", face:=6))
+        If beforeOpen IsNot Nothing Then beforeOpen()
+        Dim dlg As New dlgHWReplacement
+        dlg.Hardware = New Hardware(Elem("20").Shape)
+        dlg.ICBaseApp = App
+        dlg.Show()
+        dlg.UltraTabMain.Tabs(iTab).Selected = True
+        Application.DoEvents()
+        Return dlg
+    End Function
+
+    ''' <summary>A mouse click on a cell of a tree.</summary>
+    Private Shared Sub ClickCell(ByVal tree As Infragistics.Win.UltraWinTree.UltraTree, ByVal cell As Infragistics.Win.UltraWinTree.UltraTreeNodeCell)
+        Dim rect As Drawing.Rectangle = cell.UIElement.Rect
+        Assert.False(rect.IsEmpty)
+        Raise(tree, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub Replacement_ReloadsTheCheckedHardware()
+        Dim dlg = OpenReplacement(1, Sub() Elem("20").Children(0).Remove())
+        Dim hinge = Elem("20")
+
+        ' The hinge's placement checked for reloading.
+        Dim cGroup = dlg.TreeHWReload.Nodes(0).Nodes(0)
+        Dim cPlacement As Infragistics.Win.UltraWinTree.UltraTreeNode = cGroup.Nodes(0)
+        Assert.Equal(1, CInt(cPlacement.Cells("Num").Value))
+        cPlacement.Cells("Reload").Value = True
+        dlg.btnOk.PerformClick()
+
+        Assert.Equal(2, hinge.Children.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Replacement_ChangesTheTypeOfTheHardware()
+        Dim dlg = OpenReplacement(2)
+
+        ' The type cell of the hinge's row takes the combo; cosmetic is picked for its placements.
+        Dim cGroup = dlg.TreeHWType.Nodes(0).Nodes(0)
+        ClickCell(dlg.TreeHWType, cGroup.Cells("TypeNew"))
+        Assert.True(dlg.ComboHWType.Visible)
+        dlg.ComboHWType.SelectedIndex = 1
+        Assert.False(dlg.ComboHWType.Visible)
+        dlg.btnOk.PerformClick()
+
+        Assert.All(Elem("20").Children, Sub(c) Assert.Equal(1, CInt(c.Shape.Components(DordaTra.EyeShapeComponentTypes.triVariable)(1).Variable(DordaTra.EyeVariableComponentVariables.triNumber, 9).Value)))
+    End Sub
+
     <Fact>
     Public Sub LibraryManager_SavesAndReadsBackTheElementsProperties()
         Dim strHinge As String = Path.Combine(m_strHinges, "Hinge.ics")
