@@ -40,10 +40,10 @@ Public Class DialogsTests
     ''' Runs the action on the next dialog of type T once it is open (the dialogs a button shows
     ''' modally), as the user answering it.
     ''' </summary>
-    Private Shared Sub WhenOpen(Of T As Form)(ByVal action As Action(Of T))
+    Private Shared Sub WhenOpen(Of T As Form)(ByVal action As Action(Of T), Optional ByVal strTypeName As String = Nothing)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                   Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) strTypeName Is Nothing OrElse x.GetType().Name = strTypeName)
                                    If f Is Nothing OrElse Not f.Visible Then Exit Sub
                                    timer.Stop()
                                    timer.Dispose()
@@ -391,6 +391,53 @@ Public Class DialogsTests
         Assert.Equal("2,40", dlg.txtPrice.Text)
         Assert.Equal("Hinge 35 mm, soft close", dlg.txtDescription.Text)
         Assert.Equal(1, dlg.ComboHWType.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub LibraryManager_DeletesTheElementAndItsPreviews()
+        Dim strNewFile As String = Path.Combine(m_strHinges, "Hinge B.ics")
+        File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), strNewFile, True)
+        File.WriteAllText(Path.Combine(m_strHinges, "Hinge B_HWD.obj"), "")
+        m_cCleanup.AddRange({strNewFile, Path.Combine(m_strHinges, "Hinge B_HWD.obj")})
+
+        Dim dlg = OpenLibraryManager()
+        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
+        cCategory.Expanded = True
+        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge B").Selected = True
+        ' Asked first; answered Yes.
+        Dim bAsked As Boolean
+        WhenOpen(Of Form)(Sub(f)
+                              bAsked = True
+                              f.Controls.OfType(Of Button)().First().PerformClick()
+                          End Sub, "MessageBoxForm")
+        dlg.DeleteElementToolStripMenuItem.PerformClick()
+
+        Assert.True(bAsked)
+        Assert.False(File.Exists(strNewFile))
+        Assert.False(File.Exists(Path.Combine(m_strHinges, "Hinge B_HWD.obj")))
+        Assert.True(File.Exists(Path.Combine(m_strHinges, "Hinge.ics")))
+        Assert.Equal({"Hinge"}, cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub LibraryManager_ExportListsTheLibraryElements()
+        m_cCleanup.Add(Path.Combine(TestLibrary.BinFolder, "Library", "Hardware", "Models", "Hinges", "Hinge.ics.dsoprops"))
+        Dim dlg = OpenLibraryManager()
+        SelectHinge(dlg)
+        dlg.txtPartNumber.Text = "HNG-35"
+        dlg.txtPrice.Text = "2,40"
+        dlg.btnOKSaveHWInfo.PerformClick()
+
+        ' As the export fills its sheet: a row per element after the header row.
+        Dim workbook As New Infragistics.Documents.Excel.Workbook(Infragistics.Documents.Excel.WorkbookFormat.Excel2007)
+        Dim sheet = workbook.Worksheets.Add("HardwareList")
+        Dim iRow As Integer = 1
+        dlg.populateExcelSheet(App.OpenNewDoc(interop.ValvaVik.eZDocType.Z_SCENE, False, True, ""), sheet, iRow)
+
+        Assert.Equal(2, iRow)
+        Assert.Equal("HNG-35", sheet.Rows(1).Cells(0).Value)
+        Assert.Equal(2.4, CDbl(sheet.Rows(1).Cells(1).Value))
+        Assert.Equal("Hinge.ics", Path.GetFileName(CStr(sheet.Rows(1).Cells(5).Value)))
     End Sub
 
     <Fact>
