@@ -96,13 +96,11 @@ namespace HostScene
         public Shape InstanceShape => Element.Shape;
         public string name { get => Element.Name; set => Element.Name = value; }
         public TreeShape parent => Element.Parent?.TreeShape;
-        public ItemList childshapes => new ItemList(Element.Children.Where(IsTreeNode).Select(c => (object)c.TreeShape));
+        /// <summary>The child nodes: the elements of an assembly, the features of a part.</summary>
+        public ItemList childshapes => new ItemList(Element.Children.Select(c => (object)c.TreeShape));
         public SceneApp application => Element.Doc?.App;
         public Page page => Element.Doc?.Page;
         public bool displayflag { get => !Element.Hidden; set => Element.Hidden = !value; }
-
-        internal static bool IsTreeNode(SceneElement e) => e.ElementType != eZElementType.Z_ELEMENT_FEATURE;
-        public static bool IsTreeNodeOf(SceneElement e) => IsTreeNode(e);
 
         /// <summary>The tree shape of the element with this id, anywhere in the scene.</summary>
         public TreeShape LookupTreeShape(int id) => Element.Doc?.Find(id)?.TreeShape;

@@ -39,7 +39,6 @@ namespace IronCADHost
 
         private static void Add(TreeNodeCollection nodes, SceneElement e)
         {
-            if (!TreeShape.IsTreeNodeOf(e)) return;
             var n = nodes.Add(e.Name + " [" + e.Id + "]" + (e.Suppressed ? " (suppressed)" : ""));
             foreach (var c in e.Children) Add(n.Nodes, c);
         }
