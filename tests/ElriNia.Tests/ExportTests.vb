@@ -193,6 +193,9 @@ Public Class ExportTests
 
     <Fact>
     Public Sub Dialog_StoresItsOptions_AndWritesTheProjectProperties()
+        ' A file of an earlier export in the scene's folder.
+        Directory.CreateDirectory(Path.Combine(m_strIni, "Kitchen"))
+        File.WriteAllText(Path.Combine(m_strIni, "Kitchen", "Old_99.ini"), "")
         Export(Sub(f)
                    Assert.Equal("K-104", f.txtProject.Text)
                    f.ToggleEraseFolder.Checked = True
@@ -206,6 +209,7 @@ Public Class ExportTests
                End Sub)
 
         Assert.True(JalsarioMain.Utils.GetQCAMEraseFolderBeforeToExport)
+        Assert.False(File.Exists(Path.Combine(m_strIni, "Kitchen", "Old_99.ini")))
         Assert.Equal(Path.Combine(m_strOut, "images"), JalsarioMain.Utils.GetQCAMExportImageFolder)
         Dim cProps As IZCustomDocPropertiesMgr = Host.Doc.CustomDocPropertiesMgr
         Assert.Equal("Kitchen 2027", cProps.Item("GARDENIATitle"))
