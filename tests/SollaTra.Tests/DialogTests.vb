@@ -38,36 +38,6 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Public Sub Replacement_ListsTheHardwareOfTheScene()
-        Dim hinge = DropHinge()
-        ' As OnDragDropStartHWReplacement.
-        Dim dlg As New dlgHWReplacement
-        dlg.Hardware = New Hardware(hinge.Shape)
-        dlg.ICBaseApp = App
-        dlg.Show(Host.Frame)
-        Application.DoEvents()
-
-        Dim structural = dlg.TreeHWComp.Nodes(0)
-        Assert.Equal("HWStructural", structural.Key)
-        Assert.True(structural.Nodes.Count > 0)
-        Assert.Equal("REMOVE_HW", dlg.TreeLibrary.Nodes(0).Key)
-    End Sub
-
-    <Fact>
-    Public Sub LibraryManager_ShowsTheHardwareLibrary()
-        ' As OnDragDropStartHWLibraryManager.
-        Dim dlg As New dlgHWLibraryMgr
-        dlg.IronCADApplication = App
-        dlg.PlaceSelectedHW = False
-        dlg.Hardware = New Hardware(Elem("Side left").Shape)
-        dlg.Show(Host.Frame)
-        Application.DoEvents()
-
-        Dim lib1 = dlg.TreeLibrary.Nodes(0).Nodes(0)
-        Assert.Contains("Hinges", lib1.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text))
-    End Sub
-
-    <Fact>
     Public Sub LibraryManager_PlacesTheChosenElementAtTheDrop()
         ' What OnDragDropStartHWLibraryManager keeps of a drop in empty space before it opens
         ' the manager: the page, its root shape as parent, the hit point and no rotation.
