@@ -16,13 +16,6 @@ Public MustInherit Class HostTest
         Dim tAddIn As Type = GetType(Global.SollaTra.Hardware)
         TestLibrary.Use()
         App = Host.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strScene))
-        ' The sample's parts are Parasolid parts: their bodies measure in metres.
-        For Each e As SceneElement In App.ActiveSceneDoc.Root.Descendants()
-            If e.IsPart Then
-                If e.ShapeData Is Nothing Then e.ShapeData = New ShapeData
-                e.ShapeData.KernelType = DordaTra.EyeShapeKernelTypes.triParasolid
-            End If
-        Next
     End Sub
 
     ''' <summary>The element of the active scene with this name.</summary>
