@@ -55,7 +55,6 @@ namespace ICAOCommon
         }
 
         public void SubtractVector(ICVector4d v) { X -= v.X; Y -= v.Y; Z -= v.Z; }
-        public void AddVector(ICVector4d v) { X += v.X; Y += v.Y; Z += v.Z; }
 
         /// <summary>Moves this point along the direction of v by distance d.</summary>
         public void MoveAlongVector(ICVector4d v, double d)
@@ -128,8 +127,6 @@ namespace ICAOCommon
         }
 
         public double[] ToArray() => (double[])m.Clone();
-        public ZMathMatrix ToZMathMatrix() => new ZMathMatrix(m);
-        public static ICMatrix4d FromZMathMatrix(IZMathMatrix z) => new ICMatrix4d(ZMathMatrix.FromObject(z).Data as double[]);
 
         public void Zero() { m = new double[16]; }
         public void SetIdentity() { m = Identity(); }

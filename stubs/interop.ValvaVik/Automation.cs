@@ -523,8 +523,6 @@ namespace HostScene
         public bool RightButtonDown { get; set; }
         public bool ShiftPressed { get; set; }
         public bool AltPressed { get; set; }
-        public bool CtrlPressed { get; set; }
-        public bool AllowDefault { get; set; } = true;
 
         private static IEnumerable<SceneElement> PathTo(SceneElement e)
         {

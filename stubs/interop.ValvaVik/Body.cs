@@ -60,10 +60,6 @@ namespace interop.ValvaVik
             return new[] { bit, bit | 1 << a, bit | 1 << a | 1 << b, bit | 1 << b }.Select(i => 201 + i).ToArray();
         }
 
-        /// <summary>The edge ids of a face.</summary>
-        public int[] GetFaceEdgeIds(int faceId) =>
-            Enumerable.Range(0, 12).Where(e => VertexOnFace(edgeVertices[e][0], faceId) && VertexOnFace(edgeVertices[e][1], faceId)).Select(e => 101 + e).ToArray();
-
         public double[] FaceNormal(int faceId)
         {
             FaceAxis(faceId, out int axis, out bool max);

@@ -50,7 +50,6 @@ namespace HostScene
 
         public bool IsPart => ElementType == eZElementType.Z_ELEMENT_PART || ElementType == eZElementType.Z_ELEMENT_SHEETMETAL_PART
                               || ElementType == eZElementType.Z_ELEMENT_FACET_PART || ElementType == eZElementType.Z_ELEMENT_PROFILE_PART;
-        public bool IsAssembly => ElementType == eZElementType.Z_ELEMENT_ASSEMBLY;
 
         public IEnumerable<SceneElement> Descendants()
         {

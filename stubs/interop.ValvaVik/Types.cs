@@ -117,7 +117,6 @@ namespace interop.ValvaVik
 
     public enum eZEnvType { Z_ENV_SCENE = 0, Z_ENV_DRAWING = 1 }
     public enum eZRibbonBarType { Z_RIBBONBAR = 0 }
-    public enum ezControlType { Z_CONTROL_BUTTON = 0, Z_CONTROL_COMBOBOX = 1 }
 
     public delegate void _IZCommandEvents_OnClickEventHandler();
     public delegate void _IZCommandEvents_OnUpdateEventHandler();
@@ -190,7 +189,6 @@ namespace interop.ValvaVik
     {
         public List<object> Controls { get; } = new List<object>();
         public void AddButton(ZControlDescriptor descriptor) { Controls.Add(descriptor); }
-        public void AddButton2(ZControlDescriptor descriptor, bool large) { Controls.Add(descriptor); }
         public ZRibbonComboBox AddComboBox(ZControlDescriptor descriptor, int width)
         {
             var handler = ZAddinSite.HandlerOf(descriptor);
@@ -201,39 +199,15 @@ namespace interop.ValvaVik
         }
     }
 
-    public class ZControls
-    {
-        public List<object> Items { get; } = new List<object>();
-        public object Add(ezControlType type, ZControlDescriptor descriptor, object before)
-        {
-            Items.Add(descriptor);
-            return descriptor;
-        }
-    }
-
-    public class ZControlBar
-    {
-        public string Name { get; internal set; }
-        public ZControls Controls { get; } = new ZControls();
-    }
-
     public interface IZEnvironment
     {
         ZRibbonBar GetRibbonBar(eZRibbonBarType type);
-        ZControlBar AddControlBar(ZAddinSite site, string name);
     }
 
     public class ZEnvironment : IZEnvironment
     {
         public ZRibbonBar RibbonBar { get; } = new ZRibbonBar();
-        public List<ZControlBar> ControlBars { get; } = new List<ZControlBar>();
         public ZRibbonBar GetRibbonBar(eZRibbonBarType type) => RibbonBar;
-        public ZControlBar AddControlBar(ZAddinSite site, string name)
-        {
-            var bar = new ZControlBar { Name = name };
-            ControlBars.Add(bar);
-            return bar;
-        }
     }
 
     public class ZEnvironmentMgr
