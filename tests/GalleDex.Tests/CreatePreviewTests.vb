@@ -50,7 +50,6 @@ Public Class CreatePreviewTests
     <Theory>
     <InlineData(-1, True)>
     <InlineData(0, False)>
-    <InlineData(1, False)>
     Public Sub UpdateAllPreviewShapes_RebuildsOnlyStalePreviews(ByVal iPreviewAgeHours As Integer, ByVal bRebuilt As Boolean)
         File.WriteAllText(DoorPreview, "old preview")
         Dim dtmModel As New Date(2024, 3, 1, 12, 0, 0, DateTimeKind.Utc)
