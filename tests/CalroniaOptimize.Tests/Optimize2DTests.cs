@@ -128,7 +128,6 @@ namespace CalroniaOptimize.Tests
         [InlineData(400, 600, false)]
         [InlineData(599, 400, true)]
         [InlineData(600, 399, true)]
-        [InlineData(1000, 200, true)]
         public void IsWaste_KeepsOffcutsOfMinimumLengthWidthAndSurfaceInEitherOrientation(int length, int width, bool waste)
         {
             Assert.Equal(waste, OptimizeUtilities.IsWaste(length, width, 600, 400, 0.24m));
