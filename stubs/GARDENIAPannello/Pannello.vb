@@ -83,14 +83,6 @@ End Class
 Public Class Curved
     Inherits PanelBase
 
-    Public Sub New()
-        MyBase.New()
-    End Sub
-
-    Public Sub New(ByVal objShape As Object)
-        MyBase.New(objShape)
-    End Sub
-
     Public Sub New(ByVal objFirst As Object, ByVal objSecond As Object)
         MyBase.New(objFirst, objSecond)
     End Sub
