@@ -19,11 +19,7 @@ Public MustInherit Class KitchenTest
     Protected Shared ReadOnly BinFolder As String = AppDomain.CurrentDomain.BaseDirectory
 
     Shared Sub New()
-        ' Under Mono the current user's registry is one folder for every process of the user; the
-        ' tests keep theirs beside them, so that other test runs don't change their settings.
-        Dim tKeyHandler As Type = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
-        Dim fStore = tKeyHandler?.GetField("user_store", BindingFlags.NonPublic Or BindingFlags.Static)
-        If fStore IsNot Nothing Then fStore.SetValue(Nothing, Path.Combine(BinFolder, "registry"))
+        UseOwnRegistry()
     End Sub
 
     Protected Sub New()

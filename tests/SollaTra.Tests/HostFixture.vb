@@ -23,43 +23,6 @@ Public MustInherit Class HostTest
         Return Host.Find(strName)
     End Function
 
-    ''' <summary>The open form of this type, Nothing when none is open.</summary>
-    Protected Shared Function OpenForm(Of T As Form)() As T
-        Application.DoEvents()
-        Return Application.OpenForms.OfType(Of T)().FirstOrDefault()
-    End Function
-
-    ''' <summary>
-    ''' Runs the action and answers the message boxes it shows with their first button; returns
-    ''' the texts they showed.
-    ''' </summary>
-    Protected Shared Function CaptureMessages(ByVal action As Action) As List(Of String)
-        Dim texts As New List(Of String)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If f.GetType().Name = "MessageBoxForm" Then
-                                           texts.Add(GetMessageText(f))
-                                           f.Close()
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-        Try
-            action()
-        Finally
-            timer.Stop()
-            timer.Dispose()
-        End Try
-        Return texts
-    End Function
-
-    Private Shared Function GetMessageText(ByVal f As Form) As String
-        Dim fi = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        If fi Is Nothing Then Return ""
-        Return CStr(fi.GetValue(f))
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not f Is Host.Frame Then f.Close()
