@@ -12,7 +12,5 @@ namespace interop.belvonor
         event _ICut2DXEvents_OnProgressEventHandler OnProgress;
 
         event _ICut2DXEvents_OnFinishEventHandler OnFinish;
-
-        event _ICut2DXEvents_OnAfterManualArrangeEventHandler OnAfterManualArrange;
     }
 }

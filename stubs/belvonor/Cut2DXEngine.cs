@@ -97,12 +97,6 @@ namespace interop.belvonor
             remove { m_Sinks.RemoveAll(sink => sink.m_OnFinishDelegate == value); }
         }
 
-        public event _ICut2DXEvents_OnAfterManualArrangeEventHandler OnAfterManualArrange
-        {
-            add { m_Sinks.Add(new _ICut2DXEvents_SinkHelper { m_OnAfterManualArrangeDelegate = value }); }
-            remove { m_Sinks.RemoveAll(sink => sink.m_OnAfterManualArrangeDelegate == value); }
-        }
-
         #endregion
 
         #region Input
