@@ -75,10 +75,7 @@ Public MustInherit Class KitchenTest
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f Is Host.Frame Then f.Close()
-        Next
-        Host.Stop()
+        StopHost()
         Try
             Directory.Delete(Folder, True)
         Catch ex As Exception

@@ -72,10 +72,7 @@ Public MustInherit Class HostTest
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f Is Host.Frame Then f.Close()
-        Next
-        Host.Stop()
+        StopHost()
         Try
             Directory.Delete(LibraryFolder, True)
         Catch ex As IOException

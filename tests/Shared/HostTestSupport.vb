@@ -4,7 +4,8 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' What the Visual Basic test projects share (each links this file): a registry of their own
-''' under Mono, the open form of a type, and the texts of the message boxes an action shows.
+''' under Mono, the open form of a type, the texts of the message boxes an action shows, and the
+''' end of a test's host.
 ''' </summary>
 Public Module HostTestSupport
 
@@ -54,5 +55,13 @@ Public Module HostTestSupport
         End Try
         Return texts
     End Function
+
+    ''' <summary>Closes every window the test left open and stops the host.</summary>
+    Public Sub StopHost()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not f Is IronCADHost.Host.Frame Then f.Close()
+        Next
+        IronCADHost.Host.Stop()
+    End Sub
 
 End Module

@@ -24,10 +24,7 @@ Public MustInherit Class HostTest
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f Is Host.Frame Then f.Close()
-        Next
-        Host.Stop()
+        StopHost()
     End Sub
 
 End Class
