@@ -20,11 +20,7 @@ Public Class ExportTests
     Private ReadOnly m_strRecord As String
 
     Shared Sub New()
-        ' Under Mono the current user's registry is one folder for every process of the user; these
-        ' tests keep theirs beside them, so that other test runs don't change their settings.
-        Dim tKeyHandler As Type = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
-        Dim fStore = tKeyHandler?.GetField("user_store", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-        If fStore IsNot Nothing Then fStore.SetValue(Nothing, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "registry"))
+        UseOwnRegistry()
     End Sub
 
     Public Sub New()
@@ -45,7 +41,7 @@ Public Class ExportTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Host.Stop()
+        StopHost()
         Registry.CurrentUser.DeleteSubKeyTree(SETTINGS & "\QCAM", False)
         Try
             Directory.Delete(m_strOut, True)
