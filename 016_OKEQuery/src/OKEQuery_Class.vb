@@ -57,6 +57,15 @@ Partial Public Class OKEQuery
     Public Function CreateIniContent(cIZElement As IZElement) As System.Text.StringBuilder
         VerifyLicense(2)
         If m_bValidLicense Then
+            Return CreateIniContentLicensed(cIZElement)
+        Else
+            Return New System.Text.StringBuilder("License not found !")
+        End If
+
+
+    End Function
+    ' The export itself, as the licence check above lets it run.
+    Friend Function CreateIniContentLicensed(cIZElement As IZElement) As System.Text.StringBuilder
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -70,11 +79,6 @@ Partial Public Class OKEQuery
                 ' trace are dropped. Every public member here follows the same pattern.
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        Else
-            Return New System.Text.StringBuilder("License not found !")
-        End If
-
-
     End Function
     ''' <summary>
     ''' With no element the whole page shape is drilled, not just one element.
@@ -82,6 +86,15 @@ Partial Public Class OKEQuery
     Public Sub ApplyDrill(Optional cIZElement As IZElement = Nothing)
         VerifyLicense(1)
         If m_bValidLicense Then
+            ApplyDrillLicensed(cIZElement)
+        Else
+            Throw New System.ApplicationException("License not found !")
+        End If
+
+
+    End Sub
+    ' The command itself, as the licence check above lets it run.
+    Friend Sub ApplyDrillLicensed(Optional cIZElement As IZElement = Nothing)
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -98,15 +111,17 @@ Partial Public Class OKEQuery
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        Else
-            Throw New System.ApplicationException("License not found !")
-        End If
-
-
     End Sub
     Public Sub RemoveDrill(cIZElement As IZElement)
         VerifyLicense(1)
         If m_bValidLicense Then
+            RemoveDrillLicensed(cIZElement)
+        Else
+            Throw New System.ApplicationException("License not found !")
+        End If
+    End Sub
+    ' The command itself, as the licence check above lets it run.
+    Friend Sub RemoveDrillLicensed(cIZElement As IZElement)
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -125,9 +140,6 @@ Partial Public Class OKEQuery
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        Else
-            Throw New System.ApplicationException("License not found !")
-        End If
     End Sub
     ''' <summary>
     ''' Reports the cached result of the last VerifyLicense call and does not check anything itself.
@@ -139,6 +151,13 @@ Partial Public Class OKEQuery
     Public Sub OpenLibrary()
         VerifyLicense(1)
         If m_bValidLicense Then
+            OpenLibraryLicensed()
+        Else
+            Throw New System.ApplicationException("License not found !")
+        End If
+    End Sub
+    ' The command itself, as the licence check above lets it run.
+    Friend Sub OpenLibraryLicensed()
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -149,9 +168,6 @@ Partial Public Class OKEQuery
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        Else
-            Throw New System.ApplicationException("License not found !")
-        End If
     End Sub
     ''' <summary>
     ''' The parameter-level licence (type 0) is enough here, unlike OpenLibrary, which needs type 1.
@@ -159,6 +175,13 @@ Partial Public Class OKEQuery
     Public Sub OpenLibraryMaterial()
         VerifyLicense(0)
         If m_bValidLicense Then
+            OpenLibraryMaterialLicensed()
+        Else
+            Throw New System.ApplicationException("License not found !")
+        End If
+    End Sub
+    ' The command itself, as the licence check above lets it run.
+    Friend Sub OpenLibraryMaterialLicensed()
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -169,9 +192,6 @@ Partial Public Class OKEQuery
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        Else
-            Throw New System.ApplicationException("License not found !")
-        End If
     End Sub
     ''' <summary>
     ''' Plain panels are tested before generic ones. An element that is neither is ignored without
@@ -180,6 +200,13 @@ Partial Public Class OKEQuery
     Public Sub OpenPanelManager(cIZElement As IZElement)
         VerifyLicense(0)
         If m_bValidLicense Then
+            OpenPanelManagerLicensed(cIZElement)
+        Else
+            Throw New System.ApplicationException("License not found !")
+        End If
+    End Sub
+    ' The command itself, as the licence check above lets it run.
+    Friend Sub OpenPanelManagerLicensed(cIZElement As IZElement)
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -198,13 +225,17 @@ Partial Public Class OKEQuery
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        Else
-            Throw New System.ApplicationException("License not found !")
-        End If
     End Sub
     Public Sub CreateGenericPanel(cIZElement As IZElement)
         VerifyLicense(1)
         If m_bValidLicense Then
+            CreateGenericPanelLicensed(cIZElement)
+        Else
+            Throw New System.ApplicationException("License not found !")
+        End If
+    End Sub
+    ' The command itself, as the licence check above lets it run.
+    Friend Sub CreateGenericPanelLicensed(cIZElement As IZElement)
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -217,9 +248,6 @@ Partial Public Class OKEQuery
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        Else
-            Throw New System.ApplicationException("License not found !")
-        End If
     End Sub
     ''' <summary>
     ''' Negative members are error codes. Exception is also returned for a recognised panel whose
@@ -455,6 +483,11 @@ Uscita:
     Public Sub HighlightOikemaPanelBorder(cIZElement As IZElement, iIndex As Integer)
         VerifyLicense(1)
         If m_bValidLicense Then
+            HighlightOikemaPanelBorderLicensed(cIZElement, iIndex)
+        End If
+    End Sub
+    ' The command itself, as the licence check above lets it run.
+    Friend Sub HighlightOikemaPanelBorderLicensed(cIZElement As IZElement, iIndex As Integer)
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -485,7 +518,6 @@ Uscita:
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        End If
     End Sub
     ''' <summary>
     ''' dOverDimensions needs three entries, in L, H, S order. Returns False without an exception
@@ -495,6 +527,13 @@ Uscita:
         Dim iReturnCode As Boolean = False
         VerifyLicense(0)
         If m_bValidLicense Then
+            iReturnCode = setOikemaPanelInfoLicensed(cIZElement, iGrainDirection, strCategory, strExternalCode, strMaterial, dOverDimensions, bApplyTexture)
+        End If
+        Return iReturnCode
+    End Function
+    ' The command itself, as the licence check above lets it run.
+    Friend Function setOikemaPanelInfoLicensed(cIZElement As IZElement, iGrainDirection As Integer, strCategory As String, strExternalCode As String, strMaterial As String, dOverDimensions As Double(), bApplyTexture As Boolean) As Boolean
+        Dim iReturnCode As Boolean = False
             Try
                 'retrieve reference to active page
                 Dim oPage As Object = m_objApp.ActivePage
@@ -539,7 +578,6 @@ Uscita:
             Catch ex As Exception
                 Throw New System.ApplicationException(ex.Message)
             End Try
-        End If
 Uscita:
         Return iReturnCode
     End Function
