@@ -1,0 +1,102 @@
+Imports System.Windows.Forms
+Imports DordaTra
+
+''' <summary>
+''' The licence-gated commands, run as the licence check lets them run (the work each check
+''' guards), and setOikemaPanelBorderInfo, whose result is not checked.
+''' </summary>
+Public Class CommandTests
+    Implements IDisposable
+
+    Private ReadOnly host As New SampleHost()
+    Private ReadOnly q As New OKEQuery.OKEQuery()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        host.Dispose()
+    End Sub
+
+    ''' <summary>Runs a command that opens a modal window; the window is closed with the result given, and its title returned.</summary>
+    Private Shared Function RunAndClose(command As Action, result As DialogResult) As String
+        Dim title As String = Nothing
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each frm As Form In Application.OpenForms
+                                       If frm.Modal Then
+                                           title = frm.Text
+                                           timer.Stop()
+                                           frm.DialogResult = result
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            command()
+        Finally
+            timer.Dispose()
+        End Try
+        Return title
+    End Function
+
+    <Fact>
+    Public Sub OpenLibraryMaterialShowsTheMaterialWindow()
+        Assert.Equal("Materials", RunAndClose(Sub() q.OpenLibraryMaterialLicensed(), DialogResult.Cancel))
+    End Sub
+
+    <Fact>
+    Public Sub OpenPanelManagerEditsThePanelOfEitherKind()
+        Assert.Equal("Panel", RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El(2)), DialogResult.OK))
+        Assert.Equal("Panel", RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El(6)), DialogResult.OK))
+        ' neither kind of panel: nothing opens
+        Assert.Null(RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El(9)), DialogResult.OK))
+    End Sub
+
+    <Fact>
+    Public Sub CreateGenericPanelTurnsAPartIntoOne()
+        q.CreateGenericPanelLicensed(host.El(9))
+        Assert.Equal(OKEQuery.OKEQuery.OikemaElementType.GenericPanel, q.getOikemaElementType(host.El(9)))
+        Assert.NotNull(host.El(9).AttributeMgr.GetAttributeSet("OKEPanelloGeneric"))
+    End Sub
+
+    <Fact>
+    Public Sub SetPanelInfoWritesTheSetOverdimsInLHSOrder()
+        Assert.True(q.setOikemaPanelInfoLicensed(host.El(2), 2, "Woods", "WAL-18", "Walnut", {1.0, 2.0, 3.5}, True))
+        Dim grain As Integer, code As String = "", material As String = "", refParam As Integer
+        Dim overDims(2) As Double
+        Assert.True(q.getOikemaPanelInfo(host.El(2), grain, code, material, refParam, overDims))
+        Assert.Equal(2, grain)
+        Assert.Equal("WAL-18", code)
+        Assert.Equal("Walnut", material)
+        ' written L, H, S; read H, L, S
+        Assert.Equal({2.0, 1.0, 3.5}, overDims)
+
+        Assert.True(q.setOikemaPanelInfoLicensed(host.El(6), 0, "Boards", "MDF-4", "MDF", {0.5, 0, 0}, False))
+        Assert.Equal("MDF", host.Attr(6, "OKEPanelloGeneric", "Material"))
+        Assert.False(q.setOikemaPanelInfoLicensed(host.El(9), 0, "Boards", "MDF-4", "MDF", {0, 0, 0}, False))
+    End Sub
+
+    <Fact>
+    Public Sub HighlightBorderTakesAOneBasedIndex()
+        Dim before As Integer = host.El(2).Shape.UpdateCount
+        q.HighlightOikemaPanelBorderLicensed(host.El(2), 3)
+        Assert.True(host.El(2).Shape.UpdateCount > before)
+        q.HighlightOikemaPanelBorderLicensed(host.El(6), 0)
+    End Sub
+
+    <Fact>
+    Public Sub SetBorderInfoWritesTheFourBorders()
+        Assert.True(q.setOikemaPanelBorderInfo(host.El(3), "Edges", {"ABS-2", "", "ABS-1", "ABS-1"}, {"ABS White", "", "ABS White", ""}, {2, 0, 1, 1}, -1))
+        Dim cats() As String = Nothing, mats() As String = Nothing, codes() As String = Nothing, th() As Double = Nothing
+        Assert.True(q.getOikemaPanelBorderInfo(host.El(3), cats, mats, codes, th))
+        ' a border needs both code and material
+        Assert.Equal({"ABS-2", Nothing, "ABS-1", Nothing}, codes)
+        Assert.Equal({2.0, 0, 1.0, 0}, th)
+
+        ' a side of 0 or more becomes the reference border, a negative one leaves it
+        Assert.True(q.setOikemaPanelBorderInfo(host.El(2), "Edges", {"", "", "", ""}, {"", "", "", ""}, {0, 0, 0, 0}, -1))
+        Assert.Equal(1, q.getOikemaPanelBorderSide(host.El(2)))
+        Assert.False(q.getOikemaPanelBorderInfo(host.El(2), cats, mats, codes, th))
+        Assert.True(q.setOikemaPanelBorderInfo(host.El(2), "Edges", {"", "", "", ""}, {"", "", "", ""}, {0, 0, 0, 0}, 2))
+        Assert.Equal(2, q.getOikemaPanelBorderSide(host.El(2)))
+    End Sub
+End Class

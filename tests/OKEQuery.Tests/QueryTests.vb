@@ -1,0 +1,146 @@
+Imports DordaTra
+Imports OKEQuery.OKEQuery
+
+''' <summary>The queries that need no licence, on the sample scene.</summary>
+Public Class QueryTests
+    Implements IDisposable
+
+    Private ReadOnly host As New SampleHost()
+    Private ReadOnly q As New OKEQuery.OKEQuery()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        host.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ConstructorWithoutRunningHostThrows()
+        host.Dispose()
+        Dim ex = Assert.Throws(Of ApplicationException)(Function() New OKEQuery.OKEQuery())
+        Assert.Equal("Impossible to get a reference to the IronCAD", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub ElementTypeFollowsTheShapeMarkers()
+        Assert.Equal(OikemaElementType.Cabinet, q.getOikemaElementType(host.El(1)))
+        Assert.Equal(OikemaElementType.Panel, q.getOikemaElementType(host.El(2)))
+        Assert.Equal(OikemaElementType.Panel, q.getOikemaElementType(host.El(3)))
+        Assert.Equal(OikemaElementType.GenericPanel, q.getOikemaElementType(host.El(6)))
+        Assert.Equal(OikemaElementType.AssemblyHardware, q.getOikemaElementType(host.El(7)))
+        Assert.Equal(OikemaElementType.Hardware, q.getOikemaElementType(host.El(8)))
+        Assert.Equal(OikemaElementType.None, q.getOikemaElementType(host.El(9)))
+    End Sub
+
+    <Fact>
+    Public Sub PROPanelXTIsACabinetOnAGroupAndAPanelOnAPart()
+        host.Vars(1).Variable(EyeVariableComponentVariables.triName, 1).Value = "PROPanelXT"
+        host.Vars(2).Variable(EyeVariableComponentVariables.triName, 1).Value = "PROPanelXT"
+        Assert.Equal(OikemaElementType.Cabinet, q.getOikemaElementType(host.El(1)))
+        Assert.Equal(OikemaElementType.Panel, q.getOikemaElementType(host.El(2)))
+        ' the hardware markers are exact names
+        host.Vars(8).Variable(EyeVariableComponentVariables.triName, 1).Value = "HWComponent2"
+        Assert.Equal(OikemaElementType.None, q.getOikemaElementType(host.El(8)))
+    End Sub
+
+    <Fact>
+    Public Sub HardwareTypeComesFromTheAssemblyNumber()
+        Assert.Equal(OikemaHardwareType.Cosmetic, q.getOikemaHardwareType(host.El(7)))
+        host.Vars(7).Variable(EyeVariableComponentVariables.triNumber, 1).Value = 0
+        Assert.Equal(OikemaHardwareType.Structural, q.getOikemaHardwareType(host.El(7)))
+        Assert.Equal(OikemaHardwareType.NotValid, q.getOikemaHardwareType(host.El(8)))
+        Assert.Equal(OikemaHardwareType.NotValid, q.getOikemaHardwareType(host.El(2)))
+    End Sub
+
+    <Fact>
+    Public Sub OrientationFollowsThePanelRotation()
+        Assert.Equal(OikemaPanelOrientation.Lateral, q.GetOikemaPanelOrientation(host.El(2)))
+        Assert.Equal(OikemaPanelOrientation.Front, q.GetOikemaPanelOrientation(host.El(3)))
+        Assert.Equal(OikemaPanelOrientation.Top, q.GetOikemaPanelOrientation(host.El(4)))
+        Assert.Equal(OikemaPanelOrientation.TopInclined, q.GetOikemaPanelOrientation(host.El(5)))
+        Assert.Equal(OikemaPanelOrientation.NotValidElement, q.GetOikemaPanelOrientation(host.El(6)))
+    End Sub
+
+    <Theory>
+    <InlineData(0, 0, 1, 30, OikemaPanelOrientation.Lateral)>
+    <InlineData(0, 0, -1, 60, OikemaPanelOrientation.Front)>
+    <InlineData(0, 0, 1, 90, OikemaPanelOrientation.Exception)>
+    <InlineData(1, 0, 0, 90, OikemaPanelOrientation.Exception)>
+    Public Sub OrientationRulesOnAxisAndAngle(x As Double, y As Double, z As Double, angle As Double, expected As OikemaPanelOrientation)
+        host.El(2).SetPositionTransform(HostScene.Component.AxisAngleMatrix(x, y, z, angle))
+        Assert.Equal(expected, q.GetOikemaPanelOrientation(host.El(2)))
+    End Sub
+
+    <Fact>
+    Public Sub PanelInfoReadsTheSetsOverdimsInHLSOrder()
+        Dim grain As Integer, code As String = "", material As String = "", refParam As Integer = 0
+        Dim overDims(2) As Double
+        Assert.True(q.getOikemaPanelInfo(host.El(2), grain, code, material, refParam, overDims))
+        Assert.Equal(1, grain)
+        Assert.Equal("OAK-18", code)
+        Assert.Equal("Oak", material)
+        Assert.Equal(1, refParam)
+        Assert.Equal({2.5, 1.5, 0.0}, overDims)
+
+        refParam = 7
+        Assert.True(q.getOikemaPanelInfo(host.El(6), grain, code, material, refParam, overDims))
+        Assert.Equal(2, grain)
+        Assert.Equal("HDF-4", code)
+        Assert.Equal(7, refParam)
+        Assert.False(q.getOikemaPanelInfo(host.El(9), grain, code, material, refParam, overDims))
+    End Sub
+
+    <Fact>
+    Public Sub BorderSideIsReadAndWrittenInVariableAndAttribute()
+        Assert.Equal(1, q.getOikemaPanelBorderSide(host.El(2)))
+        Assert.True(q.SetOikemaPanelBorderSide(host.El(2), 3))
+        Assert.Equal(3, host.Vars(2).Variable(EyeVariableComponentVariables.triNumber, 121).Value)
+        Assert.Equal(3, q.getOikemaPanelBorderSide(host.El(2)))
+        ' a generic panel always reports -1, whatever it holds
+        Assert.True(q.SetOikemaPanelBorderSide(host.El(6), 2))
+        Assert.Equal(2, host.Attr(6, "OKEPanelloGeneric", "IDBorderRef"))
+        Assert.Equal(-1, q.getOikemaPanelBorderSide(host.El(6)))
+        ' neither kind of panel
+        Assert.False(q.SetOikemaPanelBorderSide(host.El(9), 2))
+        Assert.Equal(0, q.getOikemaPanelBorderSide(host.El(9)))
+    End Sub
+
+    <Fact>
+    Public Sub BorderInfoListsTheActiveBorders()
+        Dim cats() As String = Nothing, mats() As String = Nothing, codes() As String = Nothing, th() As Double = Nothing
+        Assert.True(q.getOikemaPanelBorderInfo(host.El(2), cats, mats, codes, th))
+        Assert.Equal("ABS-2", codes(0))
+        Assert.Null(codes(1))
+        Assert.Equal("ABS-1", codes(2))
+        Assert.Equal(2.0, th(0))
+        Assert.Equal(1.0, th(2))
+        Assert.Equal("Edges", cats(0))
+        Assert.Equal("ABS Oak", mats(2))
+        ' the door has no border
+        Assert.False(q.getOikemaPanelBorderInfo(host.El(3), cats, mats, codes, th))
+    End Sub
+
+    <Fact>
+    Public Sub CoverInfoReadsTheActiveCovers()
+        Dim codes() As String = Nothing, th() As Double = Nothing
+        Assert.True(q.getOikemaPanelCoverInfo(host.El(2), codes, th))
+        Assert.Equal({"HPL-WHITE", Nothing}, codes)
+        Assert.Equal({0.8, 0.0}, th)
+        Assert.False(q.getOikemaPanelCoverInfo(host.El(9), codes, th))
+    End Sub
+
+    <Fact>
+    Public Sub FileNameJoinsNameAndId()
+        Assert.Equal("Side_2", q.getOikemaElementFileName(host.El(2), 0, ""))
+    End Sub
+
+    <Fact>
+    Public Sub CNCFeaturesCountTheSubtractions()
+        Assert.Equal(2, q.getCNCFeaturesFromPanel(host.El(2)))
+        Assert.Equal(0, q.getCNCFeaturesFromPanel(host.El(7)))
+    End Sub
+
+    <Fact>
+    Public Sub HardwareCodeIsTheBOMPartNumber()
+        Assert.Equal("HNG-110", q.getOikemaHWExternalCode(host.El(7)))
+        Assert.Equal("HNG-CUP", q.getOikemaHWExternalCode(host.El(8)))
+    End Sub
+End Class

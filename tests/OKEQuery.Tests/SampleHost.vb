@@ -1,0 +1,46 @@
+Imports System.IO
+Imports HostScene
+Imports interop.ValvaVik
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The host stand-in running the sample scene (a cabinet with panels and a hinge): it registers
+''' its application as the running host, which the query layer's constructor finds through
+''' GetObject.
+''' </summary>
+Friend Class SampleHost
+    Implements IDisposable
+
+    Public ReadOnly App As SceneApp
+    Public ReadOnly Doc As SceneDoc
+
+    Public Sub New()
+        App = New SceneApp()
+        Doc = App.AddDocument(SceneXml.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cabinet.scene.xml")))
+        RunningObjects.Register("IronCAD.Application", App)
+    End Sub
+
+    Public Function El(id As Integer) As SceneElement
+        Return Doc.Find(id)
+    End Function
+
+    ''' <summary>The first variable component of the element's shape (markers and numbers).</summary>
+    Public Function Vars(id As Integer) As Object
+        Return El(id).Shape.Components(DordaTra.EyeShapeComponentTypes.triVariable).Item(1)
+    End Function
+
+    Public Function Attr(id As Integer, setName As String, name As String) As Object
+        Dim cSet As IZAttributeSet = El(id).AttributeMgr.GetAttributeSet(setName)
+        If cSet Is Nothing Then Return Nothing
+        Try
+            Return cSet.Item(name).AttributeValue
+        Catch ex As ArgumentException
+            Return Nothing
+        End Try
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RunningObjects.Revoke("IronCAD.Application")
+    End Sub
+End Class
