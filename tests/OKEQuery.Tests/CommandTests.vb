@@ -45,58 +45,58 @@ Public Class CommandTests
 
     <Fact>
     Public Sub OpenPanelManagerEditsThePanelOfEitherKind()
-        Assert.Equal("Panel", RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El(2)), DialogResult.OK))
-        Assert.Equal("Panel", RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El(6)), DialogResult.OK))
+        Assert.Equal("Panel", RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El("Side")), DialogResult.OK))
+        Assert.Equal("Panel", RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El("Back")), DialogResult.OK))
         ' neither kind of panel: nothing opens
-        Assert.Null(RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El(9)), DialogResult.OK))
+        Assert.Null(RunAndClose(Sub() q.OpenPanelManagerLicensed(host.El("Block")), DialogResult.OK))
     End Sub
 
     <Fact>
     Public Sub CreateGenericPanelTurnsAPartIntoOne()
-        q.CreateGenericPanelLicensed(host.El(9))
-        Assert.Equal(OKEQuery.OKEQuery.OikemaElementType.GenericPanel, q.getOikemaElementType(host.El(9)))
-        Assert.NotNull(host.El(9).AttributeMgr.GetAttributeSet("OKEPanelloGeneric"))
+        q.CreateGenericPanelLicensed(host.El("Block"))
+        Assert.Equal(OKEQuery.OKEQuery.OikemaElementType.GenericPanel, q.getOikemaElementType(host.El("Block")))
+        Assert.NotNull(host.El("Block").AttributeMgr.GetAttributeSet("OKEPanelloGeneric"))
     End Sub
 
     <Fact>
     Public Sub SetPanelInfoWritesTheSetOverdimsInLHSOrder()
-        Assert.True(q.setOikemaPanelInfoLicensed(host.El(2), 2, "Woods", "WAL-18", "Walnut", {1.0, 2.0, 3.5}, True))
+        Assert.True(q.setOikemaPanelInfoLicensed(host.El("Side"), 2, "Woods", "WAL-18", "Walnut", {1.0, 2.0, 3.5}, True))
         Dim grain As Integer, code As String = "", material As String = "", refParam As Integer
         Dim overDims(2) As Double
-        Assert.True(q.getOikemaPanelInfo(host.El(2), grain, code, material, refParam, overDims))
+        Assert.True(q.getOikemaPanelInfo(host.El("Side"), grain, code, material, refParam, overDims))
         Assert.Equal(2, grain)
         Assert.Equal("WAL-18", code)
         Assert.Equal("Walnut", material)
         ' written L, H, S; read H, L, S
         Assert.Equal({2.0, 1.0, 3.5}, overDims)
 
-        Assert.True(q.setOikemaPanelInfoLicensed(host.El(6), 0, "Boards", "MDF-4", "MDF", {0.5, 0, 0}, False))
-        Assert.Equal("MDF", host.Attr(6, "OKEPanelloGeneric", "Material"))
-        Assert.False(q.setOikemaPanelInfoLicensed(host.El(9), 0, "Boards", "MDF-4", "MDF", {0, 0, 0}, False))
+        Assert.True(q.setOikemaPanelInfoLicensed(host.El("Back"), 0, "Boards", "MDF-4", "MDF", {0.5, 0, 0}, False))
+        Assert.Equal("MDF", host.Attr("Back", "OKEPanelloGeneric", "Material"))
+        Assert.False(q.setOikemaPanelInfoLicensed(host.El("Block"), 0, "Boards", "MDF-4", "MDF", {0, 0, 0}, False))
     End Sub
 
     <Fact>
     Public Sub HighlightBorderTakesAOneBasedIndex()
-        Dim before As Integer = host.El(2).Shape.UpdateCount
-        q.HighlightOikemaPanelBorderLicensed(host.El(2), 3)
-        Assert.True(host.El(2).Shape.UpdateCount > before)
-        q.HighlightOikemaPanelBorderLicensed(host.El(6), 0)
+        Dim before As Integer = host.El("Side").Shape.UpdateCount
+        q.HighlightOikemaPanelBorderLicensed(host.El("Side"), 3)
+        Assert.True(host.El("Side").Shape.UpdateCount > before)
+        q.HighlightOikemaPanelBorderLicensed(host.El("Back"), 0)
     End Sub
 
     <Fact>
     Public Sub SetBorderInfoWritesTheFourBorders()
-        Assert.True(q.setOikemaPanelBorderInfo(host.El(3), "Edges", {"ABS-2", "", "ABS-1", "ABS-1"}, {"ABS White", "", "ABS White", ""}, {2, 0, 1, 1}, -1))
+        Assert.True(q.setOikemaPanelBorderInfo(host.El("Door"), "Edges", {"ABS-2", "", "ABS-1", "ABS-1"}, {"ABS White", "", "ABS White", ""}, {2, 0, 1, 1}, -1))
         Dim cats() As String = Nothing, mats() As String = Nothing, codes() As String = Nothing, th() As Double = Nothing
-        Assert.True(q.getOikemaPanelBorderInfo(host.El(3), cats, mats, codes, th))
+        Assert.True(q.getOikemaPanelBorderInfo(host.El("Door"), cats, mats, codes, th))
         ' a border needs both code and material
         Assert.Equal({"ABS-2", Nothing, "ABS-1", Nothing}, codes)
         Assert.Equal({2.0, 0, 1.0, 0}, th)
 
         ' a side of 0 or more becomes the reference border, a negative one leaves it
-        Assert.True(q.setOikemaPanelBorderInfo(host.El(2), "Edges", {"", "", "", ""}, {"", "", "", ""}, {0, 0, 0, 0}, -1))
-        Assert.Equal(1, q.getOikemaPanelBorderSide(host.El(2)))
-        Assert.False(q.getOikemaPanelBorderInfo(host.El(2), cats, mats, codes, th))
-        Assert.True(q.setOikemaPanelBorderInfo(host.El(2), "Edges", {"", "", "", ""}, {"", "", "", ""}, {0, 0, 0, 0}, 2))
-        Assert.Equal(2, q.getOikemaPanelBorderSide(host.El(2)))
+        Assert.True(q.setOikemaPanelBorderInfo(host.El("Side"), "Edges", {"", "", "", ""}, {"", "", "", ""}, {0, 0, 0, 0}, -1))
+        Assert.Equal(1, q.getOikemaPanelBorderSide(host.El("Side")))
+        Assert.False(q.getOikemaPanelBorderInfo(host.El("Side"), cats, mats, codes, th))
+        Assert.True(q.setOikemaPanelBorderInfo(host.El("Side"), "Edges", {"", "", "", ""}, {"", "", "", ""}, {0, 0, 0, 0}, 2))
+        Assert.Equal(2, q.getOikemaPanelBorderSide(host.El("Side")))
     End Sub
 End Class

@@ -14,21 +14,21 @@ Public Class LicenceTests
 
     <Fact>
     Public Sub GatedCommandsRefuseWithoutLicence()
-        Assert.Equal("License not found !", q.CreateIniContent(host.El(2)).ToString())
+        Assert.Equal("License not found !", q.CreateIniContent(host.El("Side")).ToString())
         Dim commands As Action() = {
-            Sub() q.ApplyDrill(host.El(2)),
-            Sub() q.RemoveDrill(host.El(2)),
+            Sub() q.ApplyDrill(host.El("Side")),
+            Sub() q.RemoveDrill(host.El("Side")),
             Sub() q.OpenLibrary(),
             Sub() q.OpenLibraryMaterial(),
-            Sub() q.OpenPanelManager(host.El(2)),
-            Sub() q.CreateGenericPanel(host.El(9))}
-        For Each command In commands
-            Assert.Equal("License not found !", Assert.Throws(Of ApplicationException)(command).Message)
+            Sub() q.OpenPanelManager(host.El("Side")),
+            Sub() q.CreateGenericPanel(host.El("Block"))}
+        For Each gated In commands
+            Assert.Equal("License not found !", Assert.Throws(Of ApplicationException)(gated).Message)
         Next
-        q.HighlightOikemaPanelBorder(host.El(2), 1)
-        Assert.False(q.setOikemaPanelInfo(host.El(2), 2, "Woods", "WAL-18", "Walnut", {1, 2, 3}, True))
-        Assert.Equal("Oak", host.Attr(2, "OKEPanello", "Material"))
-        Assert.Equal(OKEQuery.OKEQuery.OikemaElementType.None, q.getOikemaElementType(host.El(9)))
+        q.HighlightOikemaPanelBorder(host.El("Side"), 1)
+        Assert.False(q.setOikemaPanelInfo(host.El("Side"), 2, "Woods", "WAL-18", "Walnut", {1, 2, 3}, True))
+        Assert.Equal("Oak", host.Attr("Side", "OKEPanello", "Material"))
+        Assert.Equal(OKEQuery.OKEQuery.OikemaElementType.None, q.getOikemaElementType(host.El("Block")))
         Assert.False(q.IsOikemaLicensed())
     End Sub
 

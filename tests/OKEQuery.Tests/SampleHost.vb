@@ -21,17 +21,17 @@ Friend Class SampleHost
         RunningObjects.Register("IronCAD.Application", App)
     End Sub
 
-    Public Function El(id As Integer) As SceneElement
-        Return Doc.Find(id)
+    Public Function El(name As String) As SceneElement
+        Return Doc.FindByName(name)
     End Function
 
     ''' <summary>The first variable component of the element's shape (markers and numbers).</summary>
-    Public Function Vars(id As Integer) As Object
-        Return El(id).Shape.Components(DordaTra.EyeShapeComponentTypes.triVariable).Item(1)
+    Public Function Vars(name As String) As Object
+        Return El(name).Shape.Components(DordaTra.EyeShapeComponentTypes.triVariable).Item(1)
     End Function
 
-    Public Function Attr(id As Integer, setName As String, name As String) As Object
-        Dim cSet As IZAttributeSet = El(id).AttributeMgr.GetAttributeSet(setName)
+    Public Function Attr(elName As String, setName As String, name As String) As Object
+        Dim cSet As IZAttributeSet = El(elName).AttributeMgr.GetAttributeSet(setName)
         If cSet Is Nothing Then Return Nothing
         Try
             Return cSet.Item(name).AttributeValue
