@@ -1,28 +1,24 @@
 Imports System.IO
 Imports HostScene
+Imports IronCADHost
 Imports interop.ValvaVik
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The host stand-in running the sample scene (a cabinet with panels and a hinge): it registers
-''' its application as the running host, which the query layer's constructor finds through
-''' GetObject.
+''' The host stand-in started on the sample scene (a cabinet with panels and a hinge): it
+''' registers its application as the running host, which the query layer's constructor finds
+''' through GetObject.
 ''' </summary>
 Friend Class SampleHost
     Implements IDisposable
 
-    Public ReadOnly App As SceneApp
-    Public ReadOnly Doc As SceneDoc
-
     Public Sub New()
-        App = New SceneApp()
-        Doc = App.AddDocument(SceneXml.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cabinet.scene.xml")))
-        RunningObjects.Register("IronCAD.Application", App)
+        Host.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cabinet.scene.xml"))
     End Sub
 
     Public Function El(name As String) As SceneElement
-        Return Doc.FindByName(name)
+        Return Host.Find(name)
     End Function
 
     ''' <summary>The first variable component of the element's shape (markers and numbers).</summary>
@@ -41,6 +37,6 @@ Friend Class SampleHost
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        RunningObjects.Revoke("IronCAD.Application")
+        Host.Stop()
     End Sub
 End Class
