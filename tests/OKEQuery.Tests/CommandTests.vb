@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports DordaTra
+Imports IronCADHost
 
 ''' <summary>
 ''' The licence-gated commands, run as the licence check lets them run (the work each check
@@ -37,6 +38,26 @@ Public Class CommandTests
         End Try
         Return title
     End Function
+
+    <Fact>
+    Public Sub ApplyDrillCutsTheHingeHoleAndRemoveDrillTakesItOut()
+        Assert.Equal(2, q.getCNCFeaturesFromPanel(host.El("Side")))
+        q.ApplyDrillLicensed(host.El("Cabinet"))
+        Assert.Equal(3, q.getCNCFeaturesFromPanel(host.El("Side")))
+        Assert.Contains(host.El("Side").Children, Function(f) f.Name.StartsWith("HOLE_HWDRILL"))
+        Assert.Equal(0, q.getCNCFeaturesFromPanel(host.El("Door")))
+
+        Dim updates As Integer = Host.Doc.Page.UpdateCount
+        q.RemoveDrillLicensed(host.El("Cabinet"))
+        Assert.Equal(2, q.getCNCFeaturesFromPanel(host.El("Side")))
+        Assert.True(Host.Doc.Page.UpdateCount > updates)
+        ' the set that marks the removal lives only while it runs
+        Assert.Null(Host.App.AttributeMgr.GetAttributeSet("DRILL_IS_ACTIVE"))
+
+        ' with no element the whole page is drilled
+        q.ApplyDrillLicensed()
+        Assert.Equal(3, q.getCNCFeaturesFromPanel(host.El("Side")))
+    End Sub
 
     <Fact>
     Public Sub OpenLibraryMaterialShowsTheMaterialWindow()
