@@ -1,6 +1,5 @@
 Imports System.Windows.Forms
 Imports DordaTra
-Imports IronCADHost
 
 ''' <summary>
 ''' The licence-gated commands, run as the licence check lets them run (the work each check
@@ -40,6 +39,21 @@ Public Class CommandTests
     End Function
 
     <Fact>
+    Public Sub CreateIniContentIsTheCAMExportOfThePart()
+        Dim text As String = q.CreateIniContentLicensed(host.El("Side")).ToString()
+        Assert.Contains("# Element Name  : Side", text)
+    End Sub
+
+    <Fact>
+    Public Sub OpenLibraryOpensTheLibraryManager()
+        q.OpenLibraryLicensed()
+        Dim frm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "dlgLibraryMgr")
+        Assert.NotNull(frm)
+        Assert.True(frm.Visible)
+        frm.Close()
+    End Sub
+
+    <Fact>
     Public Sub ApplyDrillCutsTheHingeHoleAndRemoveDrillTakesItOut()
         Assert.Equal(2, q.getCNCFeaturesFromPanel(host.El("Side")))
         q.ApplyDrillLicensed(host.El("Cabinet"))
@@ -47,12 +61,12 @@ Public Class CommandTests
         Assert.Contains(host.El("Side").Children, Function(f) f.Name.StartsWith("HOLE_HWDRILL"))
         Assert.Equal(0, q.getCNCFeaturesFromPanel(host.El("Door")))
 
-        Dim updates As Integer = Host.Doc.Page.UpdateCount
+        Dim updates As Integer = IronCADHost.Host.Doc.Page.UpdateCount
         q.RemoveDrillLicensed(host.El("Cabinet"))
         Assert.Equal(2, q.getCNCFeaturesFromPanel(host.El("Side")))
-        Assert.True(Host.Doc.Page.UpdateCount > updates)
+        Assert.True(IronCADHost.Host.Doc.Page.UpdateCount > updates)
         ' the set that marks the removal lives only while it runs
-        Assert.Null(Host.App.AttributeMgr.GetAttributeSet("DRILL_IS_ACTIVE"))
+        Assert.Null(IronCADHost.Host.App.AttributeMgr.GetAttributeSet("DRILL_IS_ACTIVE"))
 
         ' with no element the whole page is drilled
         q.ApplyDrillLicensed()
