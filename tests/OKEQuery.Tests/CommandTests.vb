@@ -1,5 +1,4 @@
 Imports System.Windows.Forms
-Imports DordaTra
 
 ''' <summary>
 ''' The licence-gated commands, run as the licence check lets them run (the work each check
