@@ -14,6 +14,7 @@ Friend Class SampleHost
     Implements IDisposable
 
     Public Sub New()
+        UseOwnRegistry()
         Host.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cabinet.scene.xml"))
     End Sub
 
