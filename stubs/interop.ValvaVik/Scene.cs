@@ -299,7 +299,8 @@ namespace HostScene
     {
         private readonly List<KeyValuePair<string, object>> props = new List<KeyValuePair<string, object>>();
         public int PropertyCount => props.Count;
-        public string GetPropertyNameAtIndex(int index) => props[index].Key;
+        /// <summary>Counts from 1 to PropertyCount, as the callers loop.</summary>
+        public string GetPropertyNameAtIndex(int index) => props[index - 1].Key;
         public IEnumerable<KeyValuePair<string, object>> All => props;
         public object this[string name]
         {

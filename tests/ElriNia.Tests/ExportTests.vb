@@ -233,6 +233,7 @@ Public Class ExportTests
         AssertSection(lines, "[DATIASSEMBLAGGIO]", "ParteNumero|CAB-600", "Descrizione|Base cabinet 600", "PathImmagine|")
         AssertSection(lines, "[DATIGENERALI]", "ParteNumero|SIDE-L", "Descrizione|Left side", "GARDENIA_ID|P1",
                       "GARDENIA_IDCODE|P1-SL", "Num_RIP|2")
+        Assert.Contains("Title|Kitchen 2026", lines)
         Assert.Contains("Client|Casa Bianchi", lines)
         AssertSection(lines, "[DATIAGGIUNTIVI]", "NElementi|1", "Custom2|Finish|Matt")
         ' The panel, its covers and the two active borders of four.
