@@ -113,6 +113,8 @@ namespace HostScene
     {
         public Dictionary<EyeShapeComponentTypes, List<Component>> Components { get; } = new Dictionary<EyeShapeComponentTypes, List<Component>>();
         public string SystemName { get; set; }
+        /// <summary>The shape type the scene file gives (a multi-hole feature is a compound shape), or null.</summary>
+        public EyeShapeTypes? Type { get; set; }
         // The stand-in's bodies measure in metres, as Parasolid bodies do (the hardware placement
         // scales Parasolid body positions by 1000 and ACIS ones by 10): shapes are Parasolid shapes.
         public int KernelType { get; set; } = (int)EyeShapeKernelTypes.triParasolid;
@@ -125,7 +127,7 @@ namespace HostScene
 
         public ShapeData Clone()
         {
-            var c = new ShapeData { SystemName = SystemName, KernelType = KernelType };
+            var c = new ShapeData { SystemName = SystemName, KernelType = KernelType, Type = Type };
             foreach (var kv in Components) c.Components[kv.Key] = kv.Value.Select(x => x.Clone()).ToList();
             return c;
         }
@@ -156,6 +158,7 @@ namespace HostScene
         {
             get
             {
+                if (Element.ShapeData?.Type != null) return Element.ShapeData.Type.Value;
                 if (Element.IsPart) return EyeShapeTypes.triCompoundShape;
                 if (Element.ElementType == eZElementType.Z_ELEMENT_FEATURE) return EyeShapeTypes.triExtrudeShape;
                 if (Element.ElementType == eZElementType.Z_ELEMENT_WIRE || Element.ElementType == eZElementType.Z_ELEMENT_WIRE_PART) return EyeShapeTypes.triProfileShape;
@@ -163,17 +166,22 @@ namespace HostScene
             }
         }
 
-        /// <summary>The components of one kind. Position and size-box always have one, group shapes (the scene's included) their group.</summary>
+        /// <summary>The components of one kind. Position and size-box always have one, group shapes (the scene's included) their group,
+        /// swept features (extrude, turn, sweep) their profile and sweep.</summary>
         public ComponentList Components(EyeShapeComponentTypes kind)
         {
             var list = Data.Of(kind);
             if (list.Count == 0 && (kind == EyeShapeComponentTypes.triPosition || kind == EyeShapeComponentTypes.triSizeBox
                 || kind == EyeShapeComponentTypes.triHistory || kind == EyeShapeComponentTypes.triShapeFinish
-                || kind == EyeShapeComponentTypes.triGroup && Type == EyeShapeTypes.triGroupShape))
+                || kind == EyeShapeComponentTypes.triGroup && Type == EyeShapeTypes.triGroupShape
+                || (kind == EyeShapeComponentTypes.triProfile || kind == EyeShapeComponentTypes.triSweep) && IsSweptFeature))
                 list.Add(new Component(kind));
             foreach (var c in list) c.Owner = this;
             return new ComponentList(this, kind, list);
         }
+
+        internal bool IsSweptFeature => Element.ElementType == eZElementType.Z_ELEMENT_FEATURE
+            && (Type == EyeShapeTypes.triExtrudeShape || Type == EyeShapeTypes.triTurnShape || Type == EyeShapeTypes.triGeneralSweepShape);
 
         public int UpdateCount { get; private set; }
         public void Update() { UpdateCount++; if (Element.Doc != null) Element.Doc.Modified = true; }
@@ -309,6 +317,11 @@ namespace HostScene
                 return new VariableSlot(store, () => PositionValue(e, k), v => SetPositionValue(e, k, Convert.ToDouble(v)));
             if (e != null && Kind == EyeShapeComponentTypes.triSizeBox && k >= 1 && k <= 3 && e.Size != null)
                 return new VariableSlot(store, () => e.Size[k - 1] * 1000, v => { e.Size[k - 1] = Convert.ToDouble(v) / 1000; if (e.Doc != null) e.Doc.Modified = true; });
+            // A sweep's operation is the feature's; its distance is the depth of the feature's box (along the profile's normal).
+            if (e != null && Kind == EyeShapeComponentTypes.triSweep && k == (int)EyeSolidComponentVariables.triOperationType)
+                return new VariableSlot(store, () => (int)e.Operation, v => e.Operation = (eZOperationType)Convert.ToInt32(v));
+            if (e != null && Kind == EyeShapeComponentTypes.triSweep && k == (int)EyeSolidComponentVariables.triExtrudeDistUp && e.Size != null)
+                return new VariableSlot(store, () => e.Size[2] * 1000, v => { e.Size[2] = Convert.ToDouble(v) / 1000; if (e.Doc != null) e.Doc.Modified = true; });
             return new VariableSlot(store);
         }
 

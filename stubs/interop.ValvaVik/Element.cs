@@ -1,7 +1,7 @@
 // Stand-in for the CAD host's scene elements: one object per element implements every API
 // interface the parts cast an element to (IZElement, IZPart, IZAssembly, IZSceneElement,
 // IZConnectorMgr, IZSheetMetalPart, IZPartFeatureMgr, IZFeature, IZSizeBox, IZSweepFeature,
-// IZPattern, IZWire). Parts carry a box body (ZBody) given by its size in the part's own frame.
+// IZPattern, IZWire, IZProfile: a feature read as a profile gives its box cross-section). Parts carry a box body (ZBody) given by its size in the part's own frame.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -10,7 +10,7 @@ using interop.ValvaVik;
 namespace HostScene
 {
     public class SceneElement : IZElement, IZAssembly, IZPart, IZSceneElement, IZConnectorMgr, IZSheetMetalPart,
-        IZPartFeatureMgr, IZFeature, IZSizeBox, IZSweepFeature, IZPattern, IZWire
+        IZPartFeatureMgr, IZFeature, IZSizeBox, IZSweepFeature, IZPattern, IZWire, IZProfile
     {
         private int childCursor = -1;
         private Shape shape;
@@ -206,6 +206,16 @@ namespace HostScene
 
         // ---- IZSweepFeature ----
         public IZProfile CrossSection => new BoxProfile(Size ?? new double[3]);
+
+        // ---- IZProfile: the cross-section ----
+        object IZProfile.GetCurveIds() => CrossSection.GetCurveIds();
+        eZCurve2DType IZProfile.GetCurveType(int curveId) => CrossSection.GetCurveType(curveId);
+        void IZProfile.EvaluateCurve(int curveId, double param, ref object point, ref object vectors) => CrossSection.EvaluateCurve(curveId, param, ref point, ref vectors);
+        void IZProfile.GetProfileXYAxes(ref object xAxis, ref object yAxis, ref object normal) => CrossSection.GetProfileXYAxes(ref xAxis, ref yAxis, ref normal);
+        void IZProfile.GetLineData(int curveId, ref object start, ref object end) => CrossSection.GetLineData(curveId, ref start, ref end);
+        void IZProfile.GetCircleData(int curveId, ref object center, ref object radius) => CrossSection.GetCircleData(curveId, ref center, ref radius);
+        void IZProfile.GetArcData(int curveId, ref object center, ref object radius, ref object startAngle, ref object arcAngle) =>
+            CrossSection.GetArcData(curveId, ref center, ref radius, ref startAngle, ref arcAngle);
 
         // ---- IZPattern ----
         public object GetNumber(eZPatternParamType type) => PatternParams.TryGetValue(type, out var v) ? (object)(int)v : 0;

@@ -12,8 +12,9 @@
 // Element tags: assembly, part, sheetmetalPart, facetPart, profilePart, feature, wire, wirePart.
 // Element attributes: id, name, size (x y z), position (x y z), rotation (axis x y z and angle),
 // matrix (16 values, row by row, translation in mm; instead of position/rotation), suppressed,
-// hidden, bomPartNumber, bomDescription, includedInBOM, userQuantity, external, operation and
-// featureType (features), link (elements with the same link value are linked).
+// hidden, bomPartNumber, bomDescription, includedInBOM, userQuantity, external, operation,
+// featureType and shapeType (features: extrude, the default, turn, compound for a multi-hole or
+// multi-slot feature holding its own shapes), link (elements with the same link value are linked).
 // Values carry type="string" (default), "int", "double" or "bool".
 using System;
 using System.Collections.Generic;
@@ -129,6 +130,8 @@ namespace HostScene
             foreach (var l in x.Elements("line")) e.WireLines.Add(Numbers((string)l.Attribute("points"), 6).Select(v => v / 1000).ToArray());
             var shape = x.Element("shape");
             if (shape != null) e.ShapeData = ReadShape(shape);
+            if (x.Attribute("shapeType") != null)
+                (e.ShapeData ?? (e.ShapeData = new ShapeData())).Type = (EyeShapeTypes)Enum.Parse(typeof(EyeShapeTypes), "tri" + (string)x.Attribute("shapeType") + "Shape", true);
             foreach (var c in x.Elements().Where(c => Tags.ContainsKey(c.Name.LocalName)))
                 e.Children.Add(ReadElement(c, e, links));
             return e;
@@ -271,6 +274,7 @@ namespace HostScene
             {
                 x.Add(new XAttribute("operation", e.Operation.ToString()));
                 if (e.FeatureType != eZFeatureType.Z_FEATURE_UNKNOWN) x.Add(new XAttribute("featureType", e.FeatureType.ToString()));
+                if (e.ShapeData?.Type != null) x.Add(new XAttribute("shapeType", e.ShapeData.Type.Value.ToString().Substring(3).Replace("Shape", "")));
             }
             if (e.LinkGroup != null)
             {
@@ -291,7 +295,7 @@ namespace HostScene
             c.Variables.Count > 0 || c.Parameters.Count > 0 || c.SurfaceFinish.Transparency != 0
             || !(c.Kind == EyeShapeComponentTypes.triPosition || c.Kind == EyeShapeComponentTypes.triSizeBox
                  || c.Kind == EyeShapeComponentTypes.triHistory || c.Kind == EyeShapeComponentTypes.triShapeFinish
-                 || c.Kind == EyeShapeComponentTypes.triGroup);
+                 || c.Kind == EyeShapeComponentTypes.triGroup || c.Kind == EyeShapeComponentTypes.triProfile || c.Kind == EyeShapeComponentTypes.triSweep);
 
         private static XElement WriteShape(ShapeData d)
         {
