@@ -221,6 +221,8 @@ Public Class ExportTests
         Dim strText As String
         Using driver As New DialogDriver
             strText = New ExportToQCAM().ExportPart(cElement, Host.Find("Side left").TreeShape).ToString
+            ' The multi-hole feature is no extrusion: no error box for it.
+            Assert.Empty(driver.Messages)
         End Using
         Dim lines = strText.Split({Environment.NewLine}, StringSplitOptions.None)
 
@@ -256,6 +258,8 @@ Public Class ExportTests
         Assert.StartsWith("DefForo|0|32.000000|", lines(iHoles + 2))
         Assert.EndsWith("|5.000000|-1.0000000000|0.0000000000|0.0000000000|3", lines(iHoles + 2))
         Assert.Equal("Serie_1|37.000000|300.000000|18.000000|37.000000|364.000000|18.000000|3|12.000000", lines(iHoles + 3))
+        ' The row is no extrusion too: nothing follows it.
+        Assert.Equal("#End Of File", lines(iHoles + 4))
         Assert.Equal("#End Of File", lines.Last(Function(l) l <> ""))
     End Sub
 
