@@ -20,7 +20,7 @@ namespace IcParaflex.Addin
     [ClassInterface(ClassInterfaceType.None)]
     [ProgId("IcParaFlex.Addin.AddInManager")]
     [ComVisible(true)]
-    public class AddInManager : IZAddinServer
+    public partial class AddInManager : IZAddinServer
     {
         private ZAddinSite zAddinSite = null;
         private IZBaseApp m_IronCADApp = null;//only use when launch from exe

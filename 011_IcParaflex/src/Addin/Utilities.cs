@@ -684,8 +684,8 @@ namespace IcParaflex.Addin
 
         internal static bool IsOikemaPanel(IZElement izElement, OKEQuery okeQuery)
         {
-            if (okeQuery.getOikemaElementType(izElement) == OKEQuery.OikemaElementType.PANEL_INSTANCE
-                || okeQuery.getOikemaElementType(izElement) == OKEQuery.OikemaElementType.PANEL_FRONT_INSTANCE)
+            if (okeQuery.getOikemaElementType(izElement) == OKEQuery.OikemaElementType.Panel
+                || okeQuery.getOikemaElementType(izElement) == OKEQuery.OikemaElementType.GenericPanel)
             {
                 return true;
             }
