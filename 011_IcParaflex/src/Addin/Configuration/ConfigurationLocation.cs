@@ -11,14 +11,14 @@ namespace IcParaflex.Addin.Configuration
     /// <summary>
     /// Where the add-in keeps its configuration files. The folder is read from
     /// ConfigurationLocation.xml beside the add-in assembly; without that file it is
-    /// CalroniaAddin\IcParaflex in the user's application data folder.
+    /// IcParaflex in the user's application data folder.
     /// </summary>
     [Serializable]
     public class ConfigurationLocation
     {
         #region Private members
 
-        private string m_ConfigurationFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CalroniaAddin", "IcParaflex");
+        private string m_ConfigurationFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "IcParaflex");
 
         #endregion Private members
 

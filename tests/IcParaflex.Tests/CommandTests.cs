@@ -1,0 +1,171 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Text;
+using HostScene;
+using IcParaflex.Addin;
+using IcParaflex.Addin.Configuration;
+using IcParaflex.Addin.Custom;
+using interop.ValvaVik;
+using Xunit;
+
+namespace IcParaflex.Tests
+{
+    /// <summary>
+    /// The commands of the ribbon, each called as AddInManager's public command (what the version
+    /// check guards) on a sample scene of the host.
+    /// </summary>
+    public class CommandTests
+    {
+        private const string Kitchen =
+            "<scene name='Kitchen'>" +
+            "  <assembly id='1' name='Cabinet'>" +
+            "    <part id='2' name='Side left' size='18 560 720'>" +
+            "      <feature id='4' name='Hole 1|T8' operation='Z_SUBTRACT' />" +
+            "      <feature id='5' name='Groove' operation='Z_SUBTRACT' />" +
+            "    </part>" +
+            "    <part id='3' name='Side right' size='18 560 720' />" +
+            "  </assembly>" +
+            "</scene>";
+
+        /// <summary>
+        /// CAM export behind 016's export licence: each part becomes &lt;name&gt;_&lt;id&gt;.ini in the
+        /// output folder, holding the text that 016 made for it.
+        /// </summary>
+        [Fact]
+        public void ExportCamWritesOneIniFilePerPart()
+        {
+            using (var host = new AddinHost(Kitchen))
+            {
+                var configuration = new IcParaflexConfiguration { IniOutputPath = host.OutputFolder, ExportSmartPanelsOnly = false };
+                var okeQuery = new OKEQuery.OKEQuery();
+                MethodInfo licensed = typeof(OKEQuery.OKEQuery).GetMethod("CreateIniContentLicensed", BindingFlags.Instance | BindingFlags.NonPublic);
+                List<IZElement> list = Utilities.GetSelectedElementList(host.Doc, true);
+
+                List<string> files = new ExportCam(configuration).Export(list, okeQuery, e => (StringBuilder)licensed.Invoke(okeQuery, new object[] { e }));
+
+                string[] expected = { "Side left_" + host.Element("Side left").Id + ".ini", "Side right_" + host.Element("Side right").Id + ".ini" };
+                Assert.Equal(expected, files.Select(Path.GetFileName).ToArray());
+                Assert.Equal(expected, Directory.GetFiles(host.OutputFolder).Select(Path.GetFileName).OrderBy(f => f).ToArray());
+                Assert.NotEqual(string.Empty, File.ReadAllText(files[0]));
+            }
+        }
+
+        /// <summary>The commands that need 016's licences show its refusal and change nothing.</summary>
+        [Fact]
+        public void LicensedCommandsShowTheRefusal()
+        {
+            using (var host = new AddinHost(Kitchen))
+            {
+                AddInManager addin = host.Connect();
+                host.Dialogs.Clear();
+                host.Select("Side left");
+
+                addin.ExportCam();
+                addin.ApplyDrill();
+                addin.RemoveDrill();
+                addin.OpenLibrary();
+                addin.OpenPanelManager();
+                addin.ConvertToPanel();
+
+                Assert.Equal(new[] { "CAM export", "Apply drill", "Remove drill", "Library", "Panel manager", "Panel manager" },
+                    host.Dialogs.Where(d => d.EndsWith(": License not found !")).Select(d => d.Substring(0, d.IndexOf(':'))).ToArray());
+                Assert.Empty(Directory.GetFiles(host.OutputFolder));
+            }
+        }
+
+        /// <summary>Panel manager and convert to panel want exactly one element.</summary>
+        [Fact]
+        public void PanelCommandsWantOneElement()
+        {
+            using (var host = new AddinHost(Kitchen))
+            {
+                AddInManager addin = host.Connect();
+                host.Dialogs.Clear();
+
+                host.Select("Side left", "Side right");
+                addin.OpenPanelManager();
+                addin.ConvertToPanel();
+
+                Assert.Equal(new[] { "Panel manager: Select exactly one panel.", "Convert to panel: Select exactly one panel." },
+                    host.Dialogs.Where(d => !d.StartsWith("Paraflex")).ToArray());
+            }
+        }
+
+        /// <summary>
+        /// HW drill marks the selected features (a CAD tool after "|" stays); with no feature
+        /// selected or at the top of the scene it asks for one.
+        /// </summary>
+        [Fact]
+        public void HWDrillMarksTheSelectedFeatures()
+        {
+            using (var host = new AddinHost(Kitchen))
+            {
+                AddInManager addin = host.Connect();
+                host.Dialogs.Clear();
+
+                addin.SetHWDrill();
+                Assert.Contains("IcParaflex: Select one or more features.", host.Dialogs);
+
+                host.Select("Hole 1|T8", "Groove");
+                addin.SetHWDrill();
+                addin.SetHWDrill();
+
+                Assert.Equal("HWDrill Hole 1|T8", host.Element("HWDrill Hole 1|T8").Name);
+                Assert.Equal("HWDrill Groove", host.Element("HWDrill Groove").Name);
+                Assert.True(Utilities.AssemblyHasPartsWithHWDrill(host.Element("Cabinet")));
+            }
+        }
+
+        /// <summary>
+        /// Picking a CAD tool in the combo writes "|&lt;code&gt;" after the selected feature's name in
+        /// place of the tool it had; item 0 takes the tool off.
+        /// </summary>
+        [Fact]
+        public void ComboPickSetsTheCadToolOfTheSelectedFeatures()
+        {
+            using (var host = new AddinHost(Kitchen))
+            {
+                AddInManager addin = host.Connect();
+                host.Select("Hole 1|T8", "Groove");
+                var select = (Action<int, string>)((pos, item) =>
+                    AddinHost.Call(addin, "AddOnComboCadTool_OnComboBoxSelectItem", pos, item, false));
+
+                select(2, "[02] F12 - Router 12 mm");
+                Assert.Equal(new[] { "Hole 1|F12", "Groove|F12" }, host.Element("Side left").Children.Select(c => c.Name).ToArray());
+
+                select(0, "[00] NONE - No CAD tool");
+                Assert.Equal(new[] { "Hole 1", "Groove" }, host.Element("Side left").Children.Select(c => c.Name).ToArray());
+            }
+        }
+
+        /// <summary>
+        /// Update patterns sets count and spacing of a pattern named "_L/32/#3/5" on a 600 mm
+        /// part: 3 holes over 600 - 32 - 5 mm; a name that is no valid code is reported.
+        /// </summary>
+        [Fact]
+        public void UpdatePatternsFollowsThePatternCode()
+        {
+            using (var host = new AddinHost())
+            {
+                var part = host.Doc.Add(host.Doc.Root, new SceneElement(eZElementType.Z_ELEMENT_PART, "Back") { Size = new[] { 0.6, 0.018, 0.72 } });
+                host.Doc.Add(part, new SceneElement(eZElementType.Z_ELEMENT_FEATURE, "Box") { Size = new[] { 0.6, 0.018, 0.72 } });
+                var pattern = host.Doc.Add(part, new SceneElement(eZElementType.Z_ELEMENT_PATTERN, "_L/32/#3/5 (holes)"));
+                host.Doc.Add(pattern, new SceneElement(eZElementType.Z_ELEMENT_FEATURE, "Hole"));
+                var wrong = host.Doc.Add(part, new SceneElement(eZElementType.Z_ELEMENT_PATTERN, "_L/32/0/5"));
+                host.Doc.Add(wrong, new SceneElement(eZElementType.Z_ELEMENT_FEATURE, "Hole"));
+                AddInManager addin = host.Connect();
+                host.Dialogs.Clear();
+
+                addin.UpdatePatterns();
+
+                Assert.Equal(3, (int)pattern.GetNumber(eZPatternParamType.zNumber));
+                Assert.Equal(0.2815, (double)pattern.GetDistance(eZPatternParamType.zDistance), 6);
+                Assert.False(wrong.PatternParams.Any());
+                Assert.Contains(host.Dialogs, d => d.Contains("[_L/32/0/5] on [Back] is not valid"));
+            }
+        }
+    }
+}
