@@ -147,21 +147,9 @@ namespace HostAddins
             }
 
             bool ran = handler.SelectComboItem(pos);
-            log.WriteLine(ran ? "Picked [{0}] in [{1}]" : "[{1}] is disabled", ran ? handler.ComboBox.GetItem(pos) : null, handler.ControlDescriptor.Name);
+            log.WriteLine(ran ? "Picked [{0}] in [{1}]" : "[{1}] is disabled; its items: {2}", ran ? handler.ComboBox.GetItem(pos) : null,
+                handler.ControlDescriptor.Name, string.Join(" | ", handler.ComboBox.Items));
             return ran;
-        }
-
-        /// <summary>Lists the ribbon controls of the loaded add-ins with their state and items.</summary>
-        public static void PrintRibbon(TextWriter log)
-        {
-            foreach (LoadedAddin addin in Loaded)
-            {
-                foreach (ZCommandHandler handler in addin.Site.CommandHandlers)
-                {
-                    string items = handler.ComboBox == null ? string.Empty : " [" + string.Join(" | ", handler.ComboBox.Items) + "]";
-                    log.WriteLine("{0}: {1} ({2}){3}", addin.Name, handler.ControlDescriptor.Name, handler.Enabled ? "enabled" : "disabled", items);
-                }
-            }
         }
 
         private static string FindAssembly(string binFolder, string dllName)
