@@ -76,7 +76,7 @@ namespace IcParaflex.Tests
             }
         }
 
-        /// <summary>Panel manager and convert to panel want exactly one element.</summary>
+        /// <summary>Panel manager and convert to panel want exactly one element, not two.</summary>
         [Fact]
         public void PanelCommandsWantOneElement()
         {
@@ -94,9 +94,35 @@ namespace IcParaflex.Tests
             }
         }
 
+        /// <summary>On an empty scene each command that works on a selection asks for one.</summary>
+        [Fact]
+        public void CommandsOnAnEmptySceneAskForASelection()
+        {
+            using (var host = new AddinHost())
+            {
+                AddInManager addin = host.Connect();
+                host.Dialogs.Clear();
+
+                addin.ExportCam();
+                addin.UpdatePatterns();
+                addin.OpenPanelManager();
+                addin.ConvertToPanel();
+                addin.SetHWDrill();
+
+                Assert.Equal(new[]
+                {
+                    "CAM export: Select the elements to export.",
+                    "IcParaflex: Select a part or an assembly.",
+                    "Panel manager: Select exactly one panel.",
+                    "Convert to panel: Select exactly one panel.",
+                    "IcParaflex: Select one or more features.",
+                }, host.Dialogs);
+            }
+        }
+
         /// <summary>
-        /// HW drill marks the selected features (a CAD tool after "|" stays); with no feature
-        /// selected or at the top of the scene it asks for one.
+        /// HW drill marks the selected features (a CAD tool after "|" stays) and leaves a marked
+        /// one as it is.
         /// </summary>
         [Fact]
         public void HWDrillMarksTheSelectedFeatures()
@@ -104,10 +130,6 @@ namespace IcParaflex.Tests
             using (var host = new AddinHost(Kitchen))
             {
                 AddInManager addin = host.Connect();
-                host.Dialogs.Clear();
-
-                addin.SetHWDrill();
-                Assert.Contains("IcParaflex: Select one or more features.", host.Dialogs);
 
                 host.Select("Hole 1|T8", "Groove");
                 addin.SetHWDrill();
