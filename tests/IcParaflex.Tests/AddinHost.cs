@@ -4,8 +4,8 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
-using System.Xml.Linq;
 using HostScene;
+using IronCADHost;
 using IcParaflex.Addin;
 using IcParaflex.Addin.Configuration;
 using interop.ValvaVik;
@@ -19,8 +19,8 @@ namespace IcParaflex.Tests
     /// <summary>
     /// What the tests share: the add-in's configuration folder (pointed at a temp folder by
     /// ConfigurationLocation.xml beside the add-in assembly, with a CAM output folder that exists),
-    /// the running host application with a scene, and the message boxes the add-in shows, closed as
-    /// they open and kept for the test to read.
+    /// the host started on a scene, and the message boxes the add-in shows, closed as they open and
+    /// kept for the test to read.
     /// </summary>
     internal sealed class AddinHost : IDisposable
     {
@@ -42,12 +42,12 @@ namespace IcParaflex.Tests
 
             // The host's version (25) starts without a last-run record.
             Registry.CurrentUser.DeleteSubKeyTree(@"SOFTWARE\IronCAD\IRONCAD 25.0\Applications\Paraflex", false);
-            App = new SceneApp();
-            Doc = App.AddDocument(SceneXml.FromXml(XElement.Parse(sceneXml)));
-            RunningObjects.Register("IronCAD.Application", App);
+            string scene = Path.Combine(Folder, "scene.xml");
+            File.WriteAllText(scene, sceneXml);
+            App = Host.Start(scene);
             timer.Tick += (s, e) =>
             {
-                foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
+                foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f != Host.Frame).ToList())
                 {
                     Dialogs.Add(form.Text + ": " + TextOf(form));
                     form.Close();
@@ -65,7 +65,7 @@ namespace IcParaflex.Tests
         public string OutputFolder => Path.Combine(Folder, "cam");
         public string ConfigurationFolder => Path.Combine(Folder, "config");
         public SceneApp App { get; }
-        public SceneDoc Doc { get; }
+        public SceneDoc Doc => Host.Doc;
 
         public static string LocationFile =>
             Path.Combine(Path.GetDirectoryName(typeof(AddInManager).Assembly.Location), "ConfigurationLocation.xml");
@@ -82,16 +82,9 @@ namespace IcParaflex.Tests
             return addin;
         }
 
-        public SceneElement Element(string name) => Doc.Root.Descendants().First(e => e.Name == name);
+        public SceneElement Element(string name) => Host.Find(name);
 
-        public void Select(params string[] names)
-        {
-            Doc.Selection.Clear();
-            foreach (string name in names)
-            {
-                Doc.Selection.Add(Element(name));
-            }
-        }
+        public void Select(params string[] names) => Host.Select(names);
 
         public static void Set(object target, string field, object value) =>
             target.GetType().GetField(field, BindingFlags.Instance | BindingFlags.NonPublic).SetValue(target, value);
@@ -116,7 +109,7 @@ namespace IcParaflex.Tests
         {
             timer.Dispose();
             Registry.CurrentUser.DeleteSubKeyTree(@"SOFTWARE\IronCAD\IRONCAD 25.0\Applications\Paraflex", false);
-            RunningObjects.Revoke("IronCAD.Application");
+            Host.Stop();
             File.Delete(LocationFile);
             Directory.Delete(Folder, true);
         }
