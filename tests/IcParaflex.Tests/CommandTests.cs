@@ -49,7 +49,7 @@ namespace IcParaflex.Tests
                 string[] expected = { "Side left_" + host.Element("Side left").Id + ".ini", "Side right_" + host.Element("Side right").Id + ".ini" };
                 Assert.Equal(expected, files.Select(Path.GetFileName).ToArray());
                 Assert.Equal(expected, Directory.GetFiles(host.OutputFolder).Select(Path.GetFileName).OrderBy(f => f).ToArray());
-                Assert.NotEqual(string.Empty, File.ReadAllText(files[0]));
+                Assert.Contains("# Element Name  : Side left", File.ReadAllText(files[0]));
             }
         }
 
