@@ -23,6 +23,7 @@ namespace IcParaflex.Tests
             "<scene name='Kitchen'>" +
             "  <assembly id='1' name='Cabinet'>" +
             "    <part id='2' name='Side left' size='18 560 720'>" +
+            "      <shape><component kind='triVariable'><variable kind='2' index='1' value='PROPanel' /></component></shape>" +
             "      <feature id='4' name='Hole 1|T8' operation='Z_SUBTRACT' />" +
             "      <feature id='5' name='Groove' operation='Z_SUBTRACT' />" +
             "    </part>" +
@@ -50,6 +51,31 @@ namespace IcParaflex.Tests
                 Assert.Equal(expected, files.Select(Path.GetFileName).ToArray());
                 Assert.Equal(expected, Directory.GetFiles(host.OutputFolder).Select(Path.GetFileName).OrderBy(f => f).ToArray());
                 Assert.Contains("# Element Name  : Side left", File.ReadAllText(files[0]));
+            }
+        }
+
+        /// <summary>
+        /// With the panels-only settings (the defaults) drilling and CAM export leave out what is
+        /// no panel: only the side panel reaches 016's drilling (and its refusal) and the export.
+        /// </summary>
+        [Fact]
+        public void PanelsOnlySettingsLeaveOutWhatIsNoPanel()
+        {
+            using (var host = new AddinHost(Kitchen))
+            {
+                string file = Path.Combine(host.ConfigurationFolder, "IcParaflexConfiguration.xml");
+                Serializer.Save(new IcParaflexConfiguration { IniOutputPath = host.OutputFolder }, file);
+                AddInManager addin = host.Connect();
+                host.Dialogs.Clear();
+
+                host.Select("Side left", "Side right");
+                addin.ApplyDrill();
+
+                Assert.Single(host.Dialogs, d => d == "Apply drill: License not found !");
+                var okeQuery = new OKEQuery.OKEQuery();
+                List<string> files = new ExportCam(Serializer.Load<IcParaflexConfiguration>(file))
+                    .Export(Utilities.GetSelectedElementList(host.Doc, true), okeQuery, e => new StringBuilder(e.Name));
+                Assert.Equal(new[] { "Side left_" + host.Element("Side left").Id + ".ini" }, files.Select(Path.GetFileName).ToArray());
             }
         }
 
