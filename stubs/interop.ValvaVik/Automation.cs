@@ -96,13 +96,11 @@ namespace HostScene
         public Shape InstanceShape => Element.Shape;
         public string name { get => Element.Name; set => Element.Name = value; }
         public TreeShape parent => Element.Parent?.TreeShape;
-        public ItemList childshapes => new ItemList(Element.Children.Where(IsTreeNode).Select(c => (object)c.TreeShape));
+        /// <summary>The child nodes: the elements of an assembly, the features of a part.</summary>
+        public ItemList childshapes => new ItemList(Element.Children.Select(c => (object)c.TreeShape));
         public SceneApp application => Element.Doc?.App;
         public Page page => Element.Doc?.Page;
         public bool displayflag { get => !Element.Hidden; set => Element.Hidden = !value; }
-
-        internal static bool IsTreeNode(SceneElement e) => e.ElementType != eZElementType.Z_ELEMENT_FEATURE;
-        public static bool IsTreeNodeOf(SceneElement e) => IsTreeNode(e);
 
         /// <summary>The tree shape of the element with this id, anywhere in the scene.</summary>
         public TreeShape LookupTreeShape(int id) => Element.Doc?.Find(id)?.TreeShape;
@@ -115,7 +113,9 @@ namespace HostScene
     {
         public Dictionary<EyeShapeComponentTypes, List<Component>> Components { get; } = new Dictionary<EyeShapeComponentTypes, List<Component>>();
         public string SystemName { get; set; }
-        public int KernelType { get; set; } = (int)EyeShapeKernelTypes.triACIS;
+        // The stand-in's bodies measure in metres, as Parasolid bodies do (the hardware placement
+        // scales Parasolid body positions by 1000 and ACIS ones by 10): shapes are Parasolid shapes.
+        public int KernelType { get; set; } = (int)EyeShapeKernelTypes.triParasolid;
 
         public List<Component> Of(EyeShapeComponentTypes kind)
         {
@@ -163,12 +163,13 @@ namespace HostScene
             }
         }
 
-        /// <summary>The components of one kind. Position and size-box always have one.</summary>
+        /// <summary>The components of one kind. Position and size-box always have one, group shapes (the scene's included) their group.</summary>
         public ComponentList Components(EyeShapeComponentTypes kind)
         {
             var list = Data.Of(kind);
             if (list.Count == 0 && (kind == EyeShapeComponentTypes.triPosition || kind == EyeShapeComponentTypes.triSizeBox
-                || kind == EyeShapeComponentTypes.triHistory || kind == EyeShapeComponentTypes.triShapeFinish))
+                || kind == EyeShapeComponentTypes.triHistory || kind == EyeShapeComponentTypes.triShapeFinish
+                || kind == EyeShapeComponentTypes.triGroup && Type == EyeShapeTypes.triGroupShape))
                 list.Add(new Component(kind));
             foreach (var c in list) c.Owner = this;
             return new ComponentList(this, kind, list);
