@@ -19,11 +19,7 @@ Public MustInherit Class KitchenTest
     Protected Shared ReadOnly BinFolder As String = AppDomain.CurrentDomain.BaseDirectory
 
     Shared Sub New()
-        ' Under Mono the current user's registry is one folder for every process of the user; the
-        ' tests keep theirs beside them, so that other test runs don't change their settings.
-        Dim tKeyHandler As Type = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
-        Dim fStore = tKeyHandler?.GetField("user_store", BindingFlags.NonPublic Or BindingFlags.Static)
-        If fStore IsNot Nothing Then fStore.SetValue(Nothing, Path.Combine(BinFolder, "registry"))
+        UseOwnRegistry()
     End Sub
 
     Protected Sub New()
@@ -79,10 +75,7 @@ Public MustInherit Class KitchenTest
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f Is Host.Frame Then f.Close()
-        Next
-        Host.Stop()
+        StopHost()
         Try
             Directory.Delete(Folder, True)
         Catch ex As Exception
