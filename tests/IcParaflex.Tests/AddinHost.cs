@@ -26,6 +26,17 @@ namespace IcParaflex.Tests
     {
         public const string VersionKey = @"HKEY_CURRENT_USER\SOFTWARE\IronCAD\IRONCAD {0}.0\Applications\Paraflex";
 
+        /// <summary>
+        /// Under Mono the current user's registry is one folder for every process of the user; the
+        /// tests keep theirs beside them, as the other test projects do.
+        /// </summary>
+        static AddinHost()
+        {
+            typeof(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")?
+                .GetField("user_store", BindingFlags.NonPublic | BindingFlags.Static)?
+                .SetValue(null, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "registry"));
+        }
+
         public AddinHost(string sceneXml = "<scene name='Empty' />")
         {
             Folder = Path.Combine(Path.GetTempPath(), "icparaflex-" + Guid.NewGuid().ToString("N"));
