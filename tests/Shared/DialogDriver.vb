@@ -3,6 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' Answers the modal windows the jobs open (the program's dialogs, message boxes, the save-file
 ''' dialog) from a timer that runs inside their message loop, as a user at the screen would.
+''' The test projects that drive dialogs share it (each links this file).
 ''' </summary>
 Friend Class DialogDriver
     Implements IDisposable
@@ -21,7 +22,9 @@ Friend Class DialogDriver
     Public Function Answer(Of T As Form)(ByVal act As Action(Of T)) As DialogDriver
         m_cAnswers.Add(Function(f As Form)
                            If Not TypeOf f Is T Then Return False
-                           act(DirectCast(f, T))
+                           ' Run after this tick, so that a modal window the answer opens gets
+                           ' its own answer from the next ticks.
+                           f.BeginInvoke(New Action(Sub() act(DirectCast(f, T))))
                            Return True
                        End Function)
         Return Me
