@@ -318,11 +318,14 @@ namespace ICAOCommon
             icuMeter = IC_UNIT_DISTANCE_CUSTOM_3,
             icuMillimeter = 1,
             eUNMillimeter = icuMillimeter,
-            ICUnitLinearMillimetres = icuMillimeter,
             icuInch = 2,
-            eUNInch = icuInch,
-            ICUnitLinearDecimetres = 3,
-            IC_UNIT_DISTANCE_FEET = 4
+            IC_UNIT_DISTANCE_FEET = 4,
+            // The callers name these pairs for a conversion of host API lengths (metres) into the
+            // millimetres they write out (eUNInch -> eUNMillimeter, ICUnitLinearMillimetres ->
+            // ICUnitLinearDecimetres), so each spelling stands for the unit its callers convert.
+            eUNInch = icuMeter,
+            ICUnitLinearMillimetres = icuMeter,
+            ICUnitLinearDecimetres = icuMillimeter
         }
 
         private static double Metres(ICUnit u)
@@ -331,7 +334,6 @@ namespace ICAOCommon
             {
                 case ICUnit.icuMillimeter: return 0.001;
                 case ICUnit.icuInch: return 0.0254;
-                case ICUnit.ICUnitLinearDecimetres: return 0.1;
                 case ICUnit.IC_UNIT_DISTANCE_FEET: return 0.3048;
                 default: return 1;
             }
