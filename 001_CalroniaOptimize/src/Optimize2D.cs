@@ -335,8 +335,7 @@ namespace Calronia.Optimize
                         // material is also added to the result list with a placed count of zero.
                         if (item.OptimizeQuantity == item.Part.QuantityRequired)
                         {
-                            item.OptimizeQuantity = 0;
-                            optimizePartListResult.Add(item);
+                            optimizePartListResult.Add(new OptimizePart2D(part, 0));
                         }
                     }
                     else if (!string.IsNullOrEmpty(part.Material) && string.IsNullOrEmpty(text))
@@ -346,7 +345,6 @@ namespace Calronia.Optimize
                             if (piecePart.Material == part.Material && piecePart.Id == part.Id)
                             {
                                 OptimizePart2D item = new OptimizePart2D(part, part.QuantityRequired);
-                                item.OptimizeQuantity = 0;
                                 optimizePartList2D.Add(item);
                             }
                         }

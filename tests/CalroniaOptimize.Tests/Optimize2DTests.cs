@@ -100,12 +100,18 @@ namespace CalroniaOptimize.Tests
             Result2D oak = results[0];
             Assert.False(oak.AllPartsOptimize);
             Assert.Equal(2, oak.PartListOptimized.List.Single(x => x.Part.Id == 1).OptimizeQuantity);
-            Assert.Equal(2, Assert.Single(oak.PartListNotOptimized.List).Part.Id);
+            OptimizePart2D tooLong = Assert.Single(oak.PartListNotOptimized.List);
+            Assert.Equal(2, tooLong.Part.Id);
+            // None of it placed: the not-placed list holds all of it, the placed list none.
+            Assert.Equal(1, tooLong.OptimizeQuantity);
+            Assert.Equal(0, oak.PartListOptimized.List.Single(x => x.Part.Id == 2).OptimizeQuantity);
             Assert.Single(oak.OptimizeSheetList.List);
 
             Result2D glass = results[1];
             Assert.Empty(glass.OptimizeSheetList.List);
-            Assert.Equal(3, Assert.Single(glass.PartListNotOptimized.List).Part.Id);
+            OptimizePart2D noStock = Assert.Single(glass.PartListNotOptimized.List);
+            Assert.Equal(3, noStock.Part.Id);
+            Assert.Equal(2, noStock.OptimizeQuantity);
         }
 
         [Fact]
