@@ -183,7 +183,7 @@ Public Class CreatePreview
                 strTempFile = strTempFile.Replace(".", "_")
                 strTempFile = strTempFile & ".obj"
 
-                If IO.File.Exists(strTempFile) Then
+                If IO.File.Exists(strFolder & "\" & strTempFile) Then
                     'Modifica def 3.5.4 08-03-2019
                     If bOverwrite = False Then
                         ' An existing preview is kept only when overwrite is not requested.

@@ -61,6 +61,17 @@ Public Class CreatePreviewTests
         Assert.Equal(bRebuilt, File.ReadAllText(DoorPreview) <> "old preview")
     End Sub
 
+    <Theory>
+    <InlineData(False, False)>
+    <InlineData(True, True)>
+    Public Sub CreatePreviewShape_KeepsAnExistingPreviewUnlessOverwriting(ByVal bOverwrite As Boolean, ByVal bRebuilt As Boolean)
+        File.WriteAllText(DoorPreview, "old preview")
+
+        Call New CreatePreview().CreatePreviewShape(NewScene(), DoorModel, bOverwrite)
+
+        Assert.Equal(bRebuilt, File.ReadAllText(DoorPreview) <> "old preview")
+    End Sub
+
     <Fact>
     Public Sub LibraryManager_RecreatesThePreviewOfTheChosenElement()
         Dim cMgr As New LibraryMgr
