@@ -238,24 +238,25 @@ Public Class Drill
         Return cList
     End Function
 
-    ' The hardware holes of a part (its features named HOLE_HWDRILL… and marked as drill holes).
+    ' The hardware holes of a part (its features named …HOLE_HWDRILL… and marked as drill holes; the
+    ' CAM export may have put "OKENOT " before the name).
     Private Shared Function HolesOf(ByVal cPart As SceneElement) As List(Of SceneElement)
         Dim cList As New List(Of SceneElement)
         For Each cChild As SceneElement In cPart.Children
             If cChild.ElementType <> eZElementType.Z_ELEMENT_FEATURE Then Continue For
-            If Not If(cChild.Name, "").ToUpper.StartsWith(HOLE_PREFIX) Then Continue For
+            If Not If(cChild.Name, "").ToUpper.Contains(HOLE_PREFIX) Then Continue For
             Dim strKind As String = HoleName(cChild, 1)
             If strKind = "HWDrillHole" OrElse strKind = "PRODrillHole" Then cList.Add(cChild)
         Next
         Return cList
     End Function
 
-    ' One more than the highest number of the part's holes (HOLE_HWDRILL_<n>).
+    ' One more than the highest number of the part's holes (…HOLE_HWDRILL_<n>).
     Private Shared Function NextHoleNumber(ByVal cPart As SceneElement) As Integer
         Dim iMax As Integer = 0
         For Each cHole As SceneElement In HolesOf(cPart)
             Dim iNumber As Integer
-            If Integer.TryParse(cHole.Name.Substring(HOLE_PREFIX.Length).TrimStart("_"c), iNumber) Then iMax = Math.Max(iMax, iNumber)
+            If Integer.TryParse(cHole.Name.Substring(cHole.Name.ToUpper.IndexOf(HOLE_PREFIX) + HOLE_PREFIX.Length).TrimStart("_"c), iNumber) Then iMax = Math.Max(iMax, iNumber)
         Next
         Return iMax + 1
     End Function

@@ -32,6 +32,33 @@ namespace IcParaflex.Tests
             "</scene>";
 
         /// <summary>
+        /// Two cabinets, the second moved and turned, each with panels and a hinge whose drill
+        /// feature reaches its side.
+        /// </summary>
+        private const string Cabinets =
+            "<scene name='Studio'>" +
+            "  <assembly id='1' name='Cabinet A'>" +
+            "    <part id='2' name='Side A' size='18 560 720'>" + Panel +
+            "      <feature id='3' name='Shelf pin' size='5 5 10' operation='Z_SUBTRACT' />" +
+            "    </part>" +
+            "    <part id='4' name='Top A' size='600 560 18' position='0 0 702'>" + Panel + "</part>" +
+            "    <assembly id='5' name='Hinge A' position='18 100 300'>" + Hinge + "</assembly>" +
+            "  </assembly>" +
+            "  <assembly id='6' name='Cabinet B' position='1500 200 0' rotation='0 0 1 90'>" +
+            "    <part id='7' name='Side B' size='18 560 720'>" + Panel + "</part>" +
+            "    <part id='8' name='Bottom B' size='600 560 18'>" + Panel + "</part>" +
+            "    <assembly id='9' name='Hinge B' position='18 300 500'>" + Hinge + "</assembly>" +
+            "  </assembly>" +
+            "</scene>";
+
+        private const string Panel = "<shape><component kind='triVariable'><variable kind='2' index='1' value='PROPanel' /></component></shape>";
+
+        private const string Hinge =
+            "<shape><component kind='triVariable'><variable kind='2' index='1' value='HWAssembly' /><variable kind='1' index='1' value='1' type='int' /></component></shape>" +
+            "<part name='Cup' size='35 35 12'><shape><component kind='triVariable'><variable kind='2' index='1' value='HWComponent' /></component></shape>" +
+            "  <feature name='HWDrill_1' size='35 35 13' position='5 0 0' rotation='0 1 0 -90' operation='Z_ADD' /></part>";
+
+        /// <summary>
         /// CAM export behind 016's export licence: each part becomes &lt;name&gt;_&lt;id&gt;.ini in the
         /// output folder, holding the text that 016 made for it.
         /// </summary>
@@ -76,6 +103,33 @@ namespace IcParaflex.Tests
                 List<string> files = new ExportCam(Serializer.Load<IcParaflexConfiguration>(file))
                     .Export(Utilities.GetSelectedElementList(host.Doc, true), okeQuery, e => new StringBuilder(e.Name));
                 Assert.Equal(new[] { "Side left_" + host.Element("Side left").Id + ".ini" }, files.Select(Path.GetFileName).ToArray());
+            }
+        }
+
+        /// <summary>
+        /// A CAM export that 016 refuses leaves the cut features' names as they were; after a
+        /// licensed one, which marks them OKENOT, Remove drill still takes out the drill hole.
+        /// </summary>
+        [Fact]
+        public void CamExportRenamesTheCutFeaturesOnlyWhenItExports()
+        {
+            using (var host = new AddinHost(Cabinets))
+            {
+                AddInManager addin = host.Connect();
+                var okeQuery = new OKEQuery.OKEQuery();
+                Func<string, IZElement, object> licensed = (name, e) => typeof(OKEQuery.OKEQuery)
+                    .GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(okeQuery, new object[] { e });
+                Func<string[]> names = () => host.Element("Side A").Children.Select(c => c.Name).ToArray();
+                licensed("ApplyDrillLicensed", host.Element("Cabinet A"));
+                host.Select("Side A");
+
+                addin.ExportCam();
+                Assert.Equal(new[] { "Shelf pin", "HOLE_HWDRILL_1" }, names());
+
+                new ExportCam(new IcParaflexConfiguration { IniOutputPath = host.OutputFolder })
+                    .Export(Utilities.GetSelectedElementList(host.Doc, true), okeQuery, e => (StringBuilder)licensed("CreateIniContentLicensed", e));
+                licensed("RemoveDrillLicensed", host.Element("Cabinet A"));
+                Assert.Equal(new[] { "OKENOT Shelf pin" }, names());
             }
         }
 

@@ -5,6 +5,7 @@ namespace IcParaflex.Addin.Custom
     using System;
     using System.Collections.Generic;
     using System.IO;
+    using System.Linq;
     using System.Text;
     using IcParaflex.Addin.Configuration;
     using interop.ValvaVik;
@@ -65,8 +66,24 @@ namespace IcParaflex.Addin.Custom
                     continue;
                 }
 
+                // A refused (or failed) content puts back the names that the marking changed.
+                IZElement[] features = izElement.GetChildren().Cast<IZElement>().ToArray();
+                string[] names = features.Select(feature => feature.Name).ToArray();
                 Utilities.SetOkeNOTForExport(izElement, m_Configuration);
-                StringBuilder iniContent = createIniContent(izElement);
+                StringBuilder iniContent;
+                try
+                {
+                    iniContent = createIniContent(izElement);
+                }
+                catch
+                {
+                    for (int i = 0; i < features.Length; i++)
+                    {
+                        features[i].Name = names[i];
+                    }
+
+                    throw;
+                }
 
                 string folder = m_Configuration.IniOutputPath;
                 if (m_Configuration.UseProductLabel && m_Configuration.CreateProductLabelSubfolders)
