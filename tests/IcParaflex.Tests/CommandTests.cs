@@ -133,6 +133,25 @@ namespace IcParaflex.Tests
             }
         }
 
+        /// <summary>
+        /// Apply drill with nothing selected hands over the scene's cabinets; with DrillPanelsOnly
+        /// (the default) the panels inside them are drilled.
+        /// </summary>
+        [Fact]
+        public void ApplyDrillWithNoSelectionDrillsThePanelsOfTheCabinets()
+        {
+            using (var host = new AddinHost(Cabinets))
+            {
+                var okeQuery = new OKEQuery.OKEQuery();
+                MethodInfo licensed = typeof(OKEQuery.OKEQuery).GetMethod("ApplyDrillLicensed", BindingFlags.Instance | BindingFlags.NonPublic);
+
+                new Drilling(new IcParaflexConfiguration()).ApplyDrill(Utilities.GetSelectedElementListForHWDrill(host.Doc), okeQuery, e => licensed.Invoke(okeQuery, new object[] { e }));
+
+                Assert.Equal(new[] { "Shelf pin", "HOLE_HWDRILL_1" }, host.Element("Side A").Children.Select(c => c.Name).ToArray());
+                Assert.Equal(new[] { "HOLE_HWDRILL_1" }, host.Element("Side B").Children.Select(c => c.Name).ToArray());
+            }
+        }
+
         /// <summary>The commands that need 016's licences show its refusal and change nothing.</summary>
         [Fact]
         public void LicensedCommandsShowTheRefusal()

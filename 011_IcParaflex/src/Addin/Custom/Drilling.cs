@@ -2,6 +2,7 @@ namespace IcParaflex.Addin.Custom
 {
     #region
 
+    using System;
     using System.Collections.Generic;
     using IcParaflex.Addin.Configuration;
     using interop.ValvaVik;
@@ -10,7 +11,8 @@ namespace IcParaflex.Addin.Custom
 
     /// <summary>
     /// Applies and removes the drillings of the listed elements through OKEQuery. With
-    /// DrillPanelsOnly set only panels are drilled; an empty list drills the whole scene.
+    /// DrillPanelsOnly set only panels are drilled, those inside a listed assembly included; an
+    /// empty list drills the whole scene.
     /// </summary>
     public class Drilling
     {
@@ -24,21 +26,39 @@ namespace IcParaflex.Addin.Custom
         public void ApplyDrill(List<IZElement> izElementList)
         {
             OKEQuery.OKEQuery okeQuery = new OKEQuery.OKEQuery();
+            ApplyDrill(izElementList, okeQuery, okeQuery.ApplyDrill);
+        }
 
+        /// <summary>
+        /// The drilling with each element drilled by applyDrill (null for the whole scene).
+        /// </summary>
+        internal void ApplyDrill(List<IZElement> izElementList, OKEQuery.OKEQuery okeQuery, Action<IZElement> applyDrill)
+        {
             if (izElementList.Count == 0)
             {
-                okeQuery.ApplyDrill();
+                applyDrill(null);
                 return;
             }
 
             foreach (IZElement izElement in izElementList)
             {
-                if (m_Configuration.DrillPanelsOnly && !Utilities.IsOikemaPanel(izElement, okeQuery))
+                if (!m_Configuration.DrillPanelsOnly)
                 {
+                    applyDrill(izElement);
                     continue;
                 }
 
-                okeQuery.ApplyDrill(izElement);
+                // Of an assembly handed over (a cabinet, or the scene's when nothing is selected)
+                // the panels inside are drilled.
+                List<IZElement> elements = new List<IZElement> { izElement };
+                Utilities.CallRecursiveElement(izElement, elements);
+                foreach (IZElement element in elements)
+                {
+                    if (Utilities.IsOikemaPanel(element, okeQuery))
+                    {
+                        applyDrill(element);
+                    }
+                }
             }
         }
 
