@@ -654,6 +654,7 @@ Uscita:
                                 pBorder.SetBorderInformation()
                             Else
                                 pBorder.IsActive = False
+                                pBorder.SetBorderInformation()
                             End If
                         Catch ex As Exception
                         End Try

@@ -133,4 +133,13 @@ Public Class CommandTests
         Assert.True(q.setOikemaPanelBorderInfo(host.El("Side"), "Edges", {"", "", "", ""}, {"", "", "", ""}, {0, 0, 0, 0}, 2))
         Assert.Equal(2, q.getOikemaPanelBorderSide(host.El("Side")))
     End Sub
+
+    <Fact>
+    Public Sub SetBorderInfoSwitchesABorderOfAGenericPanelOff()
+        Assert.True(q.setOikemaPanelBorderInfo(host.El("Back"), "Edge paper", {"PAP-1", "", "", ""}, {"Paper", "", "", ""}, {0.4, 0, 0, 0}, -1))
+        Assert.True(q.setOikemaPanelBorderInfo(host.El("Back"), "Edge paper", {"", "PAP-2", "", ""}, {"", "Paper", "", ""}, {0, 0.4, 0, 0}, -1))
+        Dim cats() As String = Nothing, mats() As String = Nothing, codes() As String = Nothing, th() As Double = Nothing
+        Assert.True(q.getOikemaPanelBorderInfo(host.El("Back"), cats, mats, codes, th))
+        Assert.Equal({Nothing, "PAP-2", Nothing, Nothing}, codes)
+    End Sub
 End Class
