@@ -1291,7 +1291,7 @@ Uscita:
             End If
         Catch ex As Exception
         End Try
-        Return -1
+        Return iBorderSide
     End Function
     ''' <summary>
     ''' Creates the "OKEPanello" set when it is missing. overDimension needs three entries in L, H,

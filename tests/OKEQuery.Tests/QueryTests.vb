@@ -94,10 +94,10 @@ Public Class QueryTests
         Assert.True(q.SetOikemaPanelBorderSide(host.El("Side"), 3))
         Assert.Equal(3, host.Vars("Side").Variable(EyeVariableComponentVariables.triNumber, 121).Value)
         Assert.Equal(3, q.getOikemaPanelBorderSide(host.El("Side")))
-        ' a generic panel always reports -1, whatever it holds
+        ' a generic panel keeps it in its own set
         Assert.True(q.SetOikemaPanelBorderSide(host.El("Back"), 2))
         Assert.Equal(2, host.Attr("Back", "OKEPanelloGeneric", "IDBorderRef"))
-        Assert.Equal(-1, q.getOikemaPanelBorderSide(host.El("Back")))
+        Assert.Equal(2, q.getOikemaPanelBorderSide(host.El("Back")))
         ' neither kind of panel
         Assert.False(q.SetOikemaPanelBorderSide(host.El("Block"), 2))
         Assert.Equal(0, q.getOikemaPanelBorderSide(host.El("Block")))
