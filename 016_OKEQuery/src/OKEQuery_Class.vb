@@ -654,6 +654,7 @@ Uscita:
                                 pBorder.SetBorderInformation()
                             Else
                                 pBorder.IsActive = False
+                                pBorder.SetBorderInformation()
                             End If
                         Catch ex As Exception
                         End Try
@@ -1290,7 +1291,7 @@ Uscita:
             End If
         Catch ex As Exception
         End Try
-        Return -1
+        Return iBorderSide
     End Function
     ''' <summary>
     ''' Creates the "OKEPanello" set when it is missing. overDimension needs three entries in L, H,
