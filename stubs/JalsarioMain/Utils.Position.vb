@@ -15,12 +15,20 @@ Partial Public Module Utils
         Return objShape.Components(EyeShapeComponentTypes.triPosition).Item(1)
     End Function
 
+    ''' <summary>The shape's position: a part's or an assembly's in its parent, a feature's in its part
+    ''' (through the feature holding it, for a shape of a multi-hole or multi-slot feature).</summary>
     Public Sub GetShapePosition(ByVal objShape As Object, ByRef dX As Double, ByRef dY As Double, ByRef dZ As Double)
         Dim objPos As Object = PositionComponent(objShape)
         dX = objPos.Variable(EyePositionAndAnchorComponentVariables.triX).Value
         dY = objPos.Variable(EyePositionAndAnchorComponentVariables.triY).Value
         dZ = objPos.Variable(EyePositionAndAnchorComponentVariables.triZ).Value
+        If IsFeature(objShape) Then PositionTransform(objShape).GetTranslation(dX, dY, dZ)
     End Sub
+
+    Private Function IsFeature(ByVal objShape As Object) As Boolean
+        Dim cElement As HostScene.SceneElement = SceneUtils.ElementOf(objShape)
+        Return cElement IsNot Nothing AndAlso cElement.ElementType = eZElementType.Z_ELEMENT_FEATURE
+    End Function
 
     Public Function GetShapePositionX(ByVal objShape As Object) As Double
         Return PositionComponent(objShape).Variable(EyePositionAndAnchorComponentVariables.triX).Value
@@ -249,11 +257,17 @@ Partial Public Module Utils
         Return cNormal
     End Function
 
-    ''' <summary>The transform of the shape's position in its parent.</summary>
+    ''' <summary>The transform of the shape in the frame of its part: a feature's position composed
+    ''' with those of the features holding it; for a part (or an assembly), its own frame, the identity.</summary>
     Public Function PositionTransform(ByVal objShape As Object) As ICMatrix4d
-        Dim cShape As New ICShape
-        cShape.Shape = objShape
-        Return cShape.PositionTransform
+        Dim cMatrix As New ICMatrix4d
+        Do While IsFeature(objShape)
+            Dim cShape As New ICShape
+            cShape.Shape = objShape
+            cMatrix.MultiplySelfByMatrix(cShape.PositionTransform)
+            objShape = objShape.Parent
+        Loop
+        Return cMatrix
     End Function
 
     ''' <summary>The rotation of the shape's anchor, as a matrix.</summary>
