@@ -221,11 +221,12 @@ namespace HostScene
         public ItemList Links(bool includeSelf = true) =>
             new ItemList((Element.LinkGroup ?? new List<SceneElement> { Element }).Where(e => includeSelf || e != Element).Select(e => (object)e.Shape));
 
-        /// <summary>The normal of the shape's top face (+Z of its frame) in global coordinates.</summary>
+        /// <summary>The normal of the shape's top face (+Z of its frame) in its parent's frame (a
+        /// feature's in its part, or in the feature holding it).</summary>
         public void getnormal(ref double x, ref double y, ref double z)
         {
             double nx = 0, ny = 0, nz = 1;
-            Element.GlobalTransform().TransformVector(ref nx, ref ny, ref nz);
+            Element.Position.TransformVector(ref nx, ref ny, ref nz);
             x = nx; y = ny; z = nz;
         }
 
@@ -453,12 +454,11 @@ namespace HostScene
         private readonly BoxProfile box;
         internal ProfileObject(SceneElement e) { this.e = e; box = new BoxProfile(e?.Size ?? new double[3]); }
 
-        /// <summary>The profile plane's normal (the element's +Z) in global coordinates.</summary>
+        /// <summary>The profile plane's normal in the element's own frame (its +Z), like the
+        /// profile's curves and axes.</summary>
         public void GetNormal(ref double x, ref double y, ref double z)
         {
-            double nx = 0, ny = 0, nz = 1;
-            e?.GlobalTransform().TransformVector(ref nx, ref ny, ref nz);
-            x = nx; y = ny; z = nz;
+            x = 0; y = 0; z = 1;
         }
 
         public ComponentList Components(EyeShapeComponentTypes kind) => e.Shape.Components(kind);
