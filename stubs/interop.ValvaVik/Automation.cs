@@ -399,17 +399,23 @@ namespace HostScene
         }
 
         // ---- history / group: sub-shapes ----
-        /// <summary>The shapes of a group (the element's children) or history (its features).</summary>
+        /// <summary>The shapes of a group (the element's children) or history (its features). A
+        /// part's history starts with its base body: its first feature when that adds material (a
+        /// base block the scene gives), else a feature standing for the part's own box.</summary>
         public ShapeCollection Shapes => new ShapeCollection(SubShapes());
         private IEnumerable<Shape> SubShapes()
         {
             var e = Owner?.Element;
             if (e == null) return Enumerable.Empty<Shape>();
-            var kids = Kind == EyeShapeComponentTypes.triHistory
-                ? e.Children.Where(c => c.ElementType == eZElementType.Z_ELEMENT_FEATURE)
-                : e.Children;
+            if (Kind != EyeShapeComponentTypes.triHistory) return e.Children.Select(c => c.Shape);
+            var kids = e.Children.Where(c => c.ElementType == eZElementType.Z_ELEMENT_FEATURE).ToList();
+            var first = kids.FirstOrDefault();
+            if (e.IsPart && (first == null || first.Operation != eZOperationType.Z_ADD || first.Children.Count > 0))
+                kids.Insert(0, Bodies.GetValue(e, p => new SceneElement(eZElementType.Z_ELEMENT_FEATURE, p.Name) { Parent = p, Doc = p.Doc, Size = p.Size }));
             return kids.Select(c => c.Shape);
         }
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<SceneElement, SceneElement> Bodies =
+            new System.Runtime.CompilerServices.ConditionalWeakTable<SceneElement, SceneElement>();
 
         // ---- parameters ----
         public int NumberOfParameters => Parameters.Count;
