@@ -2,7 +2,7 @@
 // (the boxes of the element's parts, with a .mtl file when the OBJ setup asks for it); the
 // solid-model formats (SAT, X_T, IGES, STEP) need the host's kernel, so the stand-in writes a
 // plain text file naming the format and listing the parts' boxes. Images are top views of the
-// parts' boxes.
+// boxes of the parts shown (neither suppressed nor hidden, nor in an element that is).
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -28,15 +28,23 @@ namespace HostScene
             [eZModelType.Z_MODEL_STEP] = ".stp",
         };
 
-        /// <summary>The parts (with boxes) under and including e, with their transforms relative to e.</summary>
+        /// <summary>The parts (with boxes) under and including e, with their transforms relative to e;
+        /// not those suppressed, or in a suppressed element below e.</summary>
         public static IEnumerable<(SceneElement part, ZMathMatrix m)> Parts(SceneElement e)
         {
-            foreach (var p in new[] { e }.Concat(e.Descendants()).Where(x => x.IsPart && x.Size != null && !x.Suppressed))
+            foreach (var p in new[] { e }.Concat(e.Descendants()).Where(x => x.IsPart && x.Size != null && !Within(x, e, a => a.Suppressed)))
             {
                 var m = new ZMathMatrix();
                 for (var x = p; x != null && x != e; x = x.Parent) m.MultiplyBy(x.Position);
                 yield return (p, m);
             }
+        }
+
+        /// <summary>True when p or an element above it, up to e, is so.</summary>
+        public static bool Within(SceneElement p, SceneElement e, Func<SceneElement, bool> test)
+        {
+            for (var x = p; x != null; x = x == e ? null : x.Parent) if (test(x)) return true;
+            return false;
         }
 
         public static void Export(SceneElement e, string fileName, eZModelType type, SceneApp app)
@@ -112,7 +120,9 @@ namespace HostScene
             var boxes = new List<RectangleF>();
             foreach (var (part, m) in SceneExport.Parts(doc.Root))
             {
-                if (ids != null && !ids.Contains(part.Id)) continue;
+                // what the display hides (the part or an element above it; the scene's own flag
+                // hides nothing) is not in the picture
+                if (ids != null && !ids.Contains(part.Id) || SceneExport.Within(part, doc.Root, a => a.Hidden && a != doc.Root)) continue;
                 var pts = ZBody.Corners(part.Size).Select(c => { double x = c[0], y = c[1], z = c[2]; m.TransformPoint(ref x, ref y, ref z); return new PointF((float)x, (float)y); }).ToList();
                 float x0 = pts.Min(p => p.X), y0 = pts.Min(p => p.Y);
                 boxes.Add(new RectangleF(x0, y0, pts.Max(p => p.X) - x0, pts.Max(p => p.Y) - y0));
