@@ -17,7 +17,8 @@ namespace IronCADHost
         {
             this.app = app;
             Text = "IronCAD host stand-in";
-            Width = 640; Height = 480;
+            // the add-ins centre their dialogs (up to 900 x 600) on the frame: it holds them
+            Width = 1024; Height = 768;
             Controls.Add(tree);
             RefreshTree();
         }
