@@ -256,11 +256,62 @@ Public Class ExportTests
         Dim iHoles = Array.IndexOf(lines, "#IShape Name :|Shelf holes")
         Assert.Equal("NSerieFori|1", lines(iHoles + 1))
         Assert.StartsWith("DefForo|0|32.000000|", lines(iHoles + 2))
-        Assert.EndsWith("|5.000000|-1.0000000000|0.0000000000|0.0000000000|3", lines(iHoles + 2))
+        Assert.EndsWith("|5.000000|0.0000000000|0.0000000000|1.0000000000|3", lines(iHoles + 2))
         Assert.Equal("Serie_1|37.000000|300.000000|18.000000|37.000000|364.000000|18.000000|3|12.000000", lines(iHoles + 3))
         ' The row is no extrusion too: nothing follows it.
         Assert.Equal("#End Of File", lines(iHoles + 4))
         Assert.Equal("#End Of File", lines.Last(Function(l) l <> ""))
+    End Sub
+
+    ''' <summary>The INI lines ExportPart writes for a part of the scene of panels moved and turned.</summary>
+    Private Shared Function PlacedIni(ByVal strPart As String) As String()
+        Host.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "placed.scene.xml"))
+        Dim strText = New ExportToQCAM().ExportPart(Host.Find(strPart), Host.Find(strPart).TreeShape).ToString
+        Return strText.Split({Environment.NewLine}, StringSplitOptions.None)
+    End Function
+
+    <Fact>
+    Public Sub ExportPart_WritesFeatureProfilesInThePartsFrame_WhereverThePartStands()
+        ' The side stands turned at 1000,200,50; its hinge hole's 35 x 35 box starts at 100,50,5 of
+        ' the side.
+        Dim lines = PlacedIni("Side")
+        Dim i = Array.IndexOf(lines, "#IShape Name :|Hinge hole|")
+        Assert.Equal("POrg|100.000000|50.000000|5.000000", lines(i + 6))
+        Assert.Equal("Linea2|135.000000|50.000000|5.000000|135.000000|85.000000|5.000000|", lines(i + 8))
+        ' The groove's path (700 x 4) sits in its multi-slot feature at 0,549,8 of the floor.
+        lines = PlacedIni("Floor")
+        i = Array.IndexOf(lines, "[Profilo]")
+        Assert.Equal("POrg|0.000000|549.000000|8.000000", lines(i + 2))
+        Assert.Equal("Linea1|0.000000|549.000000|8.000000|700.000000|549.000000|8.000000|", lines(i + 3))
+    End Sub
+
+    <Fact>
+    Public Sub ExportPart_WritesFeatureNormalsInThePartsFrame_OnATurnedPanel()
+        ' The shelf holes and the hinge hole go into the side's top face: along the side's +Z.
+        Dim lines = PlacedIni("Side")
+        Assert.EndsWith("|5.000000|0.0000000000|0.0000000000|1.0000000000|0", lines.Single(Function(l) l.StartsWith("DefForo|")))
+        Assert.Contains("Foro_1|13.000000|0.0000000000|0.0000000000|1.0000000000|0", lines)
+        Assert.Contains("Estrusione|0.0000000000|0.0000000000|1.0000000000|", lines)
+    End Sub
+
+    <Fact>
+    Public Sub ExportPart_WritesAHoleThatIsThePartsFirstFeature()
+        ' The desk top (at z 725) has no body feature: its 60 x 40 through hole at 570,500 comes first.
+        Dim lines = PlacedIni("Top")
+        Dim i = Array.IndexOf(lines, "#IShape Name :|Cable hole|")
+        Assert.Equal("Foro_1|25.000000|0.0000000000|0.0000000000|1.0000000000|0", lines(i + 3))
+        Assert.Equal("POrg|570.000000|500.000000|0.000000", lines(i + 6))
+        Assert.Equal("Linea2|630.000000|500.000000|0.000000|630.000000|540.000000|0.000000|", lines(i + 8))
+    End Sub
+
+    <Fact>
+    Public Sub Export_ImagesShowWhatTheExporterLeavesVisible()
+        Export(Sub(f) f.ToggleExportPanelImage.Checked = True)
+
+        ' A panel's image shows the panel alone, the cabinet's image the cabinet.
+        Dim img = Function(strName As String) File.ReadAllBytes(Path.Combine(m_strOut, "img", "Kitchen", strName & ".jpg"))
+        Assert.NotEqual(img("Side left_2"), img("Bottom_4"))
+        Assert.NotEqual(img("Bottom_4"), img("Base cabinet"))
     End Sub
 
     Private Shared Sub AssertSection(ByVal lines As String(), ByVal strHead As String, ParamArray expected As String())
