@@ -221,11 +221,12 @@ namespace HostScene
         public ItemList Links(bool includeSelf = true) =>
             new ItemList((Element.LinkGroup ?? new List<SceneElement> { Element }).Where(e => includeSelf || e != Element).Select(e => (object)e.Shape));
 
-        /// <summary>The normal of the shape's top face (+Z of its frame) in global coordinates.</summary>
+        /// <summary>The normal of the shape's top face (+Z of its frame) in its parent's frame (a
+        /// feature's in its part, or in the feature holding it).</summary>
         public void getnormal(ref double x, ref double y, ref double z)
         {
             double nx = 0, ny = 0, nz = 1;
-            Element.GlobalTransform().TransformVector(ref nx, ref ny, ref nz);
+            Element.Position.TransformVector(ref nx, ref ny, ref nz);
             x = nx; y = ny; z = nz;
         }
 
@@ -398,17 +399,23 @@ namespace HostScene
         }
 
         // ---- history / group: sub-shapes ----
-        /// <summary>The shapes of a group (the element's children) or history (its features).</summary>
+        /// <summary>The shapes of a group (the element's children) or history (its features). A
+        /// part's history starts with its base body: its first feature when that adds material (a
+        /// base block the scene gives), else a feature standing for the part's own box.</summary>
         public ShapeCollection Shapes => new ShapeCollection(SubShapes());
         private IEnumerable<Shape> SubShapes()
         {
             var e = Owner?.Element;
             if (e == null) return Enumerable.Empty<Shape>();
-            var kids = Kind == EyeShapeComponentTypes.triHistory
-                ? e.Children.Where(c => c.ElementType == eZElementType.Z_ELEMENT_FEATURE)
-                : e.Children;
+            if (Kind != EyeShapeComponentTypes.triHistory) return e.Children.Select(c => c.Shape);
+            var kids = e.Children.Where(c => c.ElementType == eZElementType.Z_ELEMENT_FEATURE).ToList();
+            var first = kids.FirstOrDefault();
+            if (e.IsPart && (first == null || first.Operation != eZOperationType.Z_ADD || first.Children.Count > 0))
+                kids.Insert(0, Bodies.GetValue(e, p => new SceneElement(eZElementType.Z_ELEMENT_FEATURE, p.Name) { Parent = p, Doc = p.Doc, Size = p.Size }));
             return kids.Select(c => c.Shape);
         }
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<SceneElement, SceneElement> Bodies =
+            new System.Runtime.CompilerServices.ConditionalWeakTable<SceneElement, SceneElement>();
 
         // ---- parameters ----
         public int NumberOfParameters => Parameters.Count;
@@ -453,12 +460,11 @@ namespace HostScene
         private readonly BoxProfile box;
         internal ProfileObject(SceneElement e) { this.e = e; box = new BoxProfile(e?.Size ?? new double[3]); }
 
-        /// <summary>The profile plane's normal (the element's +Z) in global coordinates.</summary>
+        /// <summary>The profile plane's normal in the element's own frame (its +Z), like the
+        /// profile's curves and axes.</summary>
         public void GetNormal(ref double x, ref double y, ref double z)
         {
-            double nx = 0, ny = 0, nz = 1;
-            e?.GlobalTransform().TransformVector(ref nx, ref ny, ref nz);
-            x = nx; y = ny; z = nz;
+            x = 0; y = 0; z = 1;
         }
 
         public ComponentList Components(EyeShapeComponentTypes kind) => e.Shape.Components(kind);
