@@ -322,6 +322,12 @@ namespace Infragistics.Win.UltraWinTree
 
         private UltraTreeNode Insert(int index, UltraTreeNode node)
         {
+            // A key is unique in the whole tree: a second node with a key already there is refused.
+            if (!string.IsNullOrEmpty(node.Key))
+            {
+                var same = Control != null ? Control.GetNodeByKey(node.Key) : m_items.Find(n => n.Key == node.Key);
+                if (same != null && same != node) throw new ArgumentException("Key already exists: " + node.Key, nameof(node));
+            }
             node.ParentNodesCollection?.Remove(node);
             node.Parent = ParentNode;
             node.ParentNodesCollection = this;
