@@ -316,6 +316,8 @@ Partial Public Module Utils
             arrList.Add(objTShape)
             Return
         End If
+        ' Only assemblies are searched through: a part's children are its features.
+        If CLng(objTShape.tsid) <> 0 AndAlso Not IsGroup(objTShape.instanceshape) Then Return
         CollectChildTShapes(objTShape, arrList, fTest)
     End Sub
 
