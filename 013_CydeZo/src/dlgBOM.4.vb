@@ -188,7 +188,7 @@ Partial Public Class dlgBOM
 
                         ' Walks from the end so that RemoveAt does not shift the indices of
                         ' entries not yet visited.
-                        For kk = intCount To 0 Step -1
+                        For kk = intCount - 1 To 0 Step -1
                             ' Reset on every pass so a name read for one entry cannot carry over
                             ' to the next.
                             str1 = ""
