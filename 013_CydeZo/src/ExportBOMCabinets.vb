@@ -676,12 +676,12 @@ Public Class ExportBOMCabinets
                     ' formula multiplies by this cell.
                     If iZAss.UseUserSetBOMQuantity Then iQty = iZAss.UserSetBOMQuantity
 
-                    'Legge la proprietà OKE_CAB_ID
+                    'Legge la proprietà GARDENIA_CAB_ID
                     Dim cMgr As interop.ValvaVik.IZCustomPropMgr = cIZChild.CustomPropMgr()
                     Dim strCabinetCode As String = ""
-                    ' A missing OKE_CAB_ID leaves the code empty instead of aborting the row.
+                    ' A missing GARDENIA_CAB_ID leaves the code empty instead of aborting the row.
                     Try
-                        strCabinetCode = cMgr.GetValueByName("OKE_CAB_ID")
+                        strCabinetCode = cMgr.GetValueByName("GARDENIA_CAB_ID")
                     Catch ex As Exception
                     End Try
 
@@ -1047,7 +1047,7 @@ Public Class ExportBOMCabinets
             cIZPropMgr = cIZPanel.CustomPropMgr
 
             Try
-                strIdCode = cIZPropMgr.GetValueByName("OKE_IDCODE")
+                strIdCode = cIZPropMgr.GetValueByName("GARDENIA_IDCODE")
             Catch ex As Exception
                 'NON PRENDE IL CODE
             End Try
@@ -1247,7 +1247,7 @@ Public Class ExportBOMCabinets
             cIZPropMgr = cIZPanel.CustomPropMgr
 
             Try
-                strIdCode = cIZPropMgr.GetValueByName("OKE_IDCODE")
+                strIdCode = cIZPropMgr.GetValueByName("GARDENIA_IDCODE")
             Catch ex As Exception
                 'NON PRENDE IL CODE
             End Try
@@ -1432,9 +1432,9 @@ Public Class ExportBOMCabinets
             Dim bc4 As String = ""
 
             Try
-                strIdCode = cIZPropMgr.GetValueByName("OKE_IDCODE")
+                strIdCode = cIZPropMgr.GetValueByName("GARDENIA_IDCODE")
                 ' All five properties are read in one Try, so the first read that fails leaves
-                ' that value and every later one empty. A failing OKE_IDCODE read blanks all
+                ' that value and every later one empty. A failing GARDENIA_IDCODE read blanks all
                 ' four border columns as well.
                 bc1 = cIZPropMgr.GetValueByName("Border1")
                 bc2 = cIZPropMgr.GetValueByName("Border2")
@@ -1522,7 +1522,7 @@ Public Class ExportBOMCabinets
         cIZPropMgr = cIZPanel.CustomPropMgr
 
         Try
-            strIdCode = cIZPropMgr.GetValueByName("OKE_IDCODE")
+            strIdCode = cIZPropMgr.GetValueByName("GARDENIA_IDCODE")
         Catch ex As Exception
             'NON PRENDE IL CODE
         End Try
@@ -2133,31 +2133,31 @@ Public Class ExportBOMCabinets
         cIZDoc = m_cIZBaseApp.ActiveDoc
         cIZCustomDocPropertiesMgr = cIZDoc.CustomDocPropertiesMgr
 
-        ' Maps template tokens to the OKE custom document properties. Any other token returns
+        ' Maps template tokens to the GARDENIA custom document properties. Any other token returns
         ' "" and blanks its cell.
         Select Case strProperty
             Case "$Title"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKETitle")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIATitle")
             Case "$Project"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKEProject")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIAProject")
             Case "$Revision"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKERevision")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIARevision")
             Case "$Version"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKEVersion")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIAVersion")
             Case "$Author"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKEAuthor")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIAAuthor")
             Case "$State"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKEState")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIAState")
             Case "$Date"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKEDate")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIADate")
             Case "$Description"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKEDescription")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIADescription")
             Case "$CodeProduction"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKECodeProduction")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIACodeProduction")
             Case "$CodeClient"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKECodeClient")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIACodeClient")
             Case "$Client"
-                strRes = cIZCustomDocPropertiesMgr.Item("OKEClient")
+                strRes = cIZCustomDocPropertiesMgr.Item("GARDENIAClient")
 
             Case Else
 
