@@ -293,12 +293,13 @@ namespace Infragistics.Documents.Excel
 
         /// <summary>Sets the cell's formula. References written as R1C1 ("=R8C19*R8C5",
         /// "=SUM(R7C8: R22C8)") are taken as R1C1 whatever the workbook's reference mode;
-        /// others as A1.</summary>
+        /// others as A1. A formula that does not parse ("=() * R25C6") is refused.</summary>
         public void ApplyFormula(string formula)
         {
             if (formula == null) throw new ArgumentNullException(nameof(formula));
             var text = formula.Trim();
             if (text.StartsWith("=")) text = text.Substring(1);
+            if (!FormulaSyntax.Parses(text)) throw new ArgumentException("The formula does not parse: " + formula, nameof(formula));
             bool r1c1 = Worksheet.Workbook.CellReferenceMode == CellReferenceMode.R1C1
                 || (R1C1Ref.IsMatch(text) && !A1Ref.IsMatch(R1C1Ref.Replace(text, "")));
             var r = Range;
@@ -311,6 +312,63 @@ namespace Infragistics.Documents.Excel
             {
                 r.Formula = text;
             }
+        }
+    }
+
+    /// <summary>The formula grammar: operands (numbers, strings, references, ranges, names),
+    /// function calls and bracketed expressions, joined by binary operators, with signs and
+    /// percent signs.</summary>
+    internal static class FormulaSyntax
+    {
+        private static readonly Regex Token = new Regex(@"\G\s*(""(?:[^""]|"""")*""|(?:'[^']*'!)?(?:\[-?\d+\]|[\w$.!])+|<>|<=|>=|[-+*/^&=<>:,()%])", RegexOptions.Compiled);
+        private static readonly string[] Binary = { "+", "-", "*", "/", "^", "&", "=", "<", ">", "<=", ">=", "<>", ":" };
+
+        public static bool Parses(string text)
+        {
+            var tokens = new List<string>();
+            int at = 0;
+            for (Match m = Token.Match(text); m.Success; m = Token.Match(text, at)) { tokens.Add(m.Groups[1].Value); at = m.Index + m.Length; }
+            if (text.Substring(at).Trim().Length > 0) return false;
+            int i = 0;
+            return Expression(tokens, ref i) && i == tokens.Count;
+        }
+
+        private static bool Expression(List<string> t, ref int i)
+        {
+            if (!Operand(t, ref i)) return false;
+            while (i < t.Count && Array.IndexOf(Binary, t[i]) >= 0)
+            {
+                i++;
+                if (!Operand(t, ref i)) return false;
+            }
+            return true;
+        }
+
+        private static bool Operand(List<string> t, ref int i)
+        {
+            while (i < t.Count && (t[i] == "+" || t[i] == "-")) i++;
+            if (i >= t.Count) return false;
+            var s = t[i++];
+            if (s == "(")
+            {
+                if (!Expression(t, ref i) || !Next(t, ref i, ")")) return false;
+            }
+            else if (s.Length == 1 && "+-*/^&=<>:,)%".IndexOf(s[0]) >= 0 || s == "<>" || s == "<=" || s == ">=")
+                return false;
+            else if (Next(t, ref i, "(") && !Next(t, ref i, ")"))
+            {
+                do { if (!Expression(t, ref i)) return false; } while (Next(t, ref i, ","));
+                if (!Next(t, ref i, ")")) return false;
+            }
+            while (Next(t, ref i, "%")) { }
+            return true;
+        }
+
+        private static bool Next(List<string> t, ref int i, string what)
+        {
+            if (i >= t.Count || t[i] != what) return false;
+            i++;
+            return true;
         }
     }
 
