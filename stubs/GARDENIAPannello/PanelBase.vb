@@ -76,7 +76,19 @@ Public MustInherit Class PanelBase
     Public Property OverdimValueL As String = "0"
     Public Property OverdimValueH As String = "0"
     Public Property OverdimValueS As String = "0"
+    Private m_bApplyTexture As Boolean
+
+    ''' <summary>Whether the part shows the panel's texture: setting it puts the texture on the part in the scene, or takes it off.</summary>
     Public Property ApplyTexture As Boolean
+        Get
+            Return m_bApplyTexture
+        End Get
+        Set(ByVal value As Boolean)
+            m_bApplyTexture = value
+            If m_objShape IsNot Nothing Then PartFinish().Texture = If(value, Texture, "")
+        End Set
+    End Property
+
     Public Property UnitPrice As Double
     Public Property Discard As Double
     Public Property UnitOfMeasure As Integer
@@ -204,7 +216,7 @@ Public MustInherit Class PanelBase
         OverdimOptionS = cStore.GetInteger("OverDimOptionS", 0)
         RefBorder = cStore.GetInteger("IDBorderRef", 0)
         RefCover = cStore.GetInteger("IDCoverRef", 0)
-        ApplyTexture = cStore.GetBoolean("ApplyTexture", False)
+        m_bApplyTexture = cStore.GetBoolean("ApplyTexture", False)
         UnitPrice = cStore.GetDouble("UnitPrice", 0)
         Discard = cStore.GetDouble("Discard", 0)
         UnitOfMeasure = cStore.GetInteger("UnitOfMeasure", 0)
@@ -401,17 +413,63 @@ Public MustInherit Class PanelBase
         If objTShape IsNot Nothing Then Utils.SetFeaturesSuppressedState(objTShape, bState)
     End Sub
 
-    ''' <summary>Shows the panel's texture when ApplyTexture is set (else its plain finish) and redraws it.</summary>
+    ''' <summary>
+    ''' Shows the panel's texture when ApplyTexture is set (else its plain finish), and the textures
+    ''' of the active covers and borders on their faces, and redraws it.
+    ''' </summary>
     Public Sub UpdateDisplayCoverBordersTextures(ByVal bRedraw As Boolean)
         If m_objShape Is Nothing Then Return
+        PartFinish().Texture = If(ApplyTexture, Texture, "")
+        For i As Integer = 0 To 1
+            SetFaceTexture(BodyFaceId(2, i = 0), If(m_cCovers(i).IsActive, m_cCovers(i).Texture, ""))
+        Next
+        For i As Integer = 0 To 3
+            SetFaceTexture(BorderFaceId(i), If(m_cBorders(i).IsActive, m_cBorders(i).Texture, ""))
+        Next
         m_objShape.MarkGraphicsDirty()
         If bRedraw Then m_objShape.update()
     End Sub
 
+    ''' <summary>Takes the borders' textures off their faces.</summary>
     Public Sub HideBordersTextures()
         If m_objShape Is Nothing Then Return
+        For i As Integer = 0 To 3
+            SetFaceTexture(BorderFaceId(i), "")
+        Next
         m_objShape.MarkGraphicsDirty()
     End Sub
+
+    ' The part's finish in the scene (its first finish component, made when it has none).
+    Private Function PartFinish() As Object
+        Dim objFinishes As Object = m_objShape.Components(DordaTra.EyeShapeComponentTypes.triShapeFinish)
+        If objFinishes.Count = 0 Then Return objFinishes.Add.SurfaceFinish
+        Return objFinishes.Item(1).SurfaceFinish
+    End Function
+
+    Private Sub SetFaceTexture(ByVal iFace As Integer, ByVal strTexture As String)
+        Dim objTextures As Object = PartFinish().FaceTextures
+        If strTexture = "" Then objTextures.Remove(iFace) Else objTextures(iFace) = strTexture
+    End Sub
+
+    ' The face of border i (0 bottom, 1 right, 2 top, 3 left edge).
+    Private Function BorderFaceId(ByVal i As Integer) As Integer
+        Return BodyFaceId(1 - i Mod 2, i = 1 OrElse i = 2)
+    End Function
+
+    ' The face of the part's box body (1 -Z, 2 +Z, 3 -Y, 4 +Y, 5 -X, 6 +X of the part) on the
+    ' bMax side of the panel's length (iAxis 0), height (1) or thickness (2): the thickness lies
+    ' along the part's thinnest side, the length along a side as long as L.
+    Private Function BodyFaceId(ByVal iAxis As Integer, ByVal bMax As Boolean) As Integer
+        Dim dSize(2) As Double
+        Utils.GetSizeboxDimension(m_objShape, dSize(0), dSize(1), dSize(2))
+        Dim iBodyAxis As Integer = Array.IndexOf(dSize, dSize.Min())
+        If iAxis < 2 Then
+            Dim iLength As Integer = (iBodyAxis + 2) Mod 3
+            If Math.Abs(dSize(iLength) - L) > 0.000001 Then iLength = (iBodyAxis + 1) Mod 3
+            iBodyAxis = If(iAxis = 0, iLength, 3 - iBodyAxis - iLength)
+        End If
+        Return If(iBodyAxis = 2, 1, If(iBodyAxis = 1, 3, 5)) + If(bMax, 1, 0)
+    End Function
 
     ''' <summary>Marks a border (0-based) as the highlighted one.</summary>
     Public Sub HilightSelectedBorder(ByVal iIndex As Integer)

@@ -299,6 +299,8 @@ namespace HostScene
             foreach (var kv in Variables) c.Variables[kv.Key] = new Var { Value = kv.Value.Value, Lock = kv.Value.Lock, Expression = kv.Value.Expression };
             c.Parameters.AddRange(Parameters.Select(p => new Param { Id = p.Id, Name = p.Name, Value = p.Value, Expression = p.Expression, Notes = p.Notes, Type = p.Type }));
             c.SurfaceFinish.Transparency = SurfaceFinish.Transparency;
+            c.SurfaceFinish.Texture = SurfaceFinish.Texture;
+            foreach (var kv in SurfaceFinish.FaceTextures) c.SurfaceFinish.FaceTextures[kv.Key] = kv.Value;
             return c;
         }
 
@@ -443,6 +445,10 @@ namespace HostScene
     public class SurfaceFinish
     {
         public int Transparency { get; set; }
+        /// <summary>The texture (an image file) shown on the whole part; "" for none.</summary>
+        public string Texture { get; set; } = "";
+        /// <summary>Textures shown on single faces of the part's box body (face id, see ZBody), over the part's.</summary>
+        public Dictionary<int, string> FaceTextures { get; } = new Dictionary<int, string>();
     }
 
     /// <summary>The profile of a shape's profile component: the cross-section of its element's

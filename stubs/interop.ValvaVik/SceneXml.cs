@@ -15,7 +15,9 @@
 // hidden, bomPartNumber, bomDescription, includedInBOM, userQuantity, external, operation,
 // featureType and shapeType (features: extrude, the default, turn, compound for a multi-hole or
 // multi-slot feature holding its own shapes), link (elements with the same link value are linked).
-// Values carry type="string" (default), "int", "double" or "bool".
+// Values carry type="string" (default), "int", "double" or "bool". A finish component holds the
+// part's transparency and texture, and textures of single faces:
+//   <component kind="triShapeFinish" texture="oak.png"><faceTexture face="2" texture="walnut.png" /></component>
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -151,6 +153,8 @@ namespace HostScene
                 var kind = (EyeShapeComponentTypes)Enum.Parse(typeof(EyeShapeComponentTypes), (string)c.Attribute("kind"));
                 var comp = new Component(kind);
                 comp.SurfaceFinish.Transparency = (int?)c.Attribute("transparency") ?? 0;
+                comp.SurfaceFinish.Texture = (string)c.Attribute("texture") ?? "";
+                foreach (var f in c.Elements("faceTexture")) comp.SurfaceFinish.FaceTextures[(int)f.Attribute("face")] = (string)f.Attribute("texture");
                 foreach (var v in c.Elements("variable"))
                     comp.Variables[((int)v.Attribute("kind"), (int?)v.Attribute("index") ?? 0)] =
                         new Component.Var { Value = ReadValue(v), Lock = (bool?)v.Attribute("lock") ?? false, Expression = (string)v.Attribute("expression") };
@@ -293,6 +297,7 @@ namespace HostScene
 
         private static bool HasData(Component c) =>
             c.Variables.Count > 0 || c.Parameters.Count > 0 || c.SurfaceFinish.Transparency != 0
+            || c.SurfaceFinish.Texture != "" || c.SurfaceFinish.FaceTextures.Count > 0
             || !(c.Kind == EyeShapeComponentTypes.triPosition || c.Kind == EyeShapeComponentTypes.triSizeBox
                  || c.Kind == EyeShapeComponentTypes.triHistory || c.Kind == EyeShapeComponentTypes.triShapeFinish
                  || c.Kind == EyeShapeComponentTypes.triGroup || c.Kind == EyeShapeComponentTypes.triProfile || c.Kind == EyeShapeComponentTypes.triSweep);
@@ -306,6 +311,8 @@ namespace HostScene
                 {
                     var cx = new XElement("component", new XAttribute("kind", kv.Key.ToString()));
                     if (c.SurfaceFinish.Transparency != 0) cx.Add(new XAttribute("transparency", c.SurfaceFinish.Transparency));
+                    if (c.SurfaceFinish.Texture != "") cx.Add(new XAttribute("texture", c.SurfaceFinish.Texture));
+                    foreach (var f in c.SurfaceFinish.FaceTextures) cx.Add(new XElement("faceTexture", new XAttribute("face", f.Key), new XAttribute("texture", f.Value)));
                     foreach (var v in c.Variables)
                     {
                         var vx = new XElement("variable", new XAttribute("kind", v.Key.kind));
