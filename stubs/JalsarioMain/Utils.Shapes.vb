@@ -280,10 +280,10 @@ Partial Public Module Utils
         Return arrList
     End Function
 
-    ''' <summary>The parts (compound shapes that are no panel and no moulding): the tree shape itself or those below it.</summary>
+    ''' <summary>The parts (compound shapes that are no panel and no moulding) below an assembly; none for a part, whose children are its features.</summary>
     Public Function GetTShapesParts(ByVal objTShape As Object) As ArrayList
         Dim arrList As New ArrayList
-        CollectTShapes(objTShape, arrList, AddressOf IsPlainPart)
+        If CLng(objTShape.tsid) = 0 OrElse IsGroup(objTShape.instanceshape) Then CollectChildTShapes(objTShape, arrList, AddressOf IsPlainPart)
         Return arrList
     End Function
 
@@ -316,8 +316,6 @@ Partial Public Module Utils
             arrList.Add(objTShape)
             Return
         End If
-        ' Only assemblies are searched through: a part's children are its features.
-        If CLng(objTShape.tsid) <> 0 AndAlso Not IsGroup(objTShape.instanceshape) Then Return
         CollectChildTShapes(objTShape, arrList, fTest)
     End Sub
 
