@@ -1,4 +1,6 @@
 Imports IronCADHost
+Imports HostScene
+Imports Infragistics.Documents.Excel
 Imports Infragistics.Win.UltraWinTree
 
 Public Class BOMDialogTests
@@ -46,6 +48,55 @@ Public Class BOMDialogTests
         Assert.Equal("Oak door", door.BOMDescription)
         Assert.False(door.IncludedInBOM)
         Assert.Equal("New kitchen", CStr(Host.Doc.DocProperties("GARDENIATitle")))
+    End Sub
+
+    <Fact>
+    Public Sub HardwareLyingInACabinet_IsListedAndCountedOnce()
+        MoveUnder("Hinge", "Base 600")
+        Dim dlg = OpenBOM()
+        Dim cCabinet = FindNode(dlg.TreeList.Nodes, "Base 600")
+        Assert.Single(cCabinet.Nodes.Cast(Of UltraTreeNode)(), Function(n) n.Key = "HARDWARE_112")
+
+        ' The hardware BOM counts the hinge cup's 2 once.
+        Using driver As New DialogDriver()
+            driver.AcceptSave(Path.Combine(Folder, "Kitchen_HW.xlsx"))
+            dlg.ExportHardwareBOMToolStripMenuItem.PerformClick()
+        End Using
+        Dim cHW = Workbook.Load(Path.Combine(Folder, "Kitchen_HW.xlsx")).Worksheets(0)
+        Dim iRow = Enumerable.Range(0, 40).First(Function(r) CStr(cHW.Rows(r).Cells(1).Value) = "HW-HINGE-110")
+        Assert.Equal(2.0, CDbl(cHW.Rows(iRow).Cells(3).Value))
+    End Sub
+
+    <Fact>
+    Public Sub APanelsCompoundFeature_IsNoPartOfTheCabinet()
+        ' A door lying in the cabinet, with a multi-hole (a compound shape) among its features.
+        MoveUnder("Door", "Base 600")
+        Host.Doc.Add(Elem("Door"), New SceneElement(interop.ValvaVik.eZElementType.Z_ELEMENT_FEATURE, "Hinge holes") With {
+                     .ShapeData = New ShapeData With {.Type = DordaTra.EyeShapeTypes.triCompoundShape}})
+        Dim dlg = OpenBOM()
+        Assert.NotNull(FindNode(dlg.TreeList.Nodes, "Door"))
+        Assert.Null(FindNode(dlg.TreeList.Nodes, "Hinge holes"))
+    End Sub
+
+    <Fact>
+    Public Sub CustomDataEdits_AreStored()
+        Dim door = Elem("Door")
+        door.CustomProperties.Props.Add(New KeyValuePair(Of String, Object)("Supplier", "ACME"))
+        Dim dlg = OpenBOM()
+        SelectNode(dlg, FindNode(dlg.TreeList.Nodes, "Door"))
+        dlg.GridData.Rows(0).Cells(1).Value = "BETA"
+        dlg.GridData.Rows.Add("Finish", "Matt")
+        GetType(DataGridView).GetMethod("OnCellEndEdit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(dlg.GridData, {New DataGridViewCellEventArgs(1, 0)})
+
+        Assert.Equal({"Supplier=BETA", "Finish=Matt"}, door.CustomProperties.Props.Select(Function(p) p.Key & "=" & CStr(p.Value)))
+    End Sub
+
+    ''' <summary>Moves an element of the scene under another.</summary>
+    Private Sub MoveUnder(ByVal strElement As String, ByVal strParent As String)
+        Dim e = Elem(strElement)
+        e.Parent.Children.Remove(e)
+        Host.Doc.Add(Elem(strParent), e)
     End Sub
 
 End Class

@@ -118,6 +118,38 @@ Public Class ExportTests
         Assert.True(File.Exists(Path.Combine(Folder, "Kitchen_Covers.xlsx")))
     End Sub
 
+    <Fact>
+    Public Sub CabinetBOM_ShowsTheProjectAndTheMarkedCodes()
+        Elem("Base 600").CustomProperties.Props.Add(New KeyValuePair(Of String, Object)("GARDENIA_CAB_ID", "C01"))
+        Host.Find("101").CustomProperties.Props.Add(New KeyValuePair(Of String, Object)("GARDENIA_IDCODE", "SL-01"))
+        Dim cCab = Workbook.Load(ExportCabinetBOM()).Worksheets(0)
+        Assert.Equal("Kitchen", CStr(cCab.Rows(0).Cells(5).Value))
+        Dim cCodes = Enumerable.Range(0, 40).Select(Function(r) CStr(cCab.Rows(r).Cells(2).Value)).ToList()
+        Assert.Contains("C01", cCodes)
+        Assert.Contains("SL-01", cCodes)
+    End Sub
+
+    <Fact>
+    Public Sub CabinetBOM_WritesNoTotalForAGroupWithoutPanels()
+        ' The foot outside the cabinets makes a group of its own with no panel rows: its total
+        ' formula "=() * R…" does not parse and is left out.
+        Using cPackage As New OfficeOpenXml.ExcelPackage(New FileInfo(ExportCabinetBOM()))
+            Dim cFormulas = cPackage.Workbook.Worksheets(1).Cells.Select(Function(c) c.Formula).ToList()
+            Assert.Contains("SUM(", String.Join(" ", cFormulas))
+            Assert.DoesNotContain(cFormulas, Function(f) f.Contains("()"))
+        End Using
+    End Sub
+
+    Private Function ExportCabinetBOM() As String
+        Dim dlg = OpenBOM()
+        Dim strFile = Path.Combine(Folder, "Kitchen.xlsx")
+        Using driver As New DialogDriver()
+            driver.AcceptSave(strFile)
+            dlg.ExportCabinetBOMToolStripMenuItem.PerformClick()
+        End Using
+        Return strFile
+    End Function
+
     Private Shared Function CountOf(ByVal s As String, ByVal strWhat As String) As Integer
         Return (s.Length - s.Replace(strWhat, "").Length) \ strWhat.Length
     End Function

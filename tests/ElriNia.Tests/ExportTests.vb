@@ -188,6 +188,19 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub Dialog_ListsEachPartOfTheCabinetOnce_AndNoFeature()
+        Dim cTexts As New List(Of String)
+        Export(Sub(f) cTexts.AddRange(NodeTexts(f.TreeList.Nodes)))
+        ' The rail lies in the cabinet; the shelf holes are a feature of the left side.
+        Assert.Single(cTexts, "Rail <RAIL>")
+        Assert.DoesNotContain("Shelf holes <>", cTexts)
+    End Sub
+
+    Private Shared Function NodeTexts(ByVal cNodes As Infragistics.Win.UltraWinTree.TreeNodesCollection) As IEnumerable(Of String)
+        Return cNodes.SelectMany(Function(n) {n.Text}.Concat(NodeTexts(n.Nodes)))
+    End Function
+
+    <Fact>
     Public Sub Dialog_StoresItsOptions_AndWritesTheProjectProperties()
         ' A file of an earlier export in the scene's folder.
         Directory.CreateDirectory(Path.Combine(m_strIni, "Kitchen"))
