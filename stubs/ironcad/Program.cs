@@ -76,7 +76,7 @@ namespace IronCADHost
                                 string elem = next();
                                 string o = on; bool s = shift, al = alt, r = right; int f = face; double[] p = at;
                                 on = null; shift = alt = right = false; face = 2; at = null;
-                                actions.Add(() => Host.DropOnShape(elem, Host.Hook(o ?? elem, s, al, r, p, f)));
+                                actions.Add(() => Host.DropOnShape(elem, Host.Hook(o, s, al, r, p, f)));
                                 break;
                             }
                         case "--dblclick": { string elem = next(); actions.Add(() => Host.DoubleClick(elem)); break; }
