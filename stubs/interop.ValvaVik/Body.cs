@@ -51,11 +51,12 @@ namespace interop.ValvaVik
             return ((v & (1 << axis)) != 0) == max;
         }
 
-        /// <summary>The vertex ids of a face, in order around its outer loop.</summary>
+        /// <summary>The vertex ids of a face, in order around its outer loop: anticlockwise seen
+        /// from outside (about the face's outward normal), as the host lists them.</summary>
         public int[] GetFaceVertexIds(int faceId)
         {
             FaceAxis(faceId, out int axis, out bool max);
-            int a = (axis + 1) % 3, b = (axis + 2) % 3;
+            int a = (axis + (max ? 1 : 2)) % 3, b = (axis + (max ? 2 : 1)) % 3;
             int bit = max ? 1 << axis : 0;
             return new[] { bit, bit | 1 << a, bit | 1 << a | 1 << b, bit | 1 << b }.Select(i => 201 + i).ToArray();
         }

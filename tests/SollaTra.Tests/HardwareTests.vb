@@ -15,6 +15,12 @@ Public Class HardwareTests
         Return e.Children.Where(Function(c) c.Name.StartsWith("HOLE_HWDRILL")).Count()
     End Function
 
+    ''' <summary>The global Z axis and origin (mm) of a placed piece: {zx, zy, zz, x, y, z}.</summary>
+    Private Function Placement(ByVal e As SceneElement) As Double()
+        Dim m = e.GlobalTransform()
+        Return {m(0, 2), m(1, 2), m(2, 2), m(0, 3) * 1000, m(1, 3) * 1000, m(2, 3) * 1000}.Select(Function(v) Math.Round(v, 6) + 0).ToArray()
+    End Function
+
     ''' <summary>Drops the catalog hinge on the inner face of the left side.</summary>
     Private Function DropHinge(Optional ByVal bShift As Boolean = False, Optional ByVal bAlt As Boolean = False) As SceneElement
         Host.DropOnShape("20", Host.Hook("Side left", shift:=bShift, alt:=bAlt, face:=6))
@@ -45,11 +51,17 @@ Public Class HardwareTests
 
     <Fact>
     Public Sub DropHook_WithAlt_PlacesACopyOnTheOppositeFace()
-        Dim hinge = DropHinge(bAlt:=True)
+        Dim hinge = DropHinge(bShift:=True, bAlt:=True)
         Dim copies = hinge.Parent.Children.Where(Function(c) c IsNot hinge AndAlso c.Name.StartsWith("Hinge")).ToList()
         Dim copy = Assert.Single(copies)
         Assert.Equal(2, CInt(Attribute(copy, "SollaTra", "IDPart")))
         Assert.Equal(4, CInt(Attribute(copy, "SollaTra", "IDFace")))
+        ' The copy stands on the outer face (x 0, normal -X), 100 mm from each end of the 720 mm
+        ' side, and both hinges drill the panel.
+        Assert.Equal("720;560", CStr(Attribute(copy, "SollaTra", "DimLocal")))
+        Assert.Equal({-1.0, 0, 0, 0, 40, 100}, Placement(copy.Children(0)))
+        Assert.Equal({-1.0, 0, 0, 0, 40, 620}, Placement(copy.Children(1)))
+        Assert.Equal(4, Holes(Elem("Side left")))
     End Sub
 
     <Fact>
