@@ -18,9 +18,11 @@ Partial Public Class Hardware
         Dim bDispatchDrop As Boolean
         Dim bResult As Boolean
 
-        dblXFaceDir = pDragDropHook.HitNormalX(0)
-        dblYFaceDir = pDragDropHook.HitNormalY(0)
-        dblZFaceDir = pDragDropHook.HitNormalZ(0)
+        ' The normal in the hit part's frame (the last level of the path), like the pick point: the
+        ' part's own transform is applied to both below.
+        dblXFaceDir = pDragDropHook.HitNormalX(pDragDropHook.ShapePath.Count)
+        dblYFaceDir = pDragDropHook.HitNormalY(pDragDropHook.ShapePath.Count)
+        dblZFaceDir = pDragDropHook.HitNormalZ(pDragDropHook.ShapePath.Count)
 
         lSelectedFacePartSystemID = pDragDropHook.HitElement.PersID
         bDispatchDrop = pDragDropHook.RightButtonDown

@@ -65,6 +65,20 @@ Public Class HardwareTests
     End Sub
 
     <Fact>
+    Public Sub DropHook_OnAMinFaceOfATurnedCabinet_PlacesTheHardwareOnThatFace()
+        ' The cabinet turned 90 degrees about Z: the inner face of the right side (face 5, -X of
+        ' the panel, at x 582 of the cabinet) faces global -Y at y 582.
+        Elem("Base cabinet 600").Position = New ZMathMatrix({0, -1, 0, 0, 1, 0, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1})
+        Host.DropOnShape("20", Host.Hook("Side right", shift:=True, face:=5))
+
+        Dim hinge = Elem("20")
+        Assert.Equal("720;560", CStr(Attribute(hinge, "SollaTra", "DimLocal")))
+        Assert.Equal({0, -1.0, 0, -40, 582, 100}, Placement(hinge.Children(0)))
+        Assert.Equal({0, -1.0, 0, -40, 582, 620}, Placement(hinge.Children(1)))
+        Assert.Equal(2, Holes(Elem("Side right")))
+    End Sub
+
+    <Fact>
     Public Sub DropHook_OffAFace_RemovesTheDroppedHardware()
         Host.DropOnShape("20", Host.Hook())
         Assert.Null(App.ActiveSceneDoc.Find(20))
