@@ -161,9 +161,11 @@ Partial Public Class Hardware
         Dim globalMtrx As ICAOCommon.ICMatrix4d = GetGlobalFaceRotationMtrx(m_objTShapePart.instanceshape, cMatrix)
         globalMtrx.GetVectorAxisAndAngle(m_cFacePartRotationVec, m_dFacePartRotationAngle)
 
-        m_iAxPlacementDir = iDirection
-
+        ' The direction is set after the vertex transform, which picks one of its own outside edit
+        ' mode, as the placement does.
         Me.SetActiveTransformOnVertex(m_iIdxSelectedVertex, m_iIdxSelectedFace)
+
+        m_iAxPlacementDir = iDirection
 
         ' Hardware is placed only when a configuration file is given and it yields at least one
         ' configuration. Otherwise only the face transform is prepared.

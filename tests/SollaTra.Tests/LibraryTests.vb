@@ -43,12 +43,14 @@ Public Class LibraryTests
     Public Sub PreviewHardwareOnPanel_ShowsWhereTheHardwareGoes()
         Dim side = Elem("Side right")
         Dim strConfig As String = Path.Combine(TestLibrary.BinFolder, "Library", "Hardware", "Data", "Configurations", "Hinges 2.xmls")
-        Dim nBefore As Integer = App.ActiveSceneDoc.Root.Descendants().Count()
 
         Dim cHardware As New Hardware(side.Shape)
         cHardware.PreviewHardwareOnPanel(side.Shape, strConfig, 6, 1, 2, 0)
 
-        Assert.True(App.ActiveSceneDoc.Root.Descendants().Count() > nBefore)
+        ' Direction 2 runs along the 560 mm side, where ApplyHWConfigToNewPart places the same row:
+        ' 100 mm from each end, on the face at x 600.
+        Dim previews = App.ActiveSceneDoc.Root.Descendants().Where(Function(e) e.Name = "TMPPreview-Element")
+        Assert.Equal({"600 100 0", "600 460 0"}, previews.Select(Function(e) String.Join(" ", {0, 1, 2}.Select(Function(i) Math.Round(e.GlobalTransform()(i, 3) * 1000, 3)))))
         Assert.Equal(0, Holes(side))
     End Sub
 
