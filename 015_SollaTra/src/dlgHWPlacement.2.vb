@@ -377,6 +377,7 @@ Partial Public Class dlgHWPlacement
                     End If
 
                     txtOffsetCnt.Text = Math.Round(cConf.OffsetFromCenter, m_cHardware.ICPrecision)
+                    txtConfZ.Text = cConf.ZPosition
 
                     sLibraryFolder = GetLibraryFolder()
                     If Not sLibraryFolder.EndsWith("\") Then

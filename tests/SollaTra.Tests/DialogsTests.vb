@@ -72,6 +72,8 @@ Public Class DialogsTests
         EditHinge(dlg)
         dlg.txtN.Text = "3"
         Key(dlg.txtN, ChrW(Keys.Enter))
+        dlg.txtConfZ.Text = "4"
+        Key(dlg.txtConfZ, ChrW(Keys.Enter))
         dlg.btnOk.PerformClick()
 
         Dim hinge = Elem("20")
@@ -80,6 +82,7 @@ Public Class DialogsTests
         ' Opened again, the dialog shows what was confirmed.
         Host.DoubleClick("20")
         Assert.Equal("3", OpenForm(Of dlgHWPlacement)().txtN.Text)
+        Assert.Equal("4", OpenForm(Of dlgHWPlacement)().txtConfZ.Text)
     End Sub
 
     <Fact>
