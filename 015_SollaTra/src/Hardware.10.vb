@@ -137,6 +137,9 @@ Partial Public Class Hardware
 				m_cIZAssElements = Utils.XformShapeToIZElement(m_objAssElements)
 			End If
 			If m_objAssElements Is Nothing Then Return False
+			' An edited assembly keeps the position the dialog set (PosX/PosY/PosZ), which the
+			' stored one read back next would otherwise replace.
+			If m_bOnEdit Then SetPositionParameters()
 			GetPositionParameters()
 			' With several configs the assembly gets a generic name, and its cross-axis position
 			' expression is reset to "0" instead of using one config's positional parameter.

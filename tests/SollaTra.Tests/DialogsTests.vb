@@ -72,14 +72,19 @@ Public Class DialogsTests
         EditHinge(dlg)
         dlg.txtN.Text = "3"
         Key(dlg.txtN, ChrW(Keys.Enter))
+        ' The drop put it 40 from the face's vertex at y 0, local Y running along +y.
+        dlg.txtY.Text = "25"
+        Key(dlg.txtY, ChrW(Keys.Enter))
         dlg.btnOk.PerformClick()
 
         Dim hinge = Elem("20")
         Assert.Equal(3, hinge.Children.Count)
         Assert.Equal("Hinge [3]", hinge.Name)
+        Assert.Equal(25.0, JalsarioMain.Utils.GetShapePositionY(hinge.Shape), 6)
         ' Opened again, the dialog shows what was confirmed.
         Host.DoubleClick("20")
         Assert.Equal("3", OpenForm(Of dlgHWPlacement)().txtN.Text)
+        Assert.Equal("25", OpenForm(Of dlgHWPlacement)().txtY.Text)
     End Sub
 
     <Fact>
