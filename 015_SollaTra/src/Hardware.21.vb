@@ -74,10 +74,12 @@ Partial Public Class Hardware
     End Sub
 
     ''' <summary>
-    ''' Opens the placement dialog on the hardware configurations of a panel: strConfigName loads
-    ''' a saved configuration list (none: the current ones), iIdxConfig selects the active one.
+    ''' Opens the placement dialog on the hardware configurations of a panel, on the panel and face
+    ''' hit by the drop that opened the library manager: strConfigName loads a saved configuration
+    ''' list (none: the current ones), iIdxConfig selects the active one.
     ''' </summary>
     Public Sub OpenPanelHWConfiguration(ByVal strConfigName As String, ByVal iIdxConfig As Integer)
+        If m_objDropHook IsNot Nothing Then InitPlacement(m_objDropHook, True)
         If strConfigName <> "" Then
             Dim cConfigs As New ArrayList
             Dim bSingle As Boolean

@@ -1,6 +1,7 @@
 Imports IronCADHost
 Imports HostScene
 Imports SollaTra
+Imports interop.ValvaVik
 
 ''' <summary>
 ''' The dialogs the licence-gated catalog entries open once their check passes, opened on the
@@ -58,6 +59,44 @@ Public Class DialogTests
         Assert.Equal("HNG-35", placed.BOMPartNumber)
         Assert.Equal(300.0, JalsarioMain.Utils.GetShapePositionX(placed.Shape), 6)
         Assert.Equal(900.0, JalsarioMain.Utils.GetShapePositionZ(placed.Shape), 6)
+    End Sub
+
+    ''' <summary>
+    ''' What the library manager's drop on the inner face of the left side keeps once its licence
+    ''' check passed, then its "Panel config"; the hinge is chosen for the placement.
+    ''' </summary>
+    Private Function OpenPanelConfig() As dlgHWPlacement
+        Dim cHardware As New Hardware
+        Dim tHardware As Type = GetType(Hardware)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        tHardware.GetField("m_cIZBaseApp", flags).SetValue(cHardware, App)
+        tHardware.GetField("m_iHwnd", flags).SetValue(cHardware, App.hWnd)
+        tHardware.GetField("m_objPage", flags).SetValue(cHardware, App.ActiveSceneDoc.Page)
+        tHardware.GetField("m_objDropHook", flags).SetValue(cHardware, Host.Hook("Side left", face:=6))
+        Dim mgr As New dlgHWLibraryMgr With {.IronCADApplication = App, .Hardware = cHardware}
+        mgr.Show(Host.Frame)
+        mgr.BtnConfigHWPanel.PerformClick()
+        With cHardware.Item(0)
+            .HWName = "Hinge" : .HWFileName = "Hinge.ics" : .HWDir = "Hinges" : .Elements = 2
+        End With
+        Return OpenForm(Of dlgHWPlacement)()
+    End Function
+
+    Private Shared Function HWOnSideLeft() As List(Of IZElement)
+        Return Host.Find("Side left panel").Children.Where(Function(c) New Hardware().IsAssemblyHW(c.Shape)).Cast(Of IZElement)().ToList()
+    End Function
+
+    Private Shared Function Attribute(ByVal e As IZElement, ByVal strName As String) As Object
+        Return e.AttributeMgr.GetAttributeSet("SollaTra").Item(strName).AttributeValue
+    End Function
+
+    <Fact>
+    Public Sub LibraryManager_PanelConfigPlacesOnTheDroppedFace()
+        OpenPanelConfig().btnOk.PerformClick()
+
+        Dim placed = Assert.Single(HWOnSideLeft())
+        Assert.Equal(2, placed.GetChildrenCount())
+        Assert.Equal(5, CInt(Attribute(placed, "IDFace")))
     End Sub
 
 End Class
