@@ -184,6 +184,18 @@ Partial Public Class Hardware
     ''' lets go of the assembly.
     ''' </summary>
     Public Sub TerminateClass()
+        ' The hardware placed or edited keeps its configurations and its link to the part; a new
+        ' placement asked for on the opposite side too gets its copy there (mirrored if asked).
+        If m_cIZAssElements IsNot Nothing And m_objTShapePart IsNot Nothing Then
+            Try
+                SetAttributesToHWAssembly(m_cIZAssElements)
+                SetAttributesToPart()
+                SetEditBehaviorToAssembly()
+                If m_bApplyOnOppositeSide Then PlaceHWOnOppositeSide()
+            Catch ex As Exception
+            End Try
+        End If
+
         Dim cSceneUtils As New SceneUtils
         If m_objOriginShape IsNot Nothing Then
             Try
@@ -202,16 +214,6 @@ Partial Public Class Hardware
         If m_objTShapePart IsNot Nothing Then
             Try
                 SetTransparency.ResetSurfaceTransparent(m_objTShapePart.instanceshape)
-            Catch ex As Exception
-            End Try
-        End If
-
-        ' The hardware placed or edited keeps its configurations and its link to the part.
-        If m_cIZAssElements IsNot Nothing And m_objTShapePart IsNot Nothing Then
-            Try
-                SetAttributesToHWAssembly(m_cIZAssElements)
-                SetAttributesToPart()
-                SetEditBehaviorToAssembly()
             Catch ex As Exception
             End Try
         End If

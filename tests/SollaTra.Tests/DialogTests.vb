@@ -99,4 +99,15 @@ Public Class DialogTests
         Assert.Equal(5, CInt(Attribute(placed, "IDFace")))
     End Sub
 
+    <Fact>
+    Public Sub Placement_OppositeSideAndMirrorPlaceAMirroredCopy()
+        Dim dlg = OpenPanelConfig()
+        dlg.ToggleOppositeSide.Checked = True
+        dlg.ToggleMirror.Checked = True
+        dlg.btnOk.PerformClick()
+
+        Dim copy = HWOnSideLeft().Single(Function(e) CInt(Attribute(e, "IDFace")) = 4)
+        Assert.True(CBool(Attribute(copy, "HWElementMirrored")))
+    End Sub
+
 End Class
