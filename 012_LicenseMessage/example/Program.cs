@@ -15,6 +15,7 @@ namespace License.Message.Example
         private static void Main(string[] args)
         {
             string folder = args.Length > 0 ? args[0] : Path.GetTempPath();
+            Directory.CreateDirectory(folder);
 
             var clients = new ClientsInformation();
             clients.Add(new ClientInformation("ws-01", "anna", "192.0.2.11", LicenseApplications.CALRONIA_PRO.ToString(), "2024-05-02 08:15"));

@@ -123,6 +123,8 @@ Partial Public Class dlgExportQCAM
                                 End If
                             End If
                         End If
+                        ' Drawers are always walked by that recursion.
+                        If IsDrawersAssembly(TshapesChilds.InstanceShape) Then Continue For
 
                         Dim objPanels As ArrayList = GetTShapesPanel(TshapesChilds)
                         If objPanels.Count > 0 Then

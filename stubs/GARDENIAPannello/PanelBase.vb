@@ -78,14 +78,16 @@ Public MustInherit Class PanelBase
     Public Property OverdimValueS As String = "0"
     Private m_bApplyTexture As Boolean
 
-    ''' <summary>Whether the part shows the panel's texture: setting it puts the texture on the part in the scene, or takes it off.</summary>
+    ''' <summary>Whether the part shows the panel's texture: setting it puts the texture on the part in the scene, or takes it off with the covers' and borders' textures.</summary>
     Public Property ApplyTexture As Boolean
         Get
             Return m_bApplyTexture
         End Get
         Set(ByVal value As Boolean)
             m_bApplyTexture = value
-            If m_objShape IsNot Nothing Then PartFinish().Texture = If(value, Texture, "")
+            If m_objShape Is Nothing Then Return
+            PartFinish().Texture = If(value, Texture, "")
+            If Not value Then PartFinish().FaceTextures.Clear()
         End Set
     End Property
 

@@ -258,7 +258,7 @@ Partial Public Module Utils
         Return arrPanels(0)
     End Function
 
-    ''' <summary>The shape itself when it is a panel, else the panel shapes below it (assemblies searched through, hardware skipped).</summary>
+    ''' <summary>The shape itself when it is a panel, else the panel shapes below it (assemblies searched through, hardware and cabinets skipped).</summary>
     Public Function GetShapesPanel(ByVal objShape As Object) As ArrayList
         Dim arrShapes As New ArrayList
         If IsAnyPanel(objShape) Then
@@ -273,14 +273,14 @@ Partial Public Module Utils
         Return arrShapes
     End Function
 
-    ''' <summary>The tree shape itself when it is a panel, else the panel tree shapes below it (assemblies searched through, hardware skipped).</summary>
+    ''' <summary>The tree shape itself when it is a panel, else the panel tree shapes below it (assemblies searched through, hardware and cabinets skipped).</summary>
     Public Function GetTShapesPanel(ByVal objTShape As Object) As ArrayList
         Dim arrList As New ArrayList
         CollectTShapes(objTShape, arrList, AddressOf IsAnyPanel)
         Return arrList
     End Function
 
-    ''' <summary>The parts (compound shapes that are no panel and no moulding) below an assembly; none for a part, whose children are its features.</summary>
+    ''' <summary>The parts (compound shapes that are no panel and no moulding) below an assembly (not in its cabinets); none for a part, whose children are its features.</summary>
     Public Function GetTShapesParts(ByVal objTShape As Object) As ArrayList
         Dim arrList As New ArrayList
         If CLng(objTShape.tsid) = 0 OrElse IsGroup(objTShape.instanceshape) Then CollectChildTShapes(objTShape, arrList, AddressOf IsPlainPart)
@@ -309,7 +309,7 @@ Partial Public Module Utils
     End Function
 
     ' The tree shape itself when it matches fTest, else the children below it that match;
-    ' assemblies are searched through, except hardware.
+    ' assemblies are searched through, except hardware and cabinets (listed under their own node).
     Private Sub CollectTShapes(ByVal objTShape As Object, ByVal arrList As ArrayList, ByVal fTest As Func(Of Object, Boolean))
         If objTShape Is Nothing Then Return
         If CLng(objTShape.tsid) <> 0 AndAlso fTest(objTShape.instanceshape) Then
@@ -320,6 +320,7 @@ Partial Public Module Utils
     End Sub
 
     Private Sub CollectChildTShapes(ByVal objTShape As Object, ByVal arrList As ArrayList, ByVal fTest As Func(Of Object, Boolean))
+        If CLng(objTShape.tsid) <> 0 AndAlso IsAssemblyCabinet(objTShape.instanceshape) Then Return
         Dim objChildShapes As Object = objTShape.childshapes
         For i As Integer = 1 To objChildShapes.Count
             Dim objChild As Object = objChildShapes.Item(i)

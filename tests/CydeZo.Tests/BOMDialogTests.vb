@@ -67,6 +67,23 @@ Public Class BOMDialogTests
         Assert.Equal(2.0, CDbl(cHW.Rows(iRow).Cells(3).Value))
     End Sub
 
+    <Theory>
+    <InlineData("Drawers 450")>
+    <InlineData("Drawers")>
+    Public Sub ACabinetInACabinet_IsListedUnderItsOwnNode_AndTheRestAfterIt(ByVal strParent As String)
+        ' "Base 600" directly in the other cabinet, or in its drawers assembly.
+        MoveUnder("Base 600", strParent)
+        Dim dlg = OpenBOM()
+        Dim cOuter = FindNode(dlg.TreeList.Nodes, "Drawers 450")
+        Dim cInner = FindNode(cOuter.Nodes, "Base 600")
+        For Each strKey In {"PANEL_101", "PANEL_111", "HARDWARE_112"}
+            Assert.Same(cInner, dlg.TreeList.GetNodeByKey(strKey).Parent)
+        Next
+        Assert.Same(cOuter, dlg.TreeList.GetNodeByKey("PANEL_201").Parent)
+        Assert.NotNull(FindNode(dlg.TreeList.Nodes, "Plinth"))
+        Assert.NotNull(FindNode(dlg.TreeList.Nodes, "Foot"))
+    End Sub
+
     <Fact>
     Public Sub APanelsCompoundFeature_IsNoPartOfTheCabinet()
         ' A door lying in the cabinet, with a multi-hole (a compound shape) among its features.

@@ -175,10 +175,12 @@ Public Class ToolTests
     End Sub
 
     <Fact>
-    Public Sub TextureStatus_ShowsAndHidesTexturesAndBorders()
-        ' The door's panel texture and a border on its right edge (along its height).
+    Public Sub TextureStatus_ShowsAndHidesTexturesCoversAndBorders()
+        ' The door's panel texture, a cover on its front and a border on its right edge (along its height).
         Dim door = New GARDENIAPannello.Pannello(Host.Find("111").Shape)
         door.Texture = "oak.png"
+        door.Cover(0).IsActive = True
+        door.Cover(0).Texture = "veneer.png"
         door.Borders(1).IsActive = True
         door.Borders(1).Texture = "abs.png"
         door.TerminateClass(True)
@@ -186,17 +188,22 @@ Public Class ToolTests
         Dim setTexture = GetType(Global.CydeZo.BOM).GetMethod("SetTextureStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim page As Object = Host.Hook().page
         Dim strScene = Path.Combine(Folder, "Textured.scene.xml")
+        Dim faces = Function() String.Join(" ", CType(Finish(Host.Find("111")).FaceTextures, IDictionary(Of Integer, String)).OrderBy(Function(p) p.Key).Select(Function(p) p.Key & "=" & p.Value))
 
-        ' Show textures: the door shows oak, its right edge (+X: 596 x 716 x 18, its height along Y) the border's.
+        ' Show textures: the door (596 x 716 x 18, turned so its thickness lies along the part's Z)
+        ' shows oak, its front (+Z) the cover's, its right edge (+X) the border's.
         setTexture.Invoke(cBOM, {page.shape, 0, False})
         Assert.Equal("oak.png", Finish(Host.Find("111")).Texture)
+        Assert.Equal("2=veneer.png 6=abs.png", faces())
         Host.Save(strScene)
         Assert.Contains("<faceTexture face=""6"" texture=""abs.png"" />", File.ReadAllText(strScene))
-        ' Hide borders, then hide textures.
+        ' Hide border textures keeps the cover's; Hide textures takes every texture off.
         setTexture.Invoke(cBOM, {page.shape, 3, False})
-        Assert.Empty(Finish(Host.Find("111")).FaceTextures)
+        Assert.Equal("2=veneer.png", faces())
+        setTexture.Invoke(cBOM, {page.shape, 0, False})
         setTexture.Invoke(cBOM, {page.shape, 1, False})
         Assert.Equal("", Finish(Host.Find("111")).Texture)
+        Assert.Equal("", faces())
     End Sub
 
     Private Shared Function Finish(ByVal e As SceneElement) As Object

@@ -196,6 +196,32 @@ Public Class ExportTests
         Assert.DoesNotContain("Shelf holes <>", cTexts)
     End Sub
 
+    <Theory>
+    <InlineData("Drawers 450")>
+    <InlineData("Drawers")>
+    Public Sub Dialog_ListsACabinetInACabinetUnderItsOwnNode_AndTheRestAfterIt(ByVal strParent As String)
+        ' 013's kitchen, its cabinet "Base 600" directly in the other cabinet or in its drawers assembly.
+        Host.App.OpenFile(Path.Combine(m_strBin, "cydezo.scene.xml"), False)
+        Dim e = Host.Find("Base 600")
+        e.Parent.Children.Remove(e)
+        Host.Doc.Add(Host.Find(strParent), e)
+        Dim cKeys As New List(Of String)
+        Dim strInner As String = Nothing
+        Export(Sub(f)
+                   cKeys.AddRange(NodeKeys(f.TreeList.Nodes))
+                   strInner = String.Join(" ", f.TreeList.GetNodeByKey("CABINET_100").Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Key))
+               End Sub)
+        Assert.Equal("PANEL_101 PANEL_102 PANEL_103 PANEL_104 PANEL_111", strInner)
+        Assert.Equal(cKeys.Distinct().Count(), cKeys.Count)
+        Assert.Contains("PART_300", cKeys)
+        ' The ten panels, and the foot (hardware at the top) as the export takes it.
+        Assert.Equal(11, IniFiles().Length)
+    End Sub
+
+    Private Shared Function NodeKeys(ByVal cNodes As Infragistics.Win.UltraWinTree.TreeNodesCollection) As IEnumerable(Of String)
+        Return cNodes.SelectMany(Function(n) {n.Key}.Concat(NodeKeys(n.Nodes)))
+    End Function
+
     Private Shared Function NodeTexts(ByVal cNodes As Infragistics.Win.UltraWinTree.TreeNodesCollection) As IEnumerable(Of String)
         Return cNodes.SelectMany(Function(n) {n.Text}.Concat(NodeTexts(n.Nodes)))
     End Function
