@@ -103,10 +103,13 @@ Partial Public Class ExportToQCAM
             If Not Utils.IsElementOrParentSuppressed(objChild) Then
                 If objChild.instanceshape.type = DordaTra.EyeShapeTypes.triGroupShape Then
                     If Not Utils.IsAssemblyHW(objChild.instanceshape) And Not Utils.IsPROActiveElement(objChild.instanceshape) Then
+                        ' The parts after a sub-cabinet name their own cabinet's image again.
+                        Dim strAssImageFile As String = m_strAssImageFile
                         If Utils.IsAssemblyCabinet(objChild.instanceshape) Then
                             ExportAssemblyImage(objChild)
                         End If
                         ExportTShapeParts(objChild)
+                        m_strAssImageFile = strAssImageFile
                     End If
                 ElseIf objChild.instanceshape.type = DordaTra.EyeShapeTypes.triCompoundShape Then
                     If Not Utils.IsArchitecturalPart(objChild.instanceshape) And Not Utils.IsOKEDRAFTFeaturesElement(objChild.instanceshape) Then

@@ -218,6 +218,25 @@ Public Class ExportTests
         Assert.Equal(11, IniFiles().Length)
     End Sub
 
+    <Fact>
+    Public Sub Export_PartsAfterASubCabinet_NameTheirOwnCabinetsImage()
+        ' 013's kitchen, its cabinet "Base 600" the first child of "Drawers 450", before that cabinet's own parts.
+        Host.App.OpenFile(Path.Combine(m_strBin, "cydezo.scene.xml"), False)
+        Dim e = Host.Find("Base 600"), p = Host.Find("Drawers 450")
+        e.Parent.Children.Remove(e)
+        Host.Doc.Add(p, e)
+        p.Children.Remove(e)
+        p.Children.Insert(0, e)
+        Export(Sub(f) f.ToggleExportPanelImage.Checked = True)
+
+        Dim strImages = Path.Combine(m_strOut, "img") & "\Kitchen\"
+        Dim image = Function(strPart As String) File.ReadAllLines(Directory.GetFiles(m_strIni, strPart & ".ini", SearchOption.AllDirectories).Single()).
+            Single(Function(l) l.StartsWith("PathImmagine|")).Substring(13)
+        Assert.Equal(strImages & "Base 600.jpg", image("Back_104"))
+        Assert.Equal(strImages & "Drawers 450.jpg", image("Side left_201"))
+        Assert.Equal(strImages & "Drawers 450.jpg", image("Drawer front_221"))
+    End Sub
+
     Private Shared Function NodeKeys(ByVal cNodes As Infragistics.Win.UltraWinTree.TreeNodesCollection) As IEnumerable(Of String)
         Return cNodes.SelectMany(Function(n) {n.Key}.Concat(NodeKeys(n.Nodes)))
     End Function
