@@ -148,7 +148,7 @@ namespace Calronia.Optimize
 
         public IEnumerator GetEnumerator()
         {
-            return GetEnumerator();
+            return new[] { this }.GetEnumerator();
         }
 
         #endregion
