@@ -60,7 +60,7 @@ namespace Calronia.Optimize
         public decimal NetUsage { get; set; }
 
         public System.Collections.IEnumerator GetEnumerator() =>
-            this.GetEnumerator();
+            new List<OptimizeSummary2D> { this }.GetEnumerator();
     }
 
 
