@@ -122,7 +122,7 @@ namespace Calronia.Optimize
                 // default values.
                 if (m_CostPriceSettings != null)
                 {
-                    _cuttingTime += (decimal)(m_CostPriceSettings.SetupTimeSheet * summaryList[i].Quantity);
+                    _cuttingTime = (decimal)(m_CostPriceSettings.SetupTimeSheet * summaryList[i].Quantity);
                     // Example for the first group: setup 2 x 3 bars = 6, plus length 12 / speed 6
                     // x 60 = 120, so CuttingTime = 126 / 60 = 2.1.
                     _cuttingTime += (summaryList[i].CuttingLength / (decimal)m_CostPriceSettings.CuttingSpeed * 60);
@@ -130,7 +130,7 @@ namespace Calronia.Optimize
                     summaryList[i].CuttingTime = _cuttingTime / 60;
                     summaryList[i].CuttingCosts = (_cuttingTime / 60) * m_CostPriceSettings.CostRate;
 
-                    summaryList[i].MaterialCosts += OptimizeBarList.List[i].RawMaterial.Costs;
+                    summaryList[i].MaterialCosts += summaryList[i].Bar.RawMaterial.Costs;
                 }
             }
 
