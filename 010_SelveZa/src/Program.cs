@@ -277,8 +277,16 @@ namespace SelveZa {
               Console.WriteLine("-------------------------------------------------------------------------------");
               var manifestData = new ManifestData();
               // Fills manifestData from the add-in's own assembly manifest. On failure it only
-              // reports, and the steps below still run with whatever was filled.
+              // reports, so an install with incomplete data is skipped here.
               DllAssemblyManifestLoader(installationData, manifestData);
+              if (install && (string.IsNullOrEmpty(manifestData.Name) || string.IsNullOrEmpty(manifestData.Version) ||
+                              string.IsNullOrEmpty(manifestData.PublicKeyToken) || string.IsNullOrEmpty(manifestData.MainClassGuid))) {
+                Console.WriteLine(string.Format(CultureInfo.CurrentCulture, "[{0}] Addin not deployed: manifest data incomplete", installationData.Displayname));
+                m_EventLog.WriteEntry(string.Format(CultureInfo.CurrentCulture, "[{0}] Addin not deployed: manifest data incomplete", installationData.Displayname),
+                                      EventLogEntryType.Error, 1500);
+                Console.WriteLine("-------------------------------------------------------------------------------\n");
+                continue;
+              }
               // Install order: host add-in config, application manifest, then per-user registry.
               // Each step catches its own errors, so one failure does not stop the rest.
               if (install) {
@@ -355,8 +363,8 @@ namespace SelveZa {
 
         bool foundFile = true;
         if (!File.Exists(Path.Combine(addInDirName, dllFileName))) {
-          // Falls back to <folder>.dll. DllName below is still set to <folder>.AddIn.dll either
-          // way.
+          // Falls back to <folder>.dll. DllName below is set to whichever of the two files was
+          // found.
           dllFileName = directoryName + ".dll";
           if (!File.Exists(Path.Combine(addInDirName, dllFileName))) {
             foundFile = false;
@@ -369,7 +377,7 @@ namespace SelveZa {
           installationData.AddinName = directoryName;
           installationData.IronCadRoot = ironCADAppDir;
           installationData.DllLocation = addInDirName;
-          installationData.DllName = string.Format(CultureInfo.CurrentCulture, "{0}.AddIn.dll", directoryName);
+          installationData.DllName = dllFileName;
           installationData.RegKeyVersion = string.Format(CultureInfo.CurrentCulture, "{0}", applicationVerion);
           installationData.SignVersion = Assembly.GetExecutingAssembly().GetName().Version.ToString();
           installationData.SettingsFileName = settingsFileName;
