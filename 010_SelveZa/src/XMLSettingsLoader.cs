@@ -119,8 +119,8 @@ namespace SelveZa
             try
             {
                 XmlNode node = null;
-                // The in-memory settings list is not updated here, so Fetch keeps returning the
-                // value read at load time.
+                // The in-memory settings list is updated along with the node, so Fetch returns the
+                // new value.
                 foreach (XmlNode candidate in doc.SelectNodes("/s:settings/s:setting", nsmgr))
                 {
                     // Unlike the constructor, this matches the "name" attribute by name rather
@@ -135,16 +135,21 @@ namespace SelveZa
                 // An unknown name changes nothing, yet the file is still rewritten and the success
                 // message is still printed.
                 if (node != null)
+                {
                     node.InnerText = value;
+                    for (int i = 0; i < settings.Count; i++)
+                        if (settings[i].Key == setting)
+                            settings[i] = new KeyValuePair<string, string>(setting, value);
+                }
 
                 // Writes InnerXml, so the file gets no indentation.
                 File.WriteAllText(filename,doc.InnerXml,Encoding.UTF8 );
             }
             catch (Exception ex)
             {
-                // Only the inner exception is printed, which is often null, so the failure message
-                // itself is lost.
-                Console.WriteLine(ex.InnerException);
+                // The failure is printed and the success message is skipped.
+                Console.WriteLine(ex);
+                return;
             }
             Console.WriteLine("- icsettings deployed version succesfull set to [" + value + "]");
         }
