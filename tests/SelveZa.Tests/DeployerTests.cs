@@ -192,7 +192,7 @@ namespace SelveZa.Tests
         }
 
         [Fact]
-        public void MissingAddInManifest_IsReportedAndNeitherManifestNorRegistryIsWritten()
+        public void MissingAddInManifest_IsReportedAndNothingIsWritten()
         {
             using (var layout = new HostLayout())
             {
@@ -202,8 +202,27 @@ namespace SelveZa.Tests
 
                 Assert.Contains("- Error, manifest file not found [Second.AddIn.manifest]", output);
                 Assert.DoesNotContain("[Second] Addin succesfull deployed", output);
+                Assert.Equal(new[] { "HostTools.dll" }, layout.ConfigEntries());
                 Assert.Equal(new[] { "Microsoft.Windows.Common-Controls" }, layout.ManifestDependencies());
                 Assert.Null(layout.RegistryKey("Second"));
+            }
+        }
+
+        [Fact]
+        public void PlainFolderNamedDll_IsTheConfigEntryAndItsManifestIsRead()
+        {
+            using (var layout = new HostLayout())
+            {
+                string folder = Directory.CreateDirectory(Path.Combine(layout.Deployer, "Plain")).FullName;
+                File.WriteAllText(Path.Combine(folder, "Plain.dll"), string.Empty);
+                File.WriteAllText(Path.Combine(folder, "Plain.manifest"),
+                                  File.ReadAllText(Path.Combine(layout.Deployer, "Sample", "Sample.AddIn.manifest")).Replace("Sample", "Plain"));
+
+                string output = layout.Run("-i", "Plain");
+
+                Assert.Contains("[Plain] Addin succesfull deployed", output);
+                Assert.Equal(SampleClsid, (string)layout.ConfigEntry("Plain.dll").Element("siteclsid"));
+                Assert.DoesNotContain("Plain.AddIn.dll", layout.ConfigEntries());
             }
         }
 
