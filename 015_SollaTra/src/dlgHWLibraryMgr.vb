@@ -1389,8 +1389,8 @@ Public Class dlgHWLibraryMgr
             For iCont As Integer = 0 To cFiles.Length - 1
                 cFile = cFiles(iCont)
                 Try
-                    populateExcelFileInfo(CType(cFile.FullName, String), cWorkSheet, iRow)
-                    populateExcelElements(cIZDoc, CType(cFile.FullName, String), cWorkSheet, iRow)
+                    populateExcelFileInfo(cFile.FullName, cWorkSheet, iRow)
+                    populateExcelElements(cIZDoc, cFile.FullName, cWorkSheet, iRow)
                 Catch ex As Exception
 
                 End Try
