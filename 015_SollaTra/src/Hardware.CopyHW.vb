@@ -91,10 +91,10 @@ Partial Public Class Hardware
             m_objPage = pDragDropHook.application.activepage
             m_cIZBaseApp = pDragDropHook.page.application
 
-            Dim tmp As Integer
+            Dim iItem As Integer
             Dim i As Integer = pDragDropHook.Page.SelectedItems(EyeSelectedItemsTypes.triShape).Count
-            For tmp = 1 To i
-                Dim oSelected As Object = pDragDropHook.Page.SelectedItems(EyeSelectedItemsTypes.triTreeShape).Item(tmp)
+            For iItem = 1 To i
+                Dim oSelected As Object = pDragDropHook.Page.SelectedItems(EyeSelectedItemsTypes.triTreeShape).Item(iItem)
                 If IsAssemblyHW(oSelected.InstanceShape) Then
                     cArrayTempWorking.Add(oSelected)
                     If objAssComp Is Nothing Then

@@ -122,7 +122,7 @@ Partial Public Class Hardware
 
                                 N_pointa_O.MoveAlongVector(FaceOrigin, 1 * 1)
 
-                                Dim faceId As Object = GetExternalVertex(body, indexes(i))
+                                Dim vertexIds As Object = GetExternalVertex(body, indexes(i))
                                 Dim objvbody As interop.ValvaVik.IZBodyVertex = CType(CObj(m_cIZBody), interop.ValvaVik.IZBodyVertex)
 
                                 Dim c As Integer
@@ -132,9 +132,9 @@ Partial Public Class Hardware
 
                                 ' refValue is not reset per face, so the vertex kept is the
                                 ' nearest one across all matching faces, not just the last.
-                                For c = 0 To faceId.length - 1
+                                For c = 0 To vertexIds.length - 1
 
-                                    Dim tmpPos = objvbody.GetPosition(CLng(faceId(c)))
+                                    Dim tmpPos = objvbody.GetPosition(CLng(vertexIds(c)))
 
                                     ' Vertex coordinates are scaled by 1000, like the other
                                     ' lengths in this search, before measuring against

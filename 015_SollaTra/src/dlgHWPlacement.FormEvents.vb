@@ -155,11 +155,11 @@ Partial Public Class dlgHWPlacement
             End If
 
             If Not m_cHardware.PlacementOnEdge Then  ' SOLO ANGOLO
-                Dim iiii As Integer
+                Dim iVertex As Integer
                 ' The loop is inclusive, giving NumOfVertices + 1 entries. The list index equals
                 ' the vertex number, which the handler passes on as SelectedIndex.
-                For iiii = 0 To m_cHardware.NumOfVertices
-                    ComboVertex.Items.Add(iiii.ToString.Trim)
+                For iVertex = 0 To m_cHardware.NumOfVertices
+                    ComboVertex.Items.Add(iVertex.ToString.Trim)
                 Next
 
                 ComboVertex.Text = m_cHardware.SelectedVertex
@@ -181,11 +181,11 @@ Partial Public Class dlgHWPlacement
                 GroupOriginVertex.Visible = False
                 ToggleParams.Visible = False
 
-                Dim iiii As Integer
+                Dim iFace As Integer
                 ' The loop is inclusive. The list index is passed directly to
                 ' SetActiveTransformOnFace.
-                For iiii = 0 To m_cHardware.NumOfEdgeFaces
-                    ComboFace.Items.Add(iiii.ToString.Trim)
+                For iFace = 0 To m_cHardware.NumOfEdgeFaces
+                    ComboFace.Items.Add(iFace.ToString.Trim)
                 Next
 
                 ComboFace.Text = m_cHardware.SelectedEdgeFace
