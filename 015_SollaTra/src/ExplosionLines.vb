@@ -814,7 +814,6 @@ Public Class ExplosionLines
         Dim dx As Double = dx1 - dx2
         Dim dy As Double = dy1 - dy2
         Dim dz As Double = dz1 - dz2
-        Dim distance As Double = Math.Sqrt(Math.Pow(dx, 2) + Math.Pow(dy, 2) + Math.Pow(dz, 2))
-        Return distance
+        Return Math.Sqrt(Math.Pow(dx, 2) + Math.Pow(dy, 2) + Math.Pow(dz, 2))
     End Function
 End Class

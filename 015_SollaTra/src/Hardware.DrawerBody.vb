@@ -215,7 +215,6 @@ Partial Public Class Hardware
     End Function
 
     Private Function GetBodyNameToInsert(ByVal cConfigs() As DrawerConfig, ByVal dH As Double, ByVal dW As Double, ByVal dD As Double) As String
-        Dim strNameToInsert As String = ""
         Dim strBodyToInsert As String = ""
         Dim dLastDiff1 As Double = 1.0E+16
         Dim dLastDiff2 As Double = 1.0E+16
@@ -239,8 +238,7 @@ Partial Public Class Hardware
                 End If
             End If
         Next
-        strNameToInsert = strBodyToInsert
-        Return strNameToInsert
+        Return strBodyToInsert
     End Function
 
 

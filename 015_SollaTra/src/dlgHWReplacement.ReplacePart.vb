@@ -219,7 +219,6 @@ Partial Public Class dlgHWReplacement
     ''' HWConfig_0 and HWConfig_2 give 1. Returns 0 when there is no "SollaTra" set.
     ''' </summary>
     Private Function GetNumberOfHWConfiguration(ByVal cIZelem As interop.ValvaVik.IZElement) As Integer  'HWConfig_x
-        Dim nResult As Integer = 0
         Dim nIndex As Integer = 0
         Try
             If Not cIZelem Is Nothing Then
@@ -240,8 +239,7 @@ Partial Public Class dlgHWReplacement
             End If
         Catch
         End Try
-        nResult = nIndex
-        Return nResult
+        Return nIndex
     End Function
 
     ''' <summary>
