@@ -107,7 +107,7 @@ Module Parser
                 Do
                     foundAt = strReturn.IndexOf("Parent\", srcStart)
                     If foundAt >= 0 Then
-                        srcStart = foundAt + CStr("Parent\").Length
+                        srcStart = foundAt + "Parent\".Length
                         parentCounter = parentCounter + 1
                     Else
                         Exit Do
@@ -163,7 +163,7 @@ Module Parser
                     Do
                         foundAt = strReturn.IndexOf("Shape", srcStart)
                         If foundAt >= 0 Then
-                            srcStart = foundAt + CStr("Shape").Length
+                            srcStart = foundAt + "Shape".Length
                             ReDim Preserve arrShapes(arrIndex)
                             ' Val reads only the leading digits, so "3\Params\H" gives "3".
                             arrShapes(arrIndex) = Val(strReturn.Substring(srcStart)).ToString.Trim
@@ -262,7 +262,7 @@ Module Parser
                     Do
                         foundAt = strReturn.IndexOf("Parent\", srcStart)
                         If foundAt >= 0 Then
-                            srcStart = foundAt + CStr("Parent\").Length
+                            srcStart = foundAt + "Parent\".Length
                             parentCounter = parentCounter + 1
                         Else
                             Exit Do
@@ -445,7 +445,7 @@ Module Parser
                     Do
                         StartPar = strReturn.IndexOf("Parent\")
                         If StartPar >= 0 Then
-                            indexPar = StartPar + CStr("Parent\").Length
+                            indexPar = StartPar + "Parent\".Length
                             Dim itmp As Object = strReturn.Substring(StartPar, indexPar - StartPar)
                             strReturn = strReturn.Remove(StartPar, indexPar - StartPar)
                             posPar = posPar + 1
@@ -657,7 +657,7 @@ Module Parser
                             ' before it survives. Only the first bracket in a token is converted.
                             Dim indexOfOpenBracket As Object = strReturn.LastIndexOf("[", indexOfClosedSquareBracket)
                             indexOfClosedSquareBracket = strReturn.IndexOf("]")
-                            lngFollowingIndex = indexOfClosedSquareBracket + CStr("]").Length
+                            lngFollowingIndex = indexOfClosedSquareBracket + "]".Length
 
                             Dim strParamPosName As String
 
