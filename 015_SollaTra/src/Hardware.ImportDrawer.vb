@@ -151,17 +151,17 @@ Partial Public Class Hardware
             objParamList = objSizeBox.Components(EyeShapeComponentTypes.triParameters).Item(1)
             If Not objParamList Is Nothing Then
 
-                Dim iNumPar As Integer, lffa As Long
+                Dim iNumPar As Integer, lParamId As Long
 
                 iNumPar = objParamList.NumberOfParameters
                 ' Each parameter is frozen at its current value: the value is read before the
                 ' expression is cleared, then written back, so it stops following formulas
                 ' from the library file.
                 For i = 1 To iNumPar
-                    lffa = objParamList.GetParameterAt(i)
-                    Dim iValParam As Double = objParamList.ParameterValue(lffa)
-                    objParamList.Parameterexpression(lffa) = ""
-                    objParamList.ParameterValue(lffa) = iValParam
+                    lParamId = objParamList.GetParameterAt(i)
+                    Dim iValParam As Double = objParamList.ParameterValue(lParamId)
+                    objParamList.Parameterexpression(lParamId) = ""
+                    objParamList.ParameterValue(lParamId) = iValParam
                 Next i
 
             End If

@@ -562,11 +562,11 @@ Public Class HardwareParametric
 
             Dim dmx As ICAOCommon.ICMatrix4d
 
-            Dim d1 As Object
-            d1 = New ICShape
-            d1.Shape = objTShapePart.instanceshape
+            Dim objICShape As Object
+            objICShape = New ICShape
+            objICShape.Shape = objTShapePart.instanceshape
 
-            dmx = d1.SizeboxToParentTransform
+            dmx = objICShape.SizeboxToParentTransform
             MxSW.MultiplySelfByMatrix(dmx)
 
             'Orientation (0, 0, 1- Upper)
