@@ -1,4 +1,4 @@
-' ExportGenericHoles joins ExportToQCAM from 008_BelneLio/src/ExportQGeometry.4.vb (the older copy
+' ExportGenericHoles joins ExportToQCAM from 008_BelneLio/src/ExportQGeometry.ExtrudeHoles.vb (the older copy
 ' of this exporter, which stays out of the build): it is the caller of ExportExtrudeHShape.
 Imports System.IO
 Imports System.Windows.Forms
