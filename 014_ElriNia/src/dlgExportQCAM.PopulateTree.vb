@@ -22,11 +22,11 @@ Partial Public Class dlgExportQCAM
             iParent = objTShapeParent.tsid
         Catch ex As Exception
         End Try
-        If iParent = 0 Then 'AC009: length 0 - PARENT TRIBOSS MODEL
+        If iParent = 0 Then ' tsid 0 - PARENT TRIBOSS MODEL
             Dim TshapesChilds As Object = objTShapeParent.childshapes
             Dim iNumChilds As Integer = TshapesChilds.Count
             ' ChildShapes is indexed from 1, unlike the ArrayLists below, which start at 0.
-            For i As Integer = 1 To iNumChilds 'AC015
+            For i As Integer = 1 To iNumChilds
                 If TshapesChilds.Item(i).InstanceShape.Type = EyeShapeTypes.triGroupShape Then 'CARICO TUTTI I GROUP
                     Dim objInstanceShape As Object = TshapesChilds.Item(i).InstanceShape
                     ' Cabinets get no ASSEMBLY node here because the recursion adds its own
@@ -69,7 +69,7 @@ Partial Public Class dlgExportQCAM
                     ' happens only when this call is unchecked, and before the architectural
                     ' filter below, so filtered shapes are renamed too.
                     If Not bChecked Then
-                        If Not (IsElementToBeEvaluate(TshapesChilds.Item(i))) Then 'AC009: length
+                        If Not (IsElementToBeEvaluate(TshapesChilds.Item(i))) Then
                             'RINOMINA ELEMENTI SOPPRESSI
                             TshapesChilds.Item(i).instanceshape.Name = "-" & TshapesChilds.Item(i).instanceshape.Name
                         End If
@@ -84,7 +84,7 @@ Partial Public Class dlgExportQCAM
                         newNode.LeftImages.Add(ImageListTree.Images(7))
                         CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
                         newNode.DataKey = TshapesChilds.Item(i)
-                        If Not (IsElementToBeEvaluate(TshapesChilds.Item(i))) Then 'AC009: length
+                        If Not (IsElementToBeEvaluate(TshapesChilds.Item(i))) Then
                             newNode.CheckedState = CheckState.Unchecked
                         Else
                             newNode.CheckedState = CheckState.Checked
@@ -92,7 +92,7 @@ Partial Public Class dlgExportQCAM
                             ' The counter grows only for checked part and panel nodes and is never
                             ' reset in this method, so the caller must zero it before a fresh
                             ' build.
-                            m_iCountPartsToExport += 1 'AC008: length
+                            m_iCountPartsToExport += 1
                         End If
                     End If
                 End If
@@ -101,7 +101,7 @@ Partial Public Class dlgExportQCAM
 
             ' Suppressed shapes, or shapes under a suppressed parent, get no node at all. Shapes
             ' that are only excluded from evaluation still get an unchecked node.
-            If Not (IsElementOrParentSuppressed(objTShapeParent)) Then 'AC022: length
+            If Not (IsElementOrParentSuppressed(objTShapeParent)) Then
 
                 If IsAssemblyCabinet(objTShapeParent.instanceshape) Then 'CARICO PARTENDO DAL Cabinet
                     Dim cabinetNode As Infragistics.Win.UltraWinTree.UltraTreeNode = cMainNode.Nodes.Add("CABINET_" & objTShapeParent.tsid, objTShapeParent.instanceshape.Name)
@@ -130,7 +130,7 @@ Partial Public Class dlgExportQCAM
                         If objPanels.Count > 0 Then
                             For i2 = 0 To objPanels.Count - 1
                                 Dim oTshapesPanel As Object = objPanels.Item(i2) 'PANELS
-                                If Not (IsElementOrParentSuppressed(oTshapesPanel)) Then 'AC022: length
+                                If Not (IsElementOrParentSuppressed(oTshapesPanel)) Then
                                     Dim iOrientation As Integer = GetPanelOrientation(oTshapesPanel.instanceshape) 'debug 1: 20 panels 24/06/2014
                                     ' A panel is renamed when this call is unchecked or its parent
                                     ' is excluded, even if the panel itself is to be evaluated.
@@ -155,12 +155,12 @@ Partial Public Class dlgExportQCAM
                                     ' and 2 gives image 5. A negative orientation falls back to
                                     ' the part image 7.
                                     If Not iOrientation < 0 Then newNode.LeftImages.Add(ImageListTree.Images(iOrientation + 3)) Else newNode.LeftImages.Add(ImageListTree.Images(7))
-                                    If Not (IsElementToBeEvaluate(oTshapesPanel)) Then 'AC009: length
+                                    If Not (IsElementToBeEvaluate(oTshapesPanel)) Then
                                         'elemento marcato per NON valutazione BOM
                                         newNode.CheckedState = CheckState.Unchecked
                                     Else
                                         newNode.CheckedState = CheckState.Checked
-                                        m_iCountPartsToExport += 1 'AC008: length
+                                        m_iCountPartsToExport += 1
                                     End If
                                 End If
                             Next
@@ -174,8 +174,8 @@ Partial Public Class dlgExportQCAM
                                     Dim oTshapesParts As Object = objParts.Item(i2) 'PARTS
                                     ' A part is renamed only when it is itself excluded, and only
                                     ' if this call is unchecked or its parent is excluded.
-                                    If Not bChecked Or Not (IsElementToBeEvaluate(oTshapesParts.parent)) Then 'AC009: length
-                                        If Not (IsElementToBeEvaluate(oTshapesParts)) Then 'AC009: length
+                                    If Not bChecked Or Not (IsElementToBeEvaluate(oTshapesParts.parent)) Then
+                                        If Not (IsElementToBeEvaluate(oTshapesParts)) Then
                                             oTshapesParts.instanceshape.Name = "-" & oTshapesParts.instanceshape.Name
                                         End If
                                     End If
@@ -192,12 +192,12 @@ Partial Public Class dlgExportQCAM
                                         newNode.DataKey = oTshapesParts
                                         CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
                                         newNode.LeftImages.Add(ImageListTree.Images(7))
-                                        If Not (IsElementToBeEvaluate(oTshapesParts)) Then 'AC009: length
+                                        If Not (IsElementToBeEvaluate(oTshapesParts)) Then
                                             'elemento marcato per NON valutazione BOM
                                             newNode.CheckedState = CheckState.Unchecked
                                         Else
                                             newNode.CheckedState = CheckState.Checked
-                                            m_iCountPartsToExport += 1 'AC008: length
+                                            m_iCountPartsToExport += 1
                                         End If
                                     End If
                                 Next
@@ -214,7 +214,7 @@ Partial Public Class dlgExportQCAM
                         If TshapesChilds.InstanceShape.Type = EyeShapeTypes.triCompoundShape Then
                             'IF ELEMENT FOUND IN cabinet ROOT: PARTS
                             If Not bChecked Then
-                                If Not (IsElementToBeEvaluate(TshapesChilds)) Then 'AC009: length
+                                If Not (IsElementToBeEvaluate(TshapesChilds)) Then
                                     'RINOMINA ELEMENTI SOPPRESSI
                                     TshapesChilds.instanceshape.Name = "-" & TshapesChilds.instanceshape.Name
                                 End If
@@ -234,7 +234,7 @@ Partial Public Class dlgExportQCAM
                                     newNode.CheckedState = CheckState.Unchecked
                                 Else
                                     newNode.CheckedState = CheckState.Checked
-                                    m_iCountPartsToExport += 1 'AC008: length
+                                    m_iCountPartsToExport += 1
                                 End If
                             End If
                         ElseIf TshapesChilds.InstanceShape.Type = EyeShapeTypes.triGroupShape Then
@@ -242,7 +242,7 @@ Partial Public Class dlgExportQCAM
                             ' sub-cabinet adds its own CABINET_ node, while a drawer group gets no
                             ' node of its own and its contents are listed under this cabinet.
                             If IsAssemblyCabinet(TshapesChilds.InstanceShape) Or IsDrawersAssembly(TshapesChilds.instanceshape) Then 'CARICO TUTTI I SOTTO-ASSEMBLY
-                                If Not (IsElementToBeEvaluate(TshapesChilds)) Then 'AC009: length
+                                If Not (IsElementToBeEvaluate(TshapesChilds)) Then
                                     populateTreeView(TshapesChilds, cabinetNode, False)
                                 Else
                                     populateTreeView(TshapesChilds, cabinetNode, True)
@@ -251,7 +251,7 @@ Partial Public Class dlgExportQCAM
                             ElseIf IsDoorsAssembly(TshapesChilds.instanceshape) Then
                                 If (TshapesChilds.childshapes.count > 0) Then
                                     If (TshapesChilds.childshapes.item(1).instanceshape.type = EyeShapeTypes.triGroupShape) Then
-                                        If Not (IsElementToBeEvaluate(TshapesChilds)) Then 'AC009: length
+                                        If Not (IsElementToBeEvaluate(TshapesChilds)) Then
                                             populateTreeView(TshapesChilds, cabinetNode, False)
                                         Else
                                             populateTreeView(TshapesChilds, cabinetNode, True)
@@ -293,7 +293,7 @@ Partial Public Class dlgExportQCAM
                                         Dim TshapeSingle As Object = TshapesChilds.childshapes(i3) 'CABINET COMPONENT
                                         If TshapeSingle.InstanceShape.Type = EyeShapeTypes.triGroupShape Then
                                             If Not (IsAssemblyHW(TshapeSingle.instanceshape)) Then
-                                                If Not (IsElementToBeEvaluate(TshapeSingle)) Then 'AC009: length
+                                                If Not (IsElementToBeEvaluate(TshapeSingle)) Then
                                                     populateTreeView(TshapeSingle, newNode, False)
                                                 Else
                                                     populateTreeView(TshapeSingle, newNode, True)
@@ -313,7 +313,7 @@ Partial Public Class dlgExportQCAM
                     If Not IsAssemblyHW(objTShapeParent.instanceshape) And Not IsPROActiveElement(objTShapeParent.instanceshape) Then
                         Dim ChildshapeColl As Object = objTShapeParent.childshapes
                         Dim iNumChilds As Integer = ChildshapeColl.Count
-                        For i As Integer = 1 To iNumChilds 'AC015
+                        For i As Integer = 1 To iNumChilds
                             If ChildshapeColl.Item(i).InstanceShape.Type = EyeShapeTypes.triGroupShape Then
                                 Dim objInstanceShape As Object = ChildshapeColl.Item(i).InstanceShape
                                 If Not IsAssemblyCabinet(objInstanceShape) Then
@@ -351,9 +351,9 @@ Partial Public Class dlgExportQCAM
                             Else
                                 'IF ELEMENT FOUND IN wall/ASSEMBLY ROOT: PART
                                 If ChildshapeColl.Item(i).instanceshape.Type = EyeShapeTypes.triCompoundShape Then
-                                    If Not (IsElementOrParentSuppressed(ChildshapeColl.Item(i))) Then 'AC022: length
+                                    If Not (IsElementOrParentSuppressed(ChildshapeColl.Item(i))) Then
                                         If Not bChecked Then
-                                            If Not (IsElementToBeEvaluate(ChildshapeColl.Item(i))) Then 'AC009: length
+                                            If Not (IsElementToBeEvaluate(ChildshapeColl.Item(i))) Then
                                                 'RINOMINA ELEMENTI SOPPRESSI
                                                 ChildshapeColl.Item(i).instanceshape.Name = "-" & ChildshapeColl.Item(i).instanceshape.Name
                                             End If
@@ -377,7 +377,7 @@ Partial Public Class dlgExportQCAM
                                                     newNode.CheckedState = CheckState.Unchecked
                                                 Else
                                                     newNode.CheckedState = CheckState.Checked
-                                                    m_iCountPartsToExport += 1 'AC008: length
+                                                    m_iCountPartsToExport += 1
                                                 End If
                                             Else
                                                 Dim sPartNumber As String = GetPartNumber(ChildshapeColl.Item(i))
@@ -385,11 +385,11 @@ Partial Public Class dlgExportQCAM
                                                 newNode.LeftImages.Add(ImageListTree.Images(7))
                                                 CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
                                                 newNode.DataKey = ChildshapeColl.Item(i)
-                                                If Not (IsElementToBeEvaluate(ChildshapeColl.Item(i))) Then 'AC009: length
+                                                If Not (IsElementToBeEvaluate(ChildshapeColl.Item(i))) Then
                                                     newNode.CheckedState = CheckState.Unchecked
                                                 Else
                                                     newNode.CheckedState = CheckState.Checked
-                                                    m_iCountPartsToExport += 1 'AC008: length
+                                                    m_iCountPartsToExport += 1
                                                 End If
                                             End If
                                         End If '---- END NOT PART D ARCHITECTURAL ----
@@ -409,11 +409,11 @@ Partial Public Class dlgExportQCAM
                             newNode.LeftImages.Add(ImageListTree.Images(7))
                             CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
                             newNode.DataKey = objTShapeParent
-                            If Not (IsElementToBeEvaluate(objTShapeParent)) Then 'AC009: length
+                            If Not (IsElementToBeEvaluate(objTShapeParent)) Then
                                 newNode.CheckedState = CheckState.Unchecked
                             Else
                                 newNode.CheckedState = CheckState.Checked
-                                m_iCountPartsToExport += 1 'AC008: length
+                                m_iCountPartsToExport += 1
                             End If
                         End If
                     End If
