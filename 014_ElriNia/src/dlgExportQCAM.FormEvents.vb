@@ -319,7 +319,7 @@ Partial Public Class dlgExportQCAM
                 cNode = Me.TreeList.Nodes.Item(0).Nodes.Item(i)
                 ' Zero is Unchecked, so both Checked and Indeterminate top-level nodes are
                 ' selected. Nested nodes are never selected on their own.
-                If cNode.CheckedState <> 0 Then
+                If cNode.CheckedState <> CheckState.Unchecked Then
                     pmDocData = cNode.DataKey
                     JalsarioMain.Utils.SelectTShapeInScene(pmDocData, True)
                 End If
@@ -338,7 +338,7 @@ Partial Public Class dlgExportQCAM
                 Dim cNode1 As UltraTreeNode
                 For i = 0 To Me.TreeList.Nodes.Item(0).Nodes.Count - 1
                     cNode1 = Me.TreeList.Nodes.Item(0).Nodes.Item(i)
-                    If cNode1.CheckedState <> 0 Then
+                    If cNode1.CheckedState <> CheckState.Unchecked Then
                         pmDocData = cNode1.DataKey
                         cCydeZoMark.SetLockedPNStatus(pmDocData, False)
                     End If
