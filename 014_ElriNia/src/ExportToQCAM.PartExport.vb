@@ -40,9 +40,9 @@ Partial Public Class ExportToQCAM
 
                     ArrayFloatingChildren = m_cIZElement.GetChildrenZArray
 
-                    Dim cast As Integer
-                    ArrayFloatingChildren.Count(cast)
-                    l_iNumElx = cast
+                    Dim iChildCount As Integer
+                    ArrayFloatingChildren.Count(iChildCount)
+                    l_iNumElx = iChildCount
                     ' The loop runs from the last index down, so removing a child cannot shift the
                     ' index of a child not yet visited.
                     For i As Integer = l_iNumElx - 1 To 0 Step -1
@@ -50,9 +50,9 @@ Partial Public Class ExportToQCAM
 
                         ' Get fills a ByRef Object, so the element is passed through an Object
                         ' variable and cast back.
-                        Dim castObj1 = CType(cFloatingFeature, Object)
-                        ArrayFloatingChildren.Get(i, castObj1)
-                        cFloatingFeature = CType(castObj1, IZElement)
+                        Dim objFloatingFeature = CType(cFloatingFeature, Object)
+                        ArrayFloatingChildren.Get(i, objFloatingFeature)
+                        cFloatingFeature = CType(objFloatingFeature, IZElement)
                         Dim bNoface = cFloatingFeature.GetStateStatus(eZElementState.Z_NOFACE)
                         Dim bInvalid = cFloatingFeature.GetStateStatus(eZElementState.Z_INVALID)
 
