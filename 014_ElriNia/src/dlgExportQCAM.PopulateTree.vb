@@ -43,7 +43,7 @@ Partial Public Class dlgExportQCAM
                             ' prefix has no underscore, unlike the others.
                             newNode = cMainNode.Nodes.Add("ASSEMBLY" & TshapesChilds.Item(i).tsid, objInstanceShape.Name)
                             newNode.LeftImages.Add(ImageListTree.Images(2))
-                            CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "ASSEMBLY"
+                            newNode.Tag = "ASSEMBLY"
                             newNode.DataKey = TshapesChilds.Item(i)
                             If Not (IsElementToBeEvaluate(TshapesChilds.Item(i))) Then
                                 'trovati elementi soppressi ma BOM INSIDE con Parent non soppresso !!! 16/02/2016
@@ -82,7 +82,7 @@ Partial Public Class dlgExportQCAM
                         Dim sPartNumber As String = GetPartNumber(TshapesChilds.Item(i))
                         newNode = cMainNode.Nodes.Add("PART_" & TshapesChilds.Item(i).tsid, TshapesChilds.Item(i).instanceshape.Name + " <" + sPartNumber + ">")
                         newNode.LeftImages.Add(ImageListTree.Images(7))
-                        CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
+                        newNode.Tag = "Part"
                         newNode.DataKey = TshapesChilds.Item(i)
                         If Not (IsElementToBeEvaluate(TshapesChilds.Item(i))) Then
                             newNode.CheckedState = CheckState.Unchecked
@@ -150,7 +150,7 @@ Partial Public Class dlgExportQCAM
                                     newNode = cabinetNode.Nodes.Add("PANEL_" & oTshapesPanel.tsid, sPanelName & " <" & sPanelCode & ">")
                                     newNode.DataKey = oTshapesPanel
 
-                                    CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Panel"
+                                    newNode.Tag = "Panel"
                                     ' Orientation picks image iOrientation + 3, so 0 gives image 3
                                     ' and 2 gives image 5. A negative orientation falls back to
                                     ' the part image 7.
@@ -190,7 +190,7 @@ Partial Public Class dlgExportQCAM
                                     If Not IsArchitecturalPart(oTshapesParts.instanceshape) And Not IsOKEDRAFTFeaturesElement(oTshapesParts.instanceshape) Then
                                         newNode = cabinetNode.Nodes.Add("PART_" & oTshapesParts.tsid, sPartName & " <" & sPartNumber & ">")
                                         newNode.DataKey = oTshapesParts
-                                        CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
+                                        newNode.Tag = "Part"
                                         newNode.LeftImages.Add(ImageListTree.Images(7))
                                         If Not (IsElementToBeEvaluate(oTshapesParts)) Then
                                             'elemento marcato per NON valutazione BOM
@@ -225,7 +225,7 @@ Partial Public Class dlgExportQCAM
                                 Dim sPartNumber As String = GetPartNumber(TshapesChilds)
                                 newNode = cabinetNode.Nodes.Add("PART_" & TshapesChilds.tsid, TshapesChilds.instanceshape.Name + " <" + sPartNumber + ">")
                                 newNode.LeftImages.Add(ImageListTree.Images(7))
-                                CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
+                                newNode.Tag = "Part"
                                 newNode.DataKey = TshapesChilds
                                 ' Here the leading dash decides the check state instead of
                                 ' IsElementToBeEvaluate, so a part whose name already starts with
@@ -286,7 +286,7 @@ Partial Public Class dlgExportQCAM
                                 If bIsAssemblyPart Then
                                     newNode = cabinetNode.Nodes.Add("ASSEMBLY" & TshapesChilds.tsid, TshapesChilds.instanceshape.Name)
                                     newNode.LeftImages.Add(ImageListTree.Images(2))
-                                    CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "ASSEMBLY"
+                                    newNode.Tag = "ASSEMBLY"
                                     newNode.DataKey = TshapesChilds
                                     Dim iCountChild2 As Integer = TshapesChilds.childshapes.count
                                     For i3 = 1 To iCountChild2
@@ -323,7 +323,7 @@ Partial Public Class dlgExportQCAM
                                         If objInstanceShape.suppressed = False Then
                                             newNode = cMainNode.Nodes.Add("ASSEMBLY" & ChildshapeColl.Item(i).tsid, objInstanceShape.Name)
                                             newNode.LeftImages.Add(ImageListTree.Images(2))
-                                            CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "ASSEMBLY"
+                                            newNode.Tag = "ASSEMBLY"
                                             newNode.DataKey = ChildshapeColl.Item(i)
                                             ' The dash in the name, not IsElementToBeEvaluate,
                                             ' chooses the flag for the recursion. Groups whose
@@ -371,7 +371,7 @@ Partial Public Class dlgExportQCAM
                                                 Dim sPanelCode As String = GetPartNumber(ChildshapeColl.Item(i))
                                                 newNode = cMainNode.Nodes.Add("PANEL_" & ChildshapeColl.Item(i).tsid, sPanelName & " <" & sPanelCode & ">")
                                                 newNode.DataKey = ChildshapeColl.Item(i)
-                                                CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Panel"
+                                                newNode.Tag = "Panel"
                                                 If Not iOrientation < 0 Then newNode.LeftImages.Add(ImageListTree.Images(iOrientation + 3)) Else newNode.LeftImages.Add(ImageListTree.Images(7))
                                                 If ChildshapeColl.Item(i).instanceshape.Name.ToString.StartsWith("-") Then
                                                     newNode.CheckedState = CheckState.Unchecked
@@ -383,7 +383,7 @@ Partial Public Class dlgExportQCAM
                                                 Dim sPartNumber As String = GetPartNumber(ChildshapeColl.Item(i))
                                                 newNode = cMainNode.Nodes.Add("PART_" & ChildshapeColl.Item(i).tsid, ChildshapeColl.Item(i).instanceshape.Name + " <" + sPartNumber + ">")
                                                 newNode.LeftImages.Add(ImageListTree.Images(7))
-                                                CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
+                                                newNode.Tag = "Part"
                                                 newNode.DataKey = ChildshapeColl.Item(i)
                                                 If Not (IsElementToBeEvaluate(ChildshapeColl.Item(i))) Then
                                                     newNode.CheckedState = CheckState.Unchecked
@@ -407,7 +407,7 @@ Partial Public Class dlgExportQCAM
 
                             newNode = cMainNode.Nodes.Add("PART_" & objTShapeParent.tsid, objTShapeParent.instanceshape.Name + " <" + sPartNumber + ">")
                             newNode.LeftImages.Add(ImageListTree.Images(7))
-                            CType(newNode, Infragistics.Shared.SubObjectBase).Tag = "Part"
+                            newNode.Tag = "Part"
                             newNode.DataKey = objTShapeParent
                             If Not (IsElementToBeEvaluate(objTShapeParent)) Then
                                 newNode.CheckedState = CheckState.Unchecked
