@@ -329,15 +329,15 @@ Partial Public Class ExportToQCAM
 
                         ' The part and every ancestor up to the root are unsuppressed so it shows
                         ' even inside a suppressed assembly; the walk ends when parent is Nothing
-                        ' or throws, and pp is then the topmost ancestor reached.
+                        ' or throws, and objTopAncestor is then the topmost ancestor reached.
                         objTshape.instanceshape.suppressed = False
-                        Dim pp As Object = objTshape
+                        Dim objTopAncestor As Object = objTshape
                         Do
                             Try
                                 objTshape = objTshape.parent
                                 If Not objTshape Is Nothing Then
                                     objTshape.instanceshape.suppressed = False
-                                    pp = objTshape
+                                    objTopAncestor = objTshape
                                 Else
                                     Exit Do
                                 End If
@@ -346,7 +346,7 @@ Partial Public Class ExportToQCAM
                                 Exit Do
                             End Try
                         Loop While objTshape IsNot Nothing
-                        pp.instanceshape.suppressed = False
+                        objTopAncestor.instanceshape.suppressed = False
 
                         m_objICPage.updatedisplay()
 
@@ -362,7 +362,7 @@ Partial Public Class ExportToQCAM
 
                             ' Re-suppressing only the topmost ancestor hides the whole branch
                             ' again; parts not exported stay visible.
-                            pp.instanceshape.suppressed = True
+                            objTopAncestor.instanceshape.suppressed = True
                         End If
                         m_objICPage.updatedisplay()
 
