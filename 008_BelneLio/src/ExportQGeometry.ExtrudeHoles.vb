@@ -30,7 +30,7 @@ Partial Public Class ExportQGeometry
         Dim dSketchZ As Double
         Dim iProfile As Integer
         Dim dHoleDepth As Double
-        Dim N As ICAOCommon.ICVector4d
+        Dim cOrigin As ICAOCommon.ICVector4d
         Dim bText3D As Boolean = False
 
         If objIShape.Components(ICAOLibrary.EyeShapeComponentTypes.triVariable).Count > 0 Then
@@ -53,7 +53,7 @@ Partial Public Class ExportQGeometry
                 Array.Resize(m_objHIShapeSupp, iLen + 1)
                 m_objHIShapeSupp(iLen) = objIShape
 
-                N = m_cOriginPt
+                cOrigin = m_cOriginPt
 
                 ' Numbering starts at 1 and is taken before anything is written. If an exception
                 ' is raised later in this block, that number stays used and the next hole gets the
@@ -102,7 +102,7 @@ Partial Public Class ExportQGeometry
                     cPntTmp = m_cMtrx.MultiplyByVector(cPntTmp)
                     ' Positions are written relative to the origin point held in m_cOriginPt,
                     ' after both are in the export frame.
-                    cPntTmp.SubtractVector(N)
+                    cPntTmp.SubtractVector(cOrigin)
                     cStreamWriter.WriteLine("#IShape Name :|" & objIShape.name & "|" & strName)
                     cStreamWriter.WriteLine("TipoForo_" & iCount & "|1")
                     cStreamWriter.WriteLine("ProfForo_" & iCount & "|1")
