@@ -49,7 +49,6 @@ Partial Public Class ExportQGeometry
         cStreamWriter.WriteLine()
         cStreamWriter.WriteLine("#PartName :" & cGARDENIAPanel.PanelIZElement.Name)
 
-        ' 240823 (5)
         ExportBOMInfoData(cGARDENIAPanel.PanelIZElement, cStreamWriter)
 
         Dim iGrainDirection As Integer = cGARDENIAPanel.GrainDirection
