@@ -44,12 +44,12 @@ namespace SelveZa
             settings = new List<KeyValuePair<string, string>>();
             // SelectSingleNode returns null when the root is not "settings" in the
             // "urn:settings-schema" namespace, and the foreach then throws.
-            var bla = doc.SelectSingleNode("/s:settings", nsmgr);
+            var settingsRoot = doc.SelectSingleNode("/s:settings", nsmgr);
             // Each child of the root that has attributes becomes a pair of its first attribute's
             // value and its inner text; a child with no attributes at all would make Item(0)
             // return null. Comments and text nodes have null Attributes and are skipped. Duplicate
             // names are all kept in order.
-            foreach (XmlNode node in bla)
+            foreach (XmlNode node in settingsRoot)
             {
                 if (node.Attributes != null)
                     settings.Add(new KeyValuePair<string, string>(node.Attributes.Item(0).Value, node.InnerText));
@@ -161,13 +161,13 @@ namespace SelveZa
         {
             // The element must be created in the settings namespace, or the "s:" XPath queries
             // used by Edit would never find it.
-            XmlNode attr = doc.CreateNode(XmlNodeType.Element, "setting", xmns);
+            XmlNode settingElement = doc.CreateNode(XmlNodeType.Element, "setting", xmns);
             XmlAttribute nameAttr = doc.CreateAttribute("name");
             nameAttr.Value = setting.Key;
-            attr.Attributes.Append(nameAttr);
-            attr.InnerText = setting.Value;
+            settingElement.Attributes.Append(nameAttr);
+            settingElement.InnerText = setting.Value;
 
-            doc.SelectSingleNode("/s:settings", nsmgr).AppendChild(attr);
+            doc.SelectSingleNode("/s:settings", nsmgr).AppendChild(settingElement);
 
             doc.Save(filename);
             Console.WriteLine("\t" + doc.InnerXml);
