@@ -569,8 +569,6 @@ namespace SelveZa {
                                           "\tCreating xmltag with our data:", new object[]{});
             Console.WriteLine(statusMessage);
             sb.AppendLine(statusMessage);
-            string.Format("{0},{1},{2},{3},{4},{5},{6},{7}",
-                          ns, ns, ns, string.Empty, manifestData.Name, manifestData.Version, manifestData.PublicKeyToken, manifestData.ProcessorArchitecture);
 
             // The new entry nests assemblyIdentity inside dependentAssembly inside dependency, the
             // same depth that removal relies on when it deletes two levels up.
