@@ -536,9 +536,9 @@ namespace SelveZa {
               sb.AppendLine(statusMessage);
               // Picks the tab count so the arrow lines up for short and long version strings in
               // console output.
-              var inLenth = (assemblyIdent.Attribute("version").Value.Length >= 10) ? "\t" : "\t\t";
+              var versionPadding = (assemblyIdent.Attribute("version").Value.Length >= 10) ? "\t" : "\t\t";
               statusMessage = string.Format(CultureInfo.CurrentCulture, "\tversion\t\t: {0} {1}" +
-                                                                        "-> {2}", assemblyIdent.Attribute("version").Value, inLenth, manifestData.Version);
+                                                                        "-> {2}", assemblyIdent.Attribute("version").Value, versionPadding, manifestData.Version);
               Console.WriteLine(statusMessage);
               sb.AppendLine(statusMessage);
               assemblyIdent.Attribute("version").SetValue(manifestData.Version);
@@ -946,11 +946,11 @@ namespace SelveZa {
       // FILETIME value: 100-ns intervals since 1601-01-01 UTC. It is stored as a 64-bit QWord, so
       // it must not be narrowed to a DWord.
       long unshiftedTimestamp = DateTime.UtcNow.ToFileTimeUtc();
-      string tempStr = regKey;
+      string shownKey = regKey;
       // Console output shows only the last 50 characters, prefixed with "...". The event log entry
       // below uses the full key.
-      if (tempStr.Length > 50) {
-        tempStr = "..." + tempStr.Substring(tempStr.Length - 50, 50);
+      if (shownKey.Length > 50) {
+        shownKey = "..." + shownKey.Substring(shownKey.Length - 50, 50);
       }
       // Registry.SetValue with a full HKEY_CURRENT_USER path creates the key if it is missing. The
       // empty value name sets the key's default value to the class GUID.
@@ -962,7 +962,7 @@ namespace SelveZa {
 
       statusMessage = string.Format(CultureInfo.CurrentCulture, "\tModifying registry" +
                                                                 "\n\tKey\t\t: {0}\n\tdefault\t\t: {1}\n\tLoadOnStartup" +
-                                                                "\t: {2}\n\tShowInList\t: {3}", tempStr, manifestData.MainClassGuid, 0, 1);
+                                                                "\t: {2}\n\tShowInList\t: {3}", shownKey, manifestData.MainClassGuid, 0, 1);
       Console.WriteLine(statusMessage);
 
       statusMessage = string.Format(CultureInfo.CurrentCulture, "\tModifying registry\n\tKey\t\t: {0}\n\tdefault\t\t: {1}" +
