@@ -48,8 +48,7 @@ namespace License.Message.IO
         public static T Load<T>(Stream stream)
         {
             XmlSerializer ser = GetSerializer<T>();
-            T result = (T)ser.Deserialize(stream);
-            return result;
+            return (T)ser.Deserialize(stream);
         }
         public static T Load<T>(System.IO.FileInfo file)
         {
@@ -91,8 +90,7 @@ namespace License.Message.IO
         private static XmlSerializer GetSerializer<T>()
         {
 
-            XmlSerializer ser = new XmlSerializer(typeof(T));
-            return ser;
+            return new XmlSerializer(typeof(T));
         }
 
     }
