@@ -164,7 +164,7 @@ namespace Calronia.Optimize
                     text = rawMaterial.Material;
                     // Shows the sheet position as [current/total], e.g. [2/5], before material and
                     // dimensions.
-                    string sheetText = string.Format((IFormatProvider) CultureInfo.CurrentCulture, "[{4}/{5}] {0} {1:F1}x{2:F1}x{3:F1}", rawMaterial.Material, rawMaterial.Length, rawMaterial.Width, rawMaterial.Thickness, (i + 1), num);
+                    string sheetText = string.Format(CultureInfo.CurrentCulture, "[{4}/{5}] {0} {1:F1}x{2:F1}x{3:F1}", rawMaterial.Material, rawMaterial.Length, rawMaterial.Width, rawMaterial.Thickness, (i + 1), num);
                     GraphicUtility.CreateSheetText(graphics, sheetText, m_SheetLayoutSettings);
                     optimizePartList = new OptimizePartList2D();
                     m_Optimization.NumberOfUtilizedDemandPieces(i, out num4, out num6, out num7);
@@ -186,9 +186,8 @@ namespace Calronia.Optimize
                         // Parts of another material than this sheet are never added to the tally.
                         if (optimizePart2D != null && optimizePart2D.Part.Material == text)
                         {
-                            OptimizePart2D local1 = optimizePart2D;
-                            int optimizeQuantity = local1.OptimizeQuantity;
-                            local1.OptimizeQuantity = optimizeQuantity + 1;
+                            int optimizeQuantity = optimizePart2D.OptimizeQuantity;
+                            optimizePart2D.OptimizeQuantity = optimizeQuantity + 1;
                         }
                         else if (part != null && part.Material == text)
                         {
@@ -201,9 +200,8 @@ namespace Calronia.Optimize
                         OptimizePart2D resultPart = optimizePartListResult.List.Find(delegate(OptimizePart2D x) { return (x.Part.Id == extPartId); });
                         if (resultPart != null)
                         {
-                            OptimizePart2D local2 = resultPart;
-                            int optimizeQuantity = local2.OptimizeQuantity;
-                            local2.OptimizeQuantity = optimizeQuantity + 1;
+                            int optimizeQuantity = resultPart.OptimizeQuantity;
+                            resultPart.OptimizeQuantity = optimizeQuantity + 1;
                             num20 = optimizeQuantity + 1;
                         }
                         else if ((part != null) && (part.Material == text))
@@ -350,8 +348,7 @@ namespace Calronia.Optimize
                         }
                     }
                 }
-                Result2D tempResult = new Result2D(optimizeSheetList, optimizePartListResult, optimizePartList2D, m_CostPriceSettings);
-                return tempResult;
+                return new Result2D(optimizeSheetList, optimizePartListResult, optimizePartList2D, m_CostPriceSettings);
             }
             catch (Exception ex)
             {
