@@ -130,17 +130,17 @@ namespace Calronia.Optimize
             string text = string.Empty;
             try
             {
-                int num = m_Optimization.TotalNumberOfUtilizedRepositoryPieces;
+                int sheetCount = m_Optimization.TotalNumberOfUtilizedRepositoryPieces;
                 int num2 = m_Optimization.NumberOfDemandPieces;
 
-                for (int i = 0; i < num; i++)
+                for (int i = 0; i < sheetCount; i++)
                 {
                     int num4;
                     int num5;
                     int num6;
                     int num7;
-                    int num8;
-                    int num9;
+                    int sheetLength;
+                    int sheetWidth;
                     double density;
                     int num11;
                     int num12;
@@ -148,8 +148,8 @@ namespace Calronia.Optimize
                     // The third value returned here (num6) is the repository index used in the
                     // next call to read that sheet's size and raw material id.
                     m_Optimization.SurfaceCovered(i, out density, out num6, out num7);
-                    m_Optimization.GetRepositoryPiece(num6, out num8, out num9, out num13, out num11, out num12, out num5, out int rawMaterialId, out int partId, out int grain);
-                    bitmap =  GraphicUtility.CreateSheetLayout(num8, num9, m_SheetLayoutSettings);
+                    m_Optimization.GetRepositoryPiece(num6, out sheetLength, out sheetWidth, out num13, out num11, out num12, out num5, out int rawMaterialId, out int partId, out int grain);
+                    bitmap =  GraphicUtility.CreateSheetLayout(sheetLength, sheetWidth, m_SheetLayoutSettings);
                     graphics =  Graphics.FromImage(bitmap);
                     graphics.Clear(m_SheetLayoutSettings.ColorSheet);
                     graphics.InterpolationMode = InterpolationMode.HighQualityBicubic;
@@ -164,14 +164,14 @@ namespace Calronia.Optimize
                     text = rawMaterial.Material;
                     // Shows the sheet position as [current/total], e.g. [2/5], before material and
                     // dimensions.
-                    string sheetText = string.Format(CultureInfo.CurrentCulture, "[{4}/{5}] {0} {1:F1}x{2:F1}x{3:F1}", rawMaterial.Material, rawMaterial.Length, rawMaterial.Width, rawMaterial.Thickness, (i + 1), num);
+                    string sheetText = string.Format(CultureInfo.CurrentCulture, "[{4}/{5}] {0} {1:F1}x{2:F1}x{3:F1}", rawMaterial.Material, rawMaterial.Length, rawMaterial.Width, rawMaterial.Thickness, (i + 1), sheetCount);
                     GraphicUtility.CreateSheetText(graphics, sheetText, m_SheetLayoutSettings);
                     optimizePartList = new OptimizePartList2D();
                     m_Optimization.NumberOfUtilizedDemandPieces(i, out num4, out num6, out num7);
                     for (int j = 0; j < num4; j++)
                     {
                         m_Optimization.GetUtilizedDemandPiece(i, j, out int num15, out int num16, out int num17, out int num18, out int index, out num6, out num7, out rawMaterialId, out int extPartId);
-                        string str3 =   string.Format(CultureInfo.CurrentCulture, "{0:F1}x{1:F1}", new object[] { ((decimal) (num17 - num15)) / 100, ((decimal) (num18 - num16)) / 100 });
+                        string partSizeText =   string.Format(CultureInfo.CurrentCulture, "{0:F1}x{1:F1}", new object[] { ((decimal) (num17 - num15)) / 100, ((decimal) (num18 - num16)) / 100 });
                         // po is ordered x1, x2, y1, y2, not x1, y1, x2, y2; every GraphicUtility
                         // call here expects this order.
                         po[0] = num15;
@@ -194,29 +194,29 @@ namespace Calronia.Optimize
                             optimizePart2D = new OptimizePart2D(part, 1);
                             optimizePartList.Add(optimizePart2D);
                         }
-                        int num20 = 0;
-                        // Run-wide tally across all sheets; num20 is the running count shown on
+                        int placedCount = 0;
+                        // Run-wide tally across all sheets; placedCount is the running count shown on
                         // the label, e.g. [3/10] for the third of ten copies.
                         OptimizePart2D resultPart = optimizePartListResult.List.Find(delegate(OptimizePart2D x) { return (x.Part.Id == extPartId); });
                         if (resultPart != null)
                         {
                             int optimizeQuantity = resultPart.OptimizeQuantity;
                             resultPart.OptimizeQuantity = optimizeQuantity + 1;
-                            num20 = optimizeQuantity + 1;
+                            placedCount = optimizeQuantity + 1;
                         }
                         else if ((part != null) && (part.Material == text))
                         {
                             resultPart = new OptimizePart2D(part, 1);
                             optimizePartListResult.Add(resultPart);
-                            num20 = 1;
+                            placedCount = 1;
                         }
                         // Shown when the engine returns a part id that is not in the part list.
-                        string str4 = "unknown optimizedPart";
+                        string partLabel = "unknown optimizedPart";
                         if (part != null)
                         {
-                            str4 = string.Format(CultureInfo.CurrentCulture, "[{0}] {1} [{2}/{3}]", new object[] { part.Id, part.PartName, num20, part.QuantityRequired });
+                            partLabel = string.Format(CultureInfo.CurrentCulture, "[{0}] {1} [{2}/{3}]", new object[] { part.Id, part.PartName, placedCount, part.QuantityRequired });
                         }
-                        string[] texts = new string[] { str4, str3 };
+                        string[] texts = new string[] { partLabel, partSizeText };
                         GraphicUtility.CreatePartText(graphics, texts, po, m_SheetLayoutSettings);
                     }
                     m_Optimization.NumberOfWastePieces(i, out num11, out num6, out num7);
@@ -232,7 +232,7 @@ namespace Calronia.Optimize
                         // as waste; larger ones are drawn as usable remnants labelled with their
                         // size.
                         bool isWaste = OptimizeUtilities.IsWaste(((decimal) num21) / 100, ((decimal) num22) / 100, (decimal) m_OptimizeSettings.ReminantMinimumLengthCutting, (decimal) m_OptimizeSettings.ReminantMinimumWidthCutting, m_OptimizeSettings.ReminantMinimumSurfaceCutting);
-                        string str5 = isWaste ? "A" : "Rest";
+                        string offcutLabel = isWaste ? "A" : "Rest";
                         po[0] = num15;
                         po[1] = num17;
                         po[2] = num16;
@@ -241,17 +241,17 @@ namespace Calronia.Optimize
                         GraphicUtility.CreatePartBackGround(graphics, po, m_SheetLayoutSettings, m_OptimizeSettings, color);
                         if (!isWaste)
                         {
-                             string str7 = string.Format(CultureInfo.CurrentCulture, "{0:F1}x{1:F1}", new object[] { ((decimal) (num17 - num15)) / 100, ((decimal) (num18 - num16)) / 100 });
-                            string[] textArray1 = new string[] { str5, str7 };
+                             string offcutSizeText = string.Format(CultureInfo.CurrentCulture, "{0:F1}x{1:F1}", new object[] { ((decimal) (num17 - num15)) / 100, ((decimal) (num18 - num16)) / 100 });
+                            string[] textArray1 = new string[] { offcutLabel, offcutSizeText };
                             GraphicUtility.CreatePartText(graphics, textArray1, po, m_SheetLayoutSettings);
                         }
                         else
                         {
-                            string[] textArray2 = new string[] { str5 };
+                            string[] textArray2 = new string[] { offcutLabel };
                             GraphicUtility.CreatePartText(graphics, textArray2, po, m_SheetLayoutSettings);
                         }
                     }
-                    int num23 = 0;
+                    int cuttingLength = 0;
                     m_Optimization.NumberOfCuttings(i,out int num24, out num6, out num7);
 
                     // A failing cut is logged and skipped, so its length is left out of the total
@@ -268,18 +268,18 @@ namespace Calronia.Optimize
                             GraphicUtility.CreateCuttingLine(graphics, po, m_SheetLayoutSettings, m_OptimizeSettings);
                             // Each cut is axis-aligned, so one of the two differences is zero and
                             // the sum is the cut length, e.g. 0 + 120000 = 120000.
-                            int num28 = (num17 - num15) + (num18 - num16);
-                            num23 += num28;
+                            int cutLength = (num17 - num15) + (num18 - num16);
+                            cuttingLength += cutLength;
                         }
                         catch (Exception ex) 
                         {
                             System.Diagnostics.Debug.WriteLine(ex.Message);
                         }
                     }
-                    GraphicUtility.CreateSheetBorder(graphics, num8, num9, m_SheetLayoutSettings, m_OptimizeSettings);
-                    // num23 / 100 is integer division, so the remainder is dropped: 123456 becomes
+                    GraphicUtility.CreateSheetBorder(graphics, sheetLength, sheetWidth, m_SheetLayoutSettings, m_OptimizeSettings);
+                    // cuttingLength / 100 is integer division, so the remainder is dropped: 123456 becomes
                     // 1234.
-                    Sheet2D item = new Sheet2D(rawMaterial, optimizePartList, density , bitmap, (num23 / 100));
+                    Sheet2D item = new Sheet2D(rawMaterial, optimizePartList, density , bitmap, (cuttingLength / 100));
                     optimizeSheetList.Add(item);
                     if (m_OptimizeSettings.ResultLayoutToDisk && !string.IsNullOrEmpty(m_OptimizeSettings.ResultOutputFolder))
                     {
@@ -292,7 +292,7 @@ namespace Calronia.Optimize
                             }
                             // Files are named material_[sheet_total].png; an existing file of that
                             // name is deleted first, so reruns overwrite earlier layouts.
-                            path = Path.Combine(path, string.Format("{0}_[{1}_{2}].png", new object[] { OptimizeUtilities.ReplaceInvalidCharactersFileName(rawMaterial.ToString(), "_", false), (i + 1), num }));
+                            path = Path.Combine(path, string.Format("{0}_[{1}_{2}].png", new object[] { OptimizeUtilities.ReplaceInvalidCharactersFileName(rawMaterial.ToString(), "_", false), (i + 1), sheetCount }));
                             if (File.Exists(path))
                             {
                                 File.Delete(path);
