@@ -126,18 +126,18 @@ namespace Calronia.Optimize.Utilities
         internal static void CreatePartBackGround(Graphics sheetLayoutGraphics, int[] partPosition, SheetLayoutSettings sheetLayoutSettings, OptimizeSettings OptimizeSettings, Color backgroundColor)
         {
             float partPosX1 = 0;
-            float partPosX2 = 0;
+            float partPosY1 = 0;
             float diffRelateToScaleX = 0;
             float diffRelateToScaleY = 0;
 
             // The position values are divided by scale and by 100, like the other drawing methods.
             partPosX1 = (partPosition[0] / scale) / 100 + sheetLayoutSettings.OffsetBitmap / 2  - sheetLayoutSettings.PenCuttingLine.Width;
-            partPosX2 = (partPosition[2] / scale) / 100 + sheetLayoutSettings.OffsetBitmap / 2 + sheetLayoutSettings.FontSheet.Height + sheetLayoutSettings.OffsetSheetText - ((OptimizeSettings.BladeWidthCutting / 2) / 100);
+            partPosY1 = (partPosition[2] / scale) / 100 + sheetLayoutSettings.OffsetBitmap / 2 + sheetLayoutSettings.FontSheet.Height + sheetLayoutSettings.OffsetSheetText - ((OptimizeSettings.BladeWidthCutting / 2) / 100);
 
             diffRelateToScaleX = (partPosition[1] - partPosition[0]) / scale / 100 + ((OptimizeSettings.BladeWidthCutting / 100) / scale);
             diffRelateToScaleY = (partPosition[3] - partPosition[2]) / scale / 100 + ((OptimizeSettings.BladeWidthCutting / 100 )/ scale);
 
-            sheetLayoutGraphics.FillRectangle(new SolidBrush(backgroundColor), partPosX1, partPosX2, diffRelateToScaleX, diffRelateToScaleY);
+            sheetLayoutGraphics.FillRectangle(new SolidBrush(backgroundColor), partPosX1, partPosY1, diffRelateToScaleX, diffRelateToScaleY);
         }
 
         internal static void CreateCuttingLine(Graphics sheetLayoutGraphics, int[] cuttingLine, SheetLayoutSettings sheetLayoutSettings, OptimizeSettings optimizeSettings)
