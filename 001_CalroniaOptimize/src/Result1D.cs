@@ -116,16 +116,16 @@ namespace Calronia.Optimize
             {
                 // Turns the summed coverage into an average per bar, e.g. two bars at 80 and 90
                 // give 85. Quantity is at least 1 for every group, so this never divides by zero.
-                summaryList[i].NetUsage = summaryList[i].NetUsage / (decimal)summaryList[i].Quantity;
+                summaryList[i].NetUsage = summaryList[i].NetUsage / summaryList[i].Quantity;
 
                 // Without cost settings, CuttingTime, CuttingCosts and MaterialCosts keep their
                 // default values.
                 if (m_CostPriceSettings != null)
                 {
-                    _cuttingTime = (decimal)(m_CostPriceSettings.SetupTimeSheet * summaryList[i].Quantity);
+                    _cuttingTime = m_CostPriceSettings.SetupTimeSheet * summaryList[i].Quantity;
                     // Example for the first group: setup 2 x 3 bars = 6, plus length 12 / speed 6
                     // x 60 = 120, so CuttingTime = 126 / 60 = 2.1.
-                    _cuttingTime += (summaryList[i].CuttingLength / (decimal)m_CostPriceSettings.CuttingSpeed * 60);
+                    _cuttingTime += (summaryList[i].CuttingLength / m_CostPriceSettings.CuttingSpeed * 60);
 
                     summaryList[i].CuttingTime = _cuttingTime / 60;
                     summaryList[i].CuttingCosts = (_cuttingTime / 60) * m_CostPriceSettings.CostRate;

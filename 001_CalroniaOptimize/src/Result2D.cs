@@ -122,10 +122,10 @@ namespace Calronia.Optimize
                 // default values.
                 if (m_CostPriceSettings != null)
                 {
-                    _cuttingTime += (decimal)(m_CostPriceSettings.SetupTimeSheet * summaryList[i].Quantity);
+                    _cuttingTime += m_CostPriceSettings.SetupTimeSheet * summaryList[i].Quantity;
                     // CuttingLength comes from Sheet2D.CuttingLength, which is already divided by
                     // 1000. Example: 12 / speed 6 x 60 = 120 added to the setup time.
-                    _cuttingTime += (summaryList[i].CuttingLength / (decimal)m_CostPriceSettings.CuttingSpeed * 60);
+                    _cuttingTime += (summaryList[i].CuttingLength / m_CostPriceSettings.CuttingSpeed * 60);
 
                     summaryList[i].CuttingTime = _cuttingTime / 60;
                     summaryList[i].CuttingCosts = (_cuttingTime / 60) * m_CostPriceSettings.CostRate;
