@@ -359,7 +359,7 @@ namespace IcParaflex.Addin
                 IZCustomPropMgr customPropMgr = izElement.get_CustomPropMgr(true);
                 if (customPropMgr != null && customPropMgr.Count > 0 && GetPropertyIndex(customPropMgr, customDataProperty) != -1)
                 {
-                    return customPropMgr.GetValueByName(customDataProperty).ToString().ToString();
+                    return customPropMgr.GetValueByName(customDataProperty).ToString();
                 }
             }
             catch (COMException)
@@ -386,7 +386,7 @@ namespace IcParaflex.Addin
 
             if (GetPropertyIndex(customPropMgr, customDataProperty) != -1)
             {
-                customPropMgr.RemoveByName(customDataProperty.ToString());
+                customPropMgr.RemoveByName(customDataProperty);
             }
 
             if (!string.IsNullOrEmpty(stringValue))
@@ -1524,11 +1524,9 @@ namespace IcParaflex.Addin
         /// </summary>
         internal static string GetCadToolFromComboList(string cadToolListItem)
         {
-            var cadTool = string.Empty;
             var startIndex = cadToolListItem.IndexOf("]") + 2;
             var lengthIndex = cadToolListItem.Substring(startIndex, cadToolListItem.Length - startIndex).IndexOf(" -");
-            cadTool = cadToolListItem.Substring(startIndex, lengthIndex).ToUpper();
-            return cadTool;
+            return cadToolListItem.Substring(startIndex, lengthIndex).ToUpper();
         }
     }
 }
