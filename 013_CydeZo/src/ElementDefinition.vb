@@ -27,7 +27,6 @@ Public Class ElementDefinition
     '-----------
     Private m_cFeatures As ArrayList                '----Class PanelFeature declared for EyeTypes enumerations (E.g. EyeTypes.triHolePart, EyeTypes.triMultiHolePart)
 
-    '--WorkItem 1367
     Private m_objTShapeCabinet As Object
     ''' <summary>
     ''' Kept so VerifyDifferencesBetweenFaces can reach the body of the part.
@@ -106,7 +105,6 @@ Public Class ElementDefinition
         End Get
     End Property
 
-    'WorkItem #1482
     ReadOnly Property PathName As String
         Get
             Return m_strPathName
@@ -190,7 +188,6 @@ Public Class ElementDefinition
         Try
             Dim objShape As Object = objTShape.instanceshape
             m_objTShapeCabinet = GetCabinetTShape(objTShape)
-            '----WorkItem #1431
             m_strName = cIZelm.Name
             '---------
             m_cIZElement = cIZelm
@@ -348,7 +345,7 @@ Public Class ElementDefinition
                             ' already True, but Continue also bypasses the fallback block at 334,
                             ' so no feature of any type is recorded for it.
                             Dim dDealDiam As Double = objHoleVariable.Variable(DordaTra.EyeVariableComponentVariables.triNumber, 21).value
-                            '*********WorkItem_1437 - Deal Diam Equal to 0.
+                            '*********Deal Diam Equal to 0.
                             If dDealDiam = 0 Then Continue For
                             '****************
                             Dim cElement As New PanelFeature
@@ -365,7 +362,6 @@ Public Class ElementDefinition
                             cElement.m_dRotZ = dRotZ
                             cElement.m_dRotAngle = dRotA
                             cElement.m_lIDTool = objHoleVariable.Variable(DordaTra.EyeVariableComponentVariables.triNumber, 1).value
-                            '----WorkItem_1437
                             cElement.m_dDiam = dDealDiam
                             '-------
 
