@@ -1141,9 +1141,9 @@ Uscita:
     ''' and read back. Example: "20.1" takes the selection path and "22" the Id lookup.
     ''' </summary>
     Private Function XformIZElementToTShape(objPage As Object, cIZElem As IZElement) As Object
-        Dim xvers As String = objPage.application.version
-        Dim xver As String = objPage.application.value
-        If Val(xvers) < 21 Or (xver.ToUpper = "INOVATE" And Val(xvers) = 21) Then
+        Dim strVersion As String = objPage.application.version
+        Dim strAppValue As String = objPage.application.value
+        If Val(strVersion) < 21 Or (strAppValue.ToUpper = "INOVATE" And Val(strVersion) = 21) Then
             ' The current selection is captured before it is replaced, so it can be restored
             ' afterwards.
             Dim pSelElem As Object = objPage.SelectedItems(eyeSelectedItemsTypes.triTreeShape)
