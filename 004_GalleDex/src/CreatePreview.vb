@@ -424,9 +424,9 @@ Public Class CreatePreview
     Private Sub FixOBJMaterialPath(ByVal strFile As String)
 
         Try
-            Dim strTemp As String
-            Dim strTemp2 As String
-            Dim strTemp3 As String
+            Dim strMtlPath As String
+            Dim strMtlName As String
+            Dim strMtlLine As String
             Dim strTempFile As String
             Dim oSW As System.IO.StreamWriter
             Dim oSR As System.IO.StreamReader
@@ -452,11 +452,11 @@ Public Class CreatePreview
                     ' Example: "mtllib C:\Lib\Doors\Models\Anta.mtl" becomes "mtllib Anta.mtl".
                     ' Only the file name is kept, so the .mtl is resolved next to the .obj.
                     If strLine.StartsWith("mtllib") Then
-                        strTemp = strLine.Replace("mtllib", "")
-                        strTemp2 = IO.Path.GetFileName(strTemp)
-                        strTemp3 = "mtllib " & strTemp2
+                        strMtlPath = strLine.Replace("mtllib", "")
+                        strMtlName = IO.Path.GetFileName(strMtlPath)
+                        strMtlLine = "mtllib " & strMtlName
 
-                        oSW.WriteLine(strTemp3)
+                        oSW.WriteLine(strMtlLine)
                     Else
                         oSW.WriteLine(strLine)
                     End If
