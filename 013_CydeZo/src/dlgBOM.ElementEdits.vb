@@ -182,8 +182,8 @@ Partial Public Class dlgBOM
                         'первое удаление на всех типах User Properties
                         Dim intCount As Integer = pCustomMgr.Count
                         Dim kk As Integer
-                        Dim str1 As String
-                        Dim str1_ As String
+                        Dim strPropName As String
+                        Dim strPropValue As String
                         Dim obj As Object
 
                         ' Walks from the end so that RemoveAt does not shift the indices of
@@ -191,11 +191,11 @@ Partial Public Class dlgBOM
                         For kk = intCount - 1 To 0 Step -1
                             ' Reset on every pass so a name read for one entry cannot carry over
                             ' to the next.
-                            str1 = ""
-                            str1_ = ""
+                            strPropName = ""
+                            strPropValue = ""
 
-                            pCustomMgr.GetAt(kk, str1, str1_)
-                            If (str1 <> "GARDENIA_ID" And str1 <> "GARDENIA_IDCODE") Then
+                            pCustomMgr.GetAt(kk, strPropName, strPropValue)
+                            If (strPropName <> "GARDENIA_ID" And strPropName <> "GARDENIA_IDCODE") Then
                                 pCustomMgr.RemoveAt(kk)
                             End If
                         Next
