@@ -305,6 +305,7 @@ Public Class LibraryMgr
             If dialog.SelectedLibrary >= 0 Then
                 SaveElementIntoLibrary(m_cIZBaseApp, dialog.SelectedLibrary + 1)
             End If
+            dialog.Dispose()
         End If
     End Sub
 
