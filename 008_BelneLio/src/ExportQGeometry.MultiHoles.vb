@@ -52,9 +52,9 @@ Partial Public Class ExportQGeometry
                             ' treated as hole series.
                             If oIVariable.Variable(EyeVariableComponentVariables.triName, 0).value = "JalsarioEng" And oIVariable.Variable(EyeVariableComponentVariables.triName, 1).value = "MHoleComponent" Then
                                 Dim iHoleType As Integer
-                                Dim dSuperElevation As Double
-                                Dim dSectionID2 As Double
-                                Dim dHoleID As Double
+                                Dim dSuperElevation As Double = 0
+                                Dim dSectionID2 As Double = 0
+                                Dim dHoleID As Double = 0
 
                                 Dim iCodSerie As Integer
                                 Dim iDefForo As Integer
