@@ -154,7 +154,7 @@ Partial Public Class ExportQGeometry
                             cStreamWriter.Write(FormatNumber(cPtEnd.Z, m_iPrecision, TriState.True, TriState.False, TriState.False).Replace(",", "."))
                             cStreamWriter.WriteLine()
                         Next
-                        cStreamWriter.WriteLine("End Stroked Bspline")
+                        cStreamWriter.WriteLine("End Stroked BSpline")
 
                     Case ZCAD.eZCurve2DType.Z_CURVE2D_ELLIPTICALARC
                         cStreamWriter.WriteLine("BSpline" & i + 1)
