@@ -37,12 +37,12 @@ Partial Public Class ExportQGeometry
         cStreamWriter.WriteLine("Scarto |" & CStr(cGARDENIAPanel.Discard.ToString.Replace(",", ".")))
 
         cStreamWriter.WriteLine("OverDim_L |" & CStr(cGARDENIAPanel.OverdimOptionL) & "|" &
-                                cGARDENIAPanel.OverdimValueL)
+                                CStr(cGARDENIAPanel.OverdimValueL).Replace(",", "."))
 
         cStreamWriter.WriteLine("OverDim_H |" & CStr(cGARDENIAPanel.OverdimOptionH) & "|" &
-                                cGARDENIAPanel.OverdimValueH)
+                                CStr(cGARDENIAPanel.OverdimValueH).Replace(",", "."))
 
-        cStreamWriter.WriteLine("OverDim_S |" & CStr(cGARDENIAPanel.OverdimOptionS) & "|" & cGARDENIAPanel.OverdimValueS)
+        cStreamWriter.WriteLine("OverDim_S |" & CStr(cGARDENIAPanel.OverdimOptionS) & "|" & CStr(cGARDENIAPanel.OverdimValueS).Replace(",", "."))
 
         ' n is reset because getQuantity fills it; when getQuantity returns False, the unit,
         ' quantity and total price lines are all left out.
