@@ -279,7 +279,7 @@ Public Class BodyFeatures
             Dim oFacesID As Object = m_cIZBody.GetFaceIds()
             lRes = searchRefFace(oFacesID, True)
             If lRes = 0 Then
-                lRes = searchRefFace(oFacesID, False)
+                lRes = searchRefFace(m_cIZBody.GetFaceIds(), False)
             End If
             Return lRes
         Catch ex As Exception
@@ -340,7 +340,7 @@ Public Class BodyFeatures
                 End If
             End If
         Next
-        If bSearchOpposite Then
+        If bSearchOpposite And lFaceMax > 0 Then
             If searchOppositeRefFace(oFacesID, lFaceMax) Then
                 Return lFaceMax
             Else
@@ -350,6 +350,7 @@ Public Class BodyFeatures
                 Return searchRefFace(oFacesID, True)
             End If
         End If
+        Return lFaceMax
 
     End Function
 
@@ -386,7 +387,8 @@ Public Class BodyFeatures
 
     ''' <summary>
     ''' Builds a rotation taking +Z at the world origin to the face normal at the face midpoint.
-    ''' Taking absolute values of the normal makes faces with opposite normals give the same matrix.
+    ''' A normal whose components add up below zero is reversed, so faces with opposite normals give
+    ''' the same matrix and a tilted normal keeps its line.
     ''' Also creates m_cOriginPt from the transformed first bounding-box corner.
     ''' </summary>
     Private Function GetTransformationMatrix(ByVal cIZElement As IZElement) As ICMatrix4d
@@ -404,7 +406,8 @@ Public Class BodyFeatures
         Dim cVectTempY As New ICVector4d
         Dim cVectRotAx As New ICVector4d
 
-        cVectX.SetPosition(System.Math.Abs(zFaceVect.x), System.Math.Abs(zFaceVect.y), System.Math.Abs(zFaceVect.z))
+        Dim dSign As Double = If(zFaceVect.x + zFaceVect.y + zFaceVect.z < 0, -1.0, 1.0)
+        cVectX.SetPosition(dSign * zFaceVect.x, dSign * zFaceVect.y, dSign * zFaceVect.z)
         cVectTempY.SetPosition(zFaceOrig.x * 1000, zFaceOrig.y * 1000, zFaceOrig.z * 1000)
         cVectY.SetPosition(0, 0, 1)
         cVectTempX.SetPosition(0, 0, 0)
@@ -451,7 +454,7 @@ Public Class BodyFeatures
 
     ''' <summary>
     ''' Profile normal, mapped through the shape's sizebox-to-parent transform and then m_cMtrx. If
-    ''' anything throws, cVec is returned as far as it had been set.
+    ''' anything throws, the exception is passed on to the caller.
     ''' </summary>
     Private Function getSweepNormal(ByVal objIShape As Object) As ICVector4d
         Dim cVec As New ICVector4d
@@ -495,6 +498,7 @@ Public Class BodyFeatures
             cVec = cMtxRes.MultiplyByVector(cVec)
             cVec = m_cMtrx.MultiplyByVector(cVec)
         Catch ex As Exception
+            Throw
         End Try
 
         Return cVec
