@@ -82,9 +82,9 @@ Module DataUtils
                     For i = 0 To fileInfoColl.Length - 1 Step 1
                         Dim fileInfo As System.IO.FileInfo = fileInfoColl(i)
                         Dim id As String = fileInfo.Name
-                        ' Replace removes every occurrence of the extension, not only the last
-                        ' one, so "a.dat.dat" is listed as "a".
-                        id = id.Replace(fileInfo.Extension, "")
+                        ' Only the last extension is removed, so "a.dat.dat" is listed as
+                        ' "a.dat".
+                        id = System.IO.Path.GetFileNameWithoutExtension(id)
                         cCombo.Items.Add(id)
                         populateComboMaterials = True
                     Next
@@ -116,7 +116,7 @@ Module DataUtils
                     For i = 0 To fileInfoColl.Length - 1 Step 1
                         Dim fileInfo As System.IO.FileInfo = fileInfoColl(i)
                         Dim id As String = fileInfo.Name
-                        id = id.Replace(fileInfo.Extension, "")
+                        id = System.IO.Path.GetFileNameWithoutExtension(id)
                         cCombo.Items.Add(id)
                         populateComboCurvedMaterials = True
                     Next
@@ -150,7 +150,7 @@ Module DataUtils
                     For i = 0 To fileInfoColl.Length - 1 Step 1
                         Dim fileInfo As System.IO.FileInfo = fileInfoColl(i)
                         Dim id As String = fileInfo.Name
-                        id = id.Replace(fileInfo.Extension, "")
+                        id = System.IO.Path.GetFileNameWithoutExtension(id)
                         cCombo.Items.Add(id)
                         populateComboMaterialsCover = True
                     Next
@@ -184,7 +184,7 @@ Module DataUtils
                     For i = 0 To fileInfoColl.Length - 1 Step 1
                         Dim fileInfo As System.IO.FileInfo = fileInfoColl(i)
                         Dim id As String = fileInfo.Name
-                        id = id.Replace(fileInfo.Extension, "")
+                        id = System.IO.Path.GetFileNameWithoutExtension(id)
                         cCombo.Items.Add(id)
                         populateComboMaterialsBorder = True
                     Next
@@ -225,7 +225,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     ' A '#' comment line ends the list instead of being skipped,
                                     ' just as a blank line or the next header does.
@@ -293,7 +293,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If Not lineTXT.StartsWith("#") And Not lineTXT.StartsWith("[") Then
                                         If lineTXT.Trim <> "" Then
@@ -353,7 +353,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If Not lineTXT.StartsWith("#") And Not lineTXT.StartsWith("[") Then
                                         If lineTXT.Trim <> "" Then
@@ -413,7 +413,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If Not lineTXT.StartsWith("#") And Not lineTXT.StartsWith("[") Then
                                         If lineTXT.Trim <> "" Then
@@ -703,7 +703,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     ' A blank line ends the list. '#' lines are not skipped here;
                                     ' they simply fail to match.
@@ -785,7 +785,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT <> "" Then
                                         Dim strArrayType() As String
@@ -795,7 +795,7 @@ Module DataUtils
                                             If cPanel.MaterialType = strArrayType(0).Trim Then
                                                 Dim sPatternTexture As String
                                                 sPatternTexture = strArrayType(1).Trim
-                                                strArrayType = sPatternTexture.Split(sSeparator1, StringSplitOptions.None)
+                                                strArrayType = If(strArrayType.Length > 2, sPatternTexture + ";" + strArrayType(2), sPatternTexture).Split(sSeparator1, StringSplitOptions.None)
                                                 If strArrayType.Length = 2 Then
                                                     cPanel.Texture = strArrayType(0).Trim
                                                     cPanel.Transparency = Val(strArrayType(1))
@@ -833,7 +833,7 @@ Module DataUtils
     End Function
 
     ''' <summary>
-    ''' The file is looked up under Materials\ with the given category. Texture and Transparency are
+    ''' The file is looked up under Curved\ with the given category. Texture and Transparency are
     ''' reset before the search.
     ''' </summary>
     Public Function GetPanelTextureByMaterialType(ByVal strMaterialCategory As String, ByVal strMaterialFile As String, ByVal cPanel As GARDENIAPannello.Curved) As Boolean
@@ -844,7 +844,7 @@ Module DataUtils
             strMaterialCategory = strMaterialCategory + "\"
         End If
 
-        Dim strFolderMaterial As String = strFolder + "Materials\" + strMaterialCategory
+        Dim strFolderMaterial As String = strFolder + "Curved\" + strMaterialCategory
         Dim strMaterial As String = strFolderMaterial & strMaterialFile & ".dat"
         If My.Computer.FileSystem.FileExists(strMaterial) Then
             Try
@@ -865,7 +865,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT <> "" Then
                                         Dim strArrayType() As String
@@ -875,7 +875,7 @@ Module DataUtils
                                             If cPanel.MaterialType = strArrayType(0).Trim Then
                                                 Dim sPatternTexture As String
                                                 sPatternTexture = strArrayType(1).Trim
-                                                strArrayType = sPatternTexture.Split(sSeparator1, StringSplitOptions.None)
+                                                strArrayType = If(strArrayType.Length > 2, sPatternTexture + ";" + strArrayType(2), sPatternTexture).Split(sSeparator1, StringSplitOptions.None)
                                                 If strArrayType.Length = 2 Then
                                                     cPanel.Texture = strArrayType(0).Trim
                                                     cPanel.Transparency = Val(strArrayType(1))
@@ -944,7 +944,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT <> "" Then
                                         Dim strArrayType() As String
@@ -974,9 +974,11 @@ Module DataUtils
                                             End If
                                         End If
                                     Else
+                                        oStreamReader.Close()
                                         Exit Function
                                     End If
                                 Else
+                                    oStreamReader.Close()
                                     Exit Function
                                 End If
                             Loop Until lineTXT Is Nothing
@@ -1022,7 +1024,7 @@ Module DataUtils
                         'Effettua il parsing della linea appena letta
                         If lineTXT.StartsWith("[Types]") Then
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT <> "" Then
                                         Dim strArrayType() As String
@@ -1052,9 +1054,11 @@ Module DataUtils
                                             End If
                                         End If
                                     Else
+                                        oStreamReader.Close()
                                         Exit Function
                                     End If
                                 Else
+                                    oStreamReader.Close()
                                     Exit Function
                                 End If
                             Loop Until lineTXT Is Nothing
@@ -1115,7 +1119,7 @@ Module DataUtils
                                     ' Rows must ascend by thickness, because the first row thicker
                                     ' than S ends the scan. Example: 3;2, 6;4 with S = 5 give 2.
                                     Do
-                                        lineTXT = oStreamReader.ReadLine.Trim
+                                        lineTXT = If(oStreamReader.ReadLine, "").Trim
                                         If Not lineTXT Is Nothing Then
                                             If lineTXT = "" Then
                                                 Exit Do
@@ -1148,6 +1152,7 @@ Module DataUtils
                 Loop Until lineTXT Is Nothing
 
                 oStreamReader.Close()
+                GetPanelPriceByThickness = True
             Catch ex As Exception
                 GetPanelPriceByThickness = False
             End Try
@@ -1192,7 +1197,7 @@ Module DataUtils
                                 Else
                                     cCover.UnitPrice = Val(strArrayPrice(1).Trim)
                                     Do
-                                        lineTXT = oStreamReader.ReadLine.Trim
+                                        lineTXT = If(oStreamReader.ReadLine, "").Trim
                                         If Not lineTXT Is Nothing Then
                                             If lineTXT = "" Then
                                                 Exit Do
@@ -1223,6 +1228,7 @@ Module DataUtils
                 Loop Until lineTXT Is Nothing
 
                 oStreamReader.Close()
+                GetCoverPriceByThickness = True
             Catch ex As Exception
                 GetCoverPriceByThickness = False
             End Try
@@ -1267,7 +1273,7 @@ Module DataUtils
                                 Else
                                     cBorder.UnitPrice = Val(strArrayPrice(1).Trim)
                                     Do
-                                        lineTXT = oStreamReader.ReadLine.Trim
+                                        lineTXT = If(oStreamReader.ReadLine, "").Trim
                                         If Not lineTXT Is Nothing Then
                                             If lineTXT = "" Then
                                                 Exit Do
@@ -1298,6 +1304,7 @@ Module DataUtils
                 Loop Until lineTXT Is Nothing
 
                 oStreamReader.Close()
+                GetBorderPriceByThickness = True
             Catch ex As Exception
                 GetBorderPriceByThickness = False
             End Try
@@ -1325,8 +1332,8 @@ Module DataUtils
         ' untouched. True is returned only after the whole file has been read without an
         ' exception.
         If My.Computer.FileSystem.FileExists(strMaterial) Then
+            Dim oStreamReader As System.IO.StreamReader = Nothing
             Try
-                Dim oStreamReader As System.IO.StreamReader
                 oStreamReader = New System.IO.StreamReader(strMaterial, System.Text.Encoding.Default)
 
                 Dim lineTXT As String
@@ -1348,7 +1355,7 @@ Module DataUtils
 
                             'Cerca la tipologia del materiale indicato
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     ' When no row matches, only a blank line stops this loop. A
                                     ' '[' or '#' line is split and compared like a type row, so
@@ -1440,6 +1447,8 @@ Module DataUtils
                             End If
                         End If
 
+                        If lineTXT Is Nothing Then Exit Do
+
                         'Estrae la Densità
                         If lineTXT.StartsWith("[DM]") Then
                             ' Density, unit of measure, discard and grain direction each take the
@@ -1527,7 +1536,7 @@ Module DataUtils
                         End If
 
                         'Estrae l'opzione di inserimento
-                        If lineTXT.StartsWith("[GrainDirection]") Then
+                        If lineTXT IsNot Nothing AndAlso lineTXT.StartsWith("[GrainDirection]") Then
                             lineTXT = oStreamReader.ReadLine
                             If Not lineTXT Is Nothing Then
                                 cPanel.GrainDirection = Val(lineTXT.Trim)
@@ -1541,6 +1550,7 @@ Module DataUtils
                 populatePanelInformations = True
             Catch ex As Exception
                 populatePanelInformations = False
+                If oStreamReader IsNot Nothing Then oStreamReader.Close()
             End Try
         End If
     End Function
@@ -1560,8 +1570,8 @@ Module DataUtils
         Dim strFolderMaterial As String = strFolder + "Materials\" + strMaterialCategory
         Dim strMaterial As String = strFolderMaterial & strMaterialFile & ".dat"
         If My.Computer.FileSystem.FileExists(strMaterial) Then
+            Dim oStreamReader As System.IO.StreamReader = Nothing
             Try
-                Dim oStreamReader As System.IO.StreamReader
                 oStreamReader = New System.IO.StreamReader(strMaterial, System.Text.Encoding.Default)
 
                 Dim lineTXT As String
@@ -1579,7 +1589,7 @@ Module DataUtils
 
                             'Cerca la tipologia del materiale indicato
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     ' Only a blank line ends the type search when no row matches,
                                     ' so the section after [Types] must be preceded by a blank
@@ -1593,7 +1603,7 @@ Module DataUtils
                                             If cPanel.MaterialType = S1tmp(0).Trim Then
                                                 Dim sPatternTexture As String
                                                 sPatternTexture = S1tmp(1).Trim
-                                                S1tmp = sPatternTexture.Split(sSeparator1, StringSplitOptions.None)
+                                                S1tmp = If(S1tmp.Length > 2, sPatternTexture + ";" + S1tmp(2), sPatternTexture).Split(sSeparator1, StringSplitOptions.None)
 
                                                 If S1tmp.Length = 2 Then
                                                     cPanel.Texture = S1tmp(0).Trim
@@ -1627,7 +1637,7 @@ Module DataUtils
                                 Else
                                     cPanel.UnitPrice = Val(strArrayPrice(1).Trim)
                                     Do
-                                        lineTXT = oStreamReader.ReadLine.Trim
+                                        lineTXT = If(oStreamReader.ReadLine, "").Trim
                                         If Not lineTXT Is Nothing Then
                                             If lineTXT = "" Then
                                                 Exit Do
@@ -1730,7 +1740,7 @@ Module DataUtils
                         End If
 
                         'Estrae l'opzione di inserimento
-                        If lineTXT.StartsWith("[GrainDirection]") Then
+                        If lineTXT IsNot Nothing AndAlso lineTXT.StartsWith("[GrainDirection]") Then
                             lineTXT = oStreamReader.ReadLine
                             If Not lineTXT Is Nothing Then
                                 cPanel.GrainDirection = Val(lineTXT.Trim)
@@ -1744,6 +1754,7 @@ Module DataUtils
                 populatePanelInformations = True
             Catch ex As Exception
                 populatePanelInformations = False
+                If oStreamReader IsNot Nothing Then oStreamReader.Close()
             End Try
         End If
     End Function
@@ -1759,8 +1770,8 @@ Module DataUtils
         Dim strFolderMaterial As String = strFolder + "Curved\" + strMaterialCategory
         Dim strMaterial As String = strFolderMaterial & strMaterialFile & ".dat"
         If My.Computer.FileSystem.FileExists(strMaterial) Then
+            Dim oStreamReader As System.IO.StreamReader = Nothing
             Try
-                Dim oStreamReader As System.IO.StreamReader
                 oStreamReader = New System.IO.StreamReader(strMaterial, System.Text.Encoding.Default)
 
                 Dim lineTXT As String
@@ -1778,7 +1789,7 @@ Module DataUtils
 
                             'Cerca la tipologia del materiale indicato
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT = "" Then
                                         Exit Do
@@ -1789,7 +1800,7 @@ Module DataUtils
                                             If cPanel.MaterialType = S1tmp(0).Trim Then
                                                 Dim sPatternTexture As String
                                                 sPatternTexture = S1tmp(1).Trim
-                                                S1tmp = sPatternTexture.Split(sSeparator1, StringSplitOptions.None)
+                                                S1tmp = If(S1tmp.Length > 2, sPatternTexture + ";" + S1tmp(2), sPatternTexture).Split(sSeparator1, StringSplitOptions.None)
 
                                                 If S1tmp.Length = 2 Then
                                                     cPanel.Texture = S1tmp(0).Trim
@@ -1823,7 +1834,7 @@ Module DataUtils
                                 Else
                                     cPanel.UnitPrice = Val(strArrayPrice(1).Trim)
                                     Do
-                                        lineTXT = oStreamReader.ReadLine.Trim
+                                        lineTXT = If(oStreamReader.ReadLine, "").Trim
                                         If Not lineTXT Is Nothing Then
                                             If lineTXT = "" Then
                                                 Exit Do
@@ -1924,7 +1935,7 @@ Module DataUtils
                         End If
 
                         'Estrae l'opzione di inserimento
-                        If lineTXT.StartsWith("[GrainDirection]") Then
+                        If lineTXT IsNot Nothing AndAlso lineTXT.StartsWith("[GrainDirection]") Then
                             lineTXT = oStreamReader.ReadLine
                             If Not lineTXT Is Nothing Then
                                 cPanel.GrainDirection = Val(lineTXT.Trim)
@@ -1938,6 +1949,7 @@ Module DataUtils
                 populatePanelInformations = True
             Catch ex As Exception
                 populatePanelInformations = False
+                If oStreamReader IsNot Nothing Then oStreamReader.Close()
             End Try
         End If
     End Function
@@ -1953,8 +1965,8 @@ Module DataUtils
         Dim strFolderMaterial As String = strFolder + "Covers\" + strMaterialCategory
         Dim strMaterial As String = strFolderMaterial & strMaterialFile & ".dat"
         If My.Computer.FileSystem.FileExists(strMaterial) Then
+            Dim oStreamReader As System.IO.StreamReader = Nothing
             Try
-                Dim oStreamReader As System.IO.StreamReader
                 oStreamReader = New System.IO.StreamReader(strMaterial, System.Text.Encoding.Default)
 
                 Dim lineTXT As String
@@ -1968,7 +1980,7 @@ Module DataUtils
                         If lineTXT.StartsWith("[Types]") Then
                             'Cerca la tipologia del materiale indicato
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT = "" Then
                                         Exit Do
@@ -2009,7 +2021,7 @@ Module DataUtils
                             ' 1;4, 2;5 with Thickness 1.5 give 4; written as 1;4, 0;3 they give 3.
                             ' If no row qualifies, UnitPrice keeps its earlier value.
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT = "" Then
                                         Exit Do
@@ -2088,6 +2100,7 @@ Module DataUtils
                 populateCoverInformations = True
             Catch ex As Exception
                 populateCoverInformations = False
+                If oStreamReader IsNot Nothing Then oStreamReader.Close()
             End Try
         End If
     End Function
@@ -2103,8 +2116,8 @@ Module DataUtils
         Dim strFolderMaterial As String = strFolder + "Borders\" + strMaterialCategory
         Dim strMaterial As String = strFolderMaterial & strMaterialFile & ".dat"
         If My.Computer.FileSystem.FileExists(strMaterial) Then
+            Dim oStreamReader As System.IO.StreamReader = Nothing
             Try
-                Dim oStreamReader As System.IO.StreamReader
                 oStreamReader = New System.IO.StreamReader(strMaterial, System.Text.Encoding.Default)
 
                 Dim lineTXT As String
@@ -2118,7 +2131,7 @@ Module DataUtils
                         If lineTXT.StartsWith("[Types]") Then
                             'Cerca la tipologia del materiale indicato
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT = "" Then
                                         Exit Do
@@ -2151,7 +2164,7 @@ Module DataUtils
                             ' The last two-field row whose thickness is <= Thickness wins, and no
                             ' early stop is made. Example: 0;2, 1;3 with Thickness 0.5 give 2.
                             Do
-                                lineTXT = oStreamReader.ReadLine.Trim
+                                lineTXT = If(oStreamReader.ReadLine, "").Trim
                                 If Not lineTXT Is Nothing Then
                                     If lineTXT = "" Then
                                         Exit Do
@@ -2226,6 +2239,7 @@ Module DataUtils
                 populateBorderInformations = True
             Catch ex As Exception
                 populateBorderInformations = False
+                If oStreamReader IsNot Nothing Then oStreamReader.Close()
             End Try
         End If
     End Function
