@@ -324,7 +324,7 @@ Public Class ElementDefinition
                             If cElement.m_iHoleType = 1 Or cElement.m_iHoleType = 3 Then
                                 cElement.m_dLenInc = objHoleVariable.Variable(DordaTra.EyeVariableComponentVariables.triNumber, 24).value
                             End If
-                            If cElement.m_iHoleType > 2 Then
+                            If cElement.m_iHoleType >= 2 Then
                                 cElement.m_dAngInc = objHoleVariable.Variable(DordaTra.EyeVariableComponentVariables.triNumber, 25).value
                             End If
                         End If
@@ -757,13 +757,11 @@ EndMethod:
                                             bIsANotSamePlane = True
                                         End If
 
-                                        ' Exit For here leaves the loop over faces of cZBodyToFix,
-                                        ' not just the Select. The scan stops at the first
-                                        ' matching plane face, and iTotPlaneFace then counts plane
-                                        ' faces up to and including that one.
+                                        ' Each matching plane face is counted, and the scan goes
+                                        ' on over all faces of cZBodyToFix, so iTotPlaneFace
+                                        ' counts every plane face.
                                         If Not bIsANotSamePlane Then
                                             iTotFacesChecked += 1
-                                            Exit For
                                         End If
 
                                 End Select
