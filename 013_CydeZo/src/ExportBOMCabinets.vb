@@ -126,8 +126,8 @@ Public Class ExportBOMCabinets
 
     ''' <summary>
     ''' Writes the BOM into a copy of the seed workbook when one exists, otherwise into a new
-    ''' workbook whose format follows the chosen extension. Save errors are shown to the user;
-    ''' anything else is dropped silently.
+    ''' workbook whose format follows the chosen extension. Errors are shown to the user, except
+    ''' a seed that fails to load, which is dropped silently.
     ''' </summary>
     Private Sub SaveBOMAsExcel(strXSLFile As String, cMainNode As UltraTreeNode)
         Try
@@ -160,22 +160,22 @@ Public Class ExportBOMCabinets
                     Select Case (cWorkBook.CurrentFormat)
                         Case WorkbookFormat.Excel2007
                             'Deve essere salvato in formato xlsx
-                            If strRequestedExcelFileExt.ToUpper <> "xlsx" Then
-                                strXSLFile = strXSLFile.Replace(strRequestedExcelFileExt, ".xlsx")
+                            If strRequestedExcelFileExt.ToLower <> ".xlsx" Then
+                                strXSLFile = IO.Path.ChangeExtension(strXSLFile, ".xlsx")
                             End If
 
                         Case WorkbookFormat.Excel2007MacroEnabled
 
                             'Deve essere salvato in formato xlsm
-                            If strRequestedExcelFileExt.ToUpper <> "xlsm" Then
-                                strXSLFile = strXSLFile.Replace(strRequestedExcelFileExt, ".xlsm")
+                            If strRequestedExcelFileExt.ToLower <> ".xlsm" Then
+                                strXSLFile = IO.Path.ChangeExtension(strXSLFile, ".xlsm")
                             End If
 
                         Case WorkbookFormat.Excel97To2003
 
                             'Deve essere salvato in formato xls
-                            If strRequestedExcelFileExt.ToUpper <> "xls" Then
-                                strXSLFile = strXSLFile.Replace(strRequestedExcelFileExt, ".xls")
+                            If strRequestedExcelFileExt.ToLower <> ".xls" Then
+                                strXSLFile = IO.Path.ChangeExtension(strXSLFile, ".xls")
                             End If
                     End Select
 
@@ -208,7 +208,7 @@ Public Class ExportBOMCabinets
 
                 If cWorkBookToUse Is Nothing = False Then
 
-                    cWorkBookToUse.CellReferenceMode = CellReferenceMode.A1
+                    cWorkBookToUse.CellReferenceMode = CellReferenceMode.R1C1
 
                     'trova la sheet
                     Dim cWorkSheet As Worksheet = Nothing
@@ -229,6 +229,7 @@ Public Class ExportBOMCabinets
                     ' sheet was filled without an escaping exception.
                     If SaveBOMCabinetsAsExcel(cWorkSheet, cMainNode) Then
                         'Salva se il WS è stato riempito
+                        cWorkBookToUse.CellReferenceMode = CellReferenceMode.A1
                         cWorkBookToUse.Save(strXSLFile)
                         System.Diagnostics.Process.Start(strXSLFile)
                     End If
@@ -237,7 +238,8 @@ Public Class ExportBOMCabinets
                 MessageBox.Show("Error Saving the MSExcelFile:" & vbCrLf & ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch ex As Exception
-            'Non tratta gli errori e continua
+            'Segnala l'errore
+            MessageBox.Show("Error Saving the MSExcelFile:" & vbCrLf & ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 
@@ -336,9 +338,17 @@ Public Class ExportBOMCabinets
                                 iCurrentCabRow = iRow
                             Else
                                 ' A PROActive component always takes two rows, the component
-                                ' and its service line, so the end of the range moves by two.
+                                ' and its service line. Its Total already includes its own
+                                ' quantity, so its TotalCab cell repeats that Total.
+                                iDirectionRow = iRow + 1
                                 SetEXCELPROActiveData(cWorkSheet, cSubNode, iCol, iRow)
-                                iCurrentCabRow = iCurrentCabRow + 2                      'xchè devo andare a leggere tutta la somma dei componenti del gruppo
+                                iCurrentCabRow = iRow
+                                Try
+                                    cWorkSheet.Rows(iDirectionRow - 1).Cells(iCol + m_iCol_TotalCab).ApplyFormula("=R" & iDirectionRow & "C" & iCol + m_iCol_Total + 1)
+                                Catch ex As Exception
+
+                                End Try
+                                Continue For
                             End If
                             ' Any error while applying the formula is swallowed, so the
                             ' remaining cabinets are still written.
@@ -395,7 +405,7 @@ Public Class ExportBOMCabinets
 
                         If IRange < iRow Then strTotFormula = strTotFormula & "+"
                     Next
-                    strTotFormula = strTotFormula & ") * R" & iDirectionRow & "C" & iCol + m_iCol_Qty + 1
+                    strTotFormula = strTotFormula & ")"
                     cWorkSheet.Rows(iDirectionRow - 1).Cells(iCol + m_iCol_TotalCab).ApplyFormula(strTotFormula)
                 Catch ex As Exception
 
@@ -1396,8 +1406,8 @@ Public Class ExportBOMCabinets
                 Dim strAreaFormula = "=" & "(R" & iDirectionRow & "C" & iStartCol + m_iCol_L + 1.ToString() & "*" & " R" & iDirectionRow & "C" & iStartCol + m_iCol_H + 1.ToString() & ")/1000000 "
                 cWorkSheet.Rows(iRow).Cells(iStartCol + m_iCol_Area).ApplyFormula(strAreaFormula)
 
-                ' Here the row total is Area × Price plus both border costs.
-                Dim strTOTFormula As String = "=" & "(R" & iDirectionRow & "C" & iStartCol + m_iCol_Area + 1.ToString() & "*" & " R" & iDirectionRow & "C" & iStartCol + +m_iCol_Price + 1.ToString() & ")" & " + R" & iDirectionRow & "C" & iStartCol + m_iCol_BorderPrice1 + 1.ToString() & "+ R" & iDirectionRow & "C" & iStartCol + m_iCol_BorderPrice2 + 1.ToString()
+                ' Here the row total is Area × Price plus both border costs, times the quantity.
+                Dim strTOTFormula As String = "=" & "((R" & iDirectionRow & "C" & iStartCol + m_iCol_Area + 1.ToString() & "*" & " R" & iDirectionRow & "C" & iStartCol + +m_iCol_Price + 1.ToString() & ")" & " + R" & iDirectionRow & "C" & iStartCol + m_iCol_BorderPrice1 + 1.ToString() & "+ R" & iDirectionRow & "C" & iStartCol + m_iCol_BorderPrice2 + 1.ToString() & ") * R" & iDirectionRow & "C" & iStartCol + m_iCol_Qty + 1.ToString()
                 cWorkSheet.Rows(iRow).Cells(iStartCol + m_iCol_Total).ApplyFormula(strTOTFormula)
 
 
@@ -1479,9 +1489,9 @@ Public Class ExportBOMCabinets
 
                 Dim iDirectionRow As String = iRow + Val(1.ToString())
 
-                ' Total = L × H / 1000000 × Price. No Area cell and no border cost cells are
-                ' written for curved panels.
-                Dim strTOTFormula As String = "=" & "(R" & iDirectionRow & "C" & iStartCol + m_iCol_L + 1.ToString() & "*" & " R" & iDirectionRow & "C" & iStartCol + m_iCol_H + 1.ToString() & ")/1000000" & " * R" & iDirectionRow & "C" & iStartCol + +m_iCol_Price + 1.ToString()
+                ' Total = L × H / 1000000 × Price × Qty. No Area cell and no border cost cells
+                ' are written for curved panels.
+                Dim strTOTFormula As String = "=" & "(R" & iDirectionRow & "C" & iStartCol + m_iCol_L + 1.ToString() & "*" & " R" & iDirectionRow & "C" & iStartCol + m_iCol_H + 1.ToString() & ")/1000000" & " * R" & iDirectionRow & "C" & iStartCol + +m_iCol_Price + 1.ToString() & " * R" & iDirectionRow & "C" & iStartCol + m_iCol_Qty + 1.ToString()
                 cWorkSheet.Rows(iRow).Cells(iStartCol + m_iCol_Total).ApplyFormula(strTOTFormula)
 
 
@@ -1770,13 +1780,13 @@ Public Class ExportBOMCabinets
                 Dim cWorbook As Workbook = Nothing
                 Try
                     ' FileShare.ReadWrite lets a list be read while it is open in Excel.
-                    Dim fStream As New FileStream(strFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    cWorbook = Workbook.Load(fStream)
-                    fStream.Close()
+                    Using fStream As New FileStream(strFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                        cWorbook = Workbook.Load(fStream)
+                    End Using
+                    m_cWorkSheetHWPrices = cWorbook.Worksheets(0)
                 Catch ex As Exception
 
                 End Try
-                m_cWorkSheetHWPrices = cWorbook.Worksheets(0)
             End If
         End If
 
@@ -1792,13 +1802,13 @@ Public Class ExportBOMCabinets
             If File.Exists(strFilePanels) Then
                 Dim cWorbook As Workbook = Nothing
                 Try
-                    Dim fStream As New FileStream(strFilePanels, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    cWorbook = Workbook.Load(fStream)
-                    fStream.Close()
+                    Using fStream As New FileStream(strFilePanels, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                        cWorbook = Workbook.Load(fStream)
+                    End Using
+                    m_cWorkSheetMaterialPrices = cWorbook.Worksheets(0)
                 Catch ex As Exception
 
                 End Try
-                m_cWorkSheetMaterialPrices = cWorbook.Worksheets(0)
             End If
         End If
     End Sub
