@@ -130,17 +130,17 @@ Public Class ExportCabinetList
                             ' extension is switched to match it, so the file saved and opened
                             ' below can carry a different extension from the one picked in the
                             ' dialog.
-                            If Path.GetExtension(strXSLFile).ToUpper <> "xlsx" Then
-                                strXSLFile = strXSLFile.Replace(Path.GetExtension(strXSLFile), ".xlsx")
+                            If Path.GetExtension(strXSLFile).ToLower <> ".xlsx" Then
+                                strXSLFile = Path.ChangeExtension(strXSLFile, ".xlsx")
                             End If
                         Case Infragistics.Documents.Excel.WorkbookFormat.Excel2007MacroEnabled
-                            If Path.GetExtension(strXSLFile).ToUpper <> "xlsm" Then
-                                strXSLFile = strXSLFile.Replace(Path.GetExtension(strXSLFile), ".xlsm")
+                            If Path.GetExtension(strXSLFile).ToLower <> ".xlsm" Then
+                                strXSLFile = Path.ChangeExtension(strXSLFile, ".xlsm")
                             End If
 
                         Case Infragistics.Documents.Excel.WorkbookFormat.Excel97To2003
-                            If Path.GetExtension(strXSLFile).ToUpper <> "xls" Then
-                                strXSLFile = strXSLFile.Replace(Path.GetExtension(strXSLFile), ".xls")
+                            If Path.GetExtension(strXSLFile).ToLower <> ".xls" Then
+                                strXSLFile = Path.ChangeExtension(strXSLFile, ".xls")
                             End If
                     End Select
 
@@ -203,9 +203,8 @@ Public Class ExportCabinetList
 
             Catch ex As Exception
 
-                ' Only failures while building or saving reach the user; a missing cabinet folder
-                ' or other failure before this Try ends in the empty outer Catch without a
-                ' message.
+                ' Failures while building or saving are reported here; a missing cabinet folder
+                ' or other failure before this Try is reported by the outer Catch.
                 MessageBox.Show("Error Saving the MSExcelFile:" & vbCrLf & ex.Message,
                                 "Jalsario",
                                 MessageBoxButtons.OK,
@@ -214,6 +213,10 @@ Public Class ExportCabinetList
             End Try
 
         Catch ex As Exception
+            MessageBox.Show("Error exporting the cabinet list:" & vbCrLf & ex.Message,
+                            "Jalsario",
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -279,7 +282,10 @@ Public Class ExportCabinetList
             Return True
 
         Catch ex As Exception
-
+            MessageBox.Show("Error filling the MSExcel sheet:" & vbCrLf & ex.Message,
+                            "Jalsario",
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Error)
         End Try
 
     End Function
@@ -415,8 +421,12 @@ Public Class ExportCabinetList
                         If strImageFilePath <> "" Then
 
                             ''Load the Image
-                            Dim fs As System.IO.FileStream = New System.IO.FileStream(strImageFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                            Dim img As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                            Dim img As System.Drawing.Image
+                            Using fs As System.IO.FileStream = New System.IO.FileStream(strImageFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                                Using imgFile As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                                    img = New System.Drawing.Bitmap(imgFile)
+                                End Using
+                            End Using
 
                             Dim pic As WorksheetImage = New WorksheetImage(img)
                             ' The picture sits in the column right of the values, anchored from
@@ -519,8 +529,12 @@ Public Class ExportCabinetList
                         If strImageFilePath <> "" Then
 
 
-                            Dim fs As System.IO.FileStream = New System.IO.FileStream(strImageFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                            Dim img As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                            Dim img As System.Drawing.Image
+                            Using fs As System.IO.FileStream = New System.IO.FileStream(strImageFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                                Using imgFile As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                                    img = New System.Drawing.Bitmap(imgFile)
+                                End Using
+                            End Using
 
                             Dim pic As WorksheetImage = New WorksheetImage(img)
                             Dim startCell As WorksheetCell = cWorkSheet.Rows(iRow + 0).Cells(iStartCol + 2)
