@@ -114,7 +114,7 @@ Public Class ExportCoversList
     ''' <summary>
     ''' Builds the workbook from the first SeedCoversList.* file in the cabinet folder, or from a
     ''' blank workbook when there is none or it fails to load. The seed's format decides the saved
-    ''' extension. Any error outside the inner handlers is swallowed without a message.
+    ''' extension. Any error outside the inner handlers is shown in a message.
     ''' </summary>
     Private Sub ExportBOMCovers(ByVal strXSLFile As String, ByVal cMainNode As UltraTreeNode)
 
@@ -148,19 +148,19 @@ Public Class ExportCoversList
 
                         Case WorkbookFormat.Excel2007
                             ' verifica se l'estensione è corretta
-                            If ext.ToUpper <> "xlsx" Then
-                                strXSLFile = strXSLFile.Replace(ext, ".xlsx")
+                            If ext.ToLower <> ".xlsx" Then
+                                strXSLFile = Path.ChangeExtension(strXSLFile, ".xlsx")
                             End If
 
                         Case WorkbookFormat.Excel2007MacroEnabled
                             ' verifica se l'estensione è corretta
-                            If ext.ToUpper <> "xlsm" Then
-                                strXSLFile = strXSLFile.Replace(ext, ".xlsm")
+                            If ext.ToLower <> ".xlsm" Then
+                                strXSLFile = Path.ChangeExtension(strXSLFile, ".xlsm")
                             End If
                         Case WorkbookFormat.Excel97To2003
                             ' verifica se l'estensione è corretta
-                            If ext.ToUpper <> "xls" Then
-                                strXSLFile = strXSLFile.Replace(ext, ".xls")
+                            If ext.ToLower <> ".xls" Then
+                                strXSLFile = Path.ChangeExtension(strXSLFile, ".xls")
                             End If
                     End Select
 
@@ -218,7 +218,7 @@ Public Class ExportCoversList
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show("Error exporting the covers list:" + vbCrLf + ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -332,6 +332,7 @@ Public Class ExportCoversList
             Return True
 
         Catch ex As Exception
+            MessageBox.Show("Error filling the covers list:" + vbCrLf + ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Function
@@ -973,14 +974,15 @@ Public Class ExportCoversList
                 Try
                     ' ReadWrite sharing lets the list be read while it is open in Excel; the
                     ' stream is closed right after loading, and only the first sheet is used.
-                    Dim fs As New FileStream(strFolder + "MaterialCList.xlsx", FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    cWorkBook = Workbook.Load(fs)
-                    fs.Close()
+                    Using fs As New FileStream(strFolder + "MaterialCList.xlsx", FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                        cWorkBook = Workbook.Load(fs)
+                        fs.Close()
+                    End Using
                 Catch ex As Exception
 
                 End Try
 
-                m_cWorkSheetMaterialPrices = cWorkBook.Worksheets(0)
+                If Not cWorkBook Is Nothing Then m_cWorkSheetMaterialPrices = cWorkBook.Worksheets(0)
 
             End If
         End If
