@@ -95,11 +95,11 @@ Public Class ExportHWElements
                     ' whatever the user typed in the dialog.
                     Select Case cSeedBOMWorkbook.CurrentFormat
                         Case Excel.WorkbookFormat.Excel2007 'xlsx
-                            If strExtExcelFile.ToUpper <> "xlsx" Then strXSLFile = strXSLFile.Replace(strExtExcelFile, ".xlsx")
+                            If strExtExcelFile.ToLower <> ".xlsx" Then strXSLFile = System.IO.Path.ChangeExtension(strXSLFile, ".xlsx")
                         Case Excel.WorkbookFormat.Excel2007MacroEnabled 'xlsm
-                            If strExtExcelFile.ToUpper <> "xlsm" Then strXSLFile = strXSLFile.Replace(strExtExcelFile, ".xlsm")
+                            If strExtExcelFile.ToLower <> ".xlsm" Then strXSLFile = System.IO.Path.ChangeExtension(strXSLFile, ".xlsm")
                         Case Excel.WorkbookFormat.Excel97To2003 'xls
-                            If strExtExcelFile.ToUpper <> "xls" Then strXSLFile = strXSLFile.Replace(strExtExcelFile, ".xls")
+                            If strExtExcelFile.ToLower <> ".xls" Then strXSLFile = System.IO.Path.ChangeExtension(strXSLFile, ".xls")
                     End Select
                 Catch ex As Exception
                     ' An unreadable seed falls through to a blank workbook.
@@ -127,7 +127,7 @@ Public Class ExportHWElements
                     cWorkBook = cSeedBOMWorkbook
                 End If
                 If Not cWorkBook Is Nothing Then
-                    cWorkBook.CellReferenceMode = Excel.CellReferenceMode.A1
+                    cWorkBook.CellReferenceMode = Excel.CellReferenceMode.R1C1
                     Dim cExcelSheetHW As Excel.Worksheet = Nothing
                     ' The hardware sheet is matched by name without regard to case, and added if
                     ' the template lacks it.
@@ -146,6 +146,7 @@ Public Class ExportHWElements
                     ' The workbook is saved and opened only on success. ExportHWComponents returns
                     ' False when anything in it throws.
                     If bOK Then
+                        cWorkBook.CellReferenceMode = Excel.CellReferenceMode.A1
                         cWorkBook.Save(strXSLFile)
                         ' Opens the saved file in the program the shell has associated with its
                         ' extension.
@@ -157,6 +158,7 @@ Public Class ExportHWElements
                 MessageBox.Show("Error Saving the MSExcelFile:" & vbCrLf & ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch ex As Exception
+            MessageBox.Show("Error Exporting the MSExcelFile:" & vbCrLf & ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -245,11 +247,13 @@ Public Class ExportHWElements
             Catch ex As Exception
             End Try
 
-            Cursor.Current = Cursors.WaitCursor
+            Cursor.Current = Cursors.Default
             ' Returns True even if writing the total row failed.
             Return True
         Catch ex As Exception
-
+            Cursor.Current = Cursors.Default
+            MessageBox.Show("Error Exporting the Hardware list:" & vbCrLf & ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         End Try
     End Function
 
@@ -616,8 +620,12 @@ Public Class ExportHWElements
                 cWorkSheet.Rows(iRow).Height = 900
                 Dim strImage As String = m_cExportImage.ExportImageOfElement(cHWList.Item(i).HWElement, 600, 500, False)
                 If strImage <> "" Then
-                    Dim fs As New FileStream(strImage, FileMode.Open, System.IO.FileAccess.Read)
-                    Dim image As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                    Dim image As System.Drawing.Image
+                    Using fs As New FileStream(strImage, FileMode.Open, System.IO.FileAccess.Read)
+                        Using imgFile As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                            image = New System.Drawing.Bitmap(imgFile)
+                        End Using
+                    End Using
                     Dim imgWorksheet As Excel.WorksheetImage = New Excel.WorksheetImage(image)
                     Dim celPicture As Excel.WorksheetCell = cWorkSheet.Rows(iRow).Cells(iStartCol + m_iCol_Image)
                     Dim celPictureEnd As Excel.WorksheetCell = cWorkSheet.Rows(iRow).Cells(iStartCol + m_iCol_Image)
@@ -686,9 +694,9 @@ Public Class ExportHWElements
                 Try
                     ' FileShare.ReadWrite allows reading the list while it is open elsewhere. Only
                     ' the first worksheet is used.
-                    Dim fs As New FileStream(strLibDir + "HWCList.xlsx", FileMode.Open, System.IO.FileAccess.Read, FileShare.ReadWrite)
-                    cWorkBook = Excel.Workbook.Load(fs)
-                    fs.Close()
+                    Using fs As New FileStream(strLibDir + "HWCList.xlsx", FileMode.Open, System.IO.FileAccess.Read, FileShare.ReadWrite)
+                        cWorkBook = Excel.Workbook.Load(fs)
+                    End Using
                 Catch ex As Exception
 
                 End Try
@@ -796,36 +804,37 @@ Public Class ExportHWElements
             Dim strPath As String
             strPath = strFolder + strFile
             ' Overwrites any existing file. Encoding.UTF8 writes a byte order mark at the start.
-            Dim oFs As New StreamWriter(strPath, False, System.Text.Encoding.UTF8)
-            For i = 0 To cHWList.Count - 1
-                Dim cData As HWData = cHWList(i)
-                Dim cIZSubElm As IZElement = cData.HWElement
-                Dim cIZCPM As IZCustomPropMgr = cIZSubElm(True)
-                Dim strIndeks As String = ""
-                Dim strOpis As String = cData.Description
-                Dim iIlosc As Integer = cData.Quantity
-                Dim strJM As String = ""
-                Dim strKategoria As String = ""
-                ' Missing properties leave their field empty without stopping the line.
-                Try
-                    strIndeks = cIZCPM.GetValueByName("INDEKS")
-                Catch ex As Exception
+            Using oFs As New StreamWriter(strPath, False, System.Text.Encoding.UTF8)
+                For i = 0 To cHWList.Count - 1
+                    Dim cData As HWData = cHWList(i)
+                    Dim cIZSubElm As IZElement = cData.HWElement
+                    Dim cIZCPM As IZCustomPropMgr = cIZSubElm(True)
+                    Dim strIndeks As String = ""
+                    Dim strOpis As String = cData.Description
+                    Dim iIlosc As Integer = cData.Quantity
+                    Dim strJM As String = ""
+                    Dim strKategoria As String = ""
+                    ' Missing properties leave their field empty without stopping the line.
+                    Try
+                        strIndeks = cIZCPM.GetValueByName("INDEKS")
+                    Catch ex As Exception
 
-                End Try
-                Try
-                    strJM = cIZCPM.GetValueByName("JM")
-                Catch ex As Exception
+                    End Try
+                    Try
+                        strJM = cIZCPM.GetValueByName("JM")
+                    Catch ex As Exception
 
-                End Try
-                Try
-                    strKategoria = cIZCPM.GetValueByName("GRUPA")
-                Catch ex As Exception
+                    End Try
+                    Try
+                        strKategoria = cIZCPM.GetValueByName("GRUPA")
+                    Catch ex As Exception
 
-                End Try
-                oFs.WriteLine(strIndeks & ";" & strOpis & ";" & iIlosc & ";" & strJM & ";" & strKategoria)
-            Next
-            oFs.Flush()
-            oFs.Close()
+                    End Try
+                    oFs.WriteLine(strIndeks & ";" & strOpis & ";" & iIlosc & ";" & strJM & ";" & strKategoria)
+                Next
+                oFs.Flush()
+                oFs.Close()
+            End Using
 
 
         Catch ex As Exception
