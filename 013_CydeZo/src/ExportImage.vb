@@ -18,12 +18,14 @@ Public Class ExportImage
 
         Me.m_cIZBase = cIZBase
         m_iAllIds = Nothing
-        Dim cIZSceneActiveDoc As IZSceneDoc = m_cIZBase.ActiveDoc
-        Dim cIZElem As IZElement = cIZSceneActiveDoc.GetFirstChild()
-        While Not cIZElem Is Nothing
-            EvaluateElement(cIZElem, m_iAllIds)
-            cIZElem = cIZSceneActiveDoc.GetNextChild()
-        End While
+        If (m_cIZBase.ActiveDoc.Type = eZDocType.Z_SCENE) Then
+            Dim cIZSceneActiveDoc As IZSceneDoc = m_cIZBase.ActiveDoc
+            Dim cIZElem As IZElement = cIZSceneActiveDoc.GetFirstChild()
+            While Not cIZElem Is Nothing
+                EvaluateElement(cIZElem, m_iAllIds)
+                cIZElem = cIZSceneActiveDoc.GetNextChild()
+            End While
+        End If
     End Sub
     Private Function ResizeImage(ByVal percorsoImmagine As String, ByVal destinationX As Integer, ByVal destinationY As Integer) As Boolean
 
@@ -230,7 +232,7 @@ Public Class ExportImage
             Exit Function
         End Try
 
-        ExportImageOfSelection = True
+        ExportImageOfSelection = ""
 
     End Function
     Public Function ExportImageOfElement(ByVal cIZElement As IZElement, ByVal iH As Integer, ByVal iW As Integer, ByVal bIsCabinet As Boolean) As String
