@@ -25,9 +25,10 @@ Friend Module HighDpiHelper
     ''' <param name="Xscale">representing the current X axis DPI scale</param>
     ''' <param name="Yscale">representing the current Y axis DPI scale</param>
     Public Sub GetCurrentDpiScale(container As Control, ByRef Xscale As Single, ByRef Yscale As Single)
-        Dim gr As Graphics = container.CreateGraphics
-        Xscale = gr.DpiX / 96F
-        Yscale = gr.DpiY / 96F
+        Using gr As Graphics = container.CreateGraphics
+            Xscale = gr.DpiX / 96F
+            Yscale = gr.DpiY / 96F
+        End Using
     End Sub
 
     ''' <summary>
