@@ -38,6 +38,7 @@ Public Class MarkElements
     Private m_cProgressBas As Infragistics.Win.UltraWinProgressBar.UltraProgressBar
 
     Private m_cElemDefinitions As ArrayList
+    Private m_cNumberedParents As ArrayList
 
     Private m_cIZBaseApp As ValvaVik.IZBaseApp
 
@@ -92,7 +93,7 @@ Public Class MarkElements
 
     ''' <summary>
     ''' Pass one writes cabinet IDs and part IDs; pass two writes the shared codes for equal parts.
-    ''' Returns False when the node is Nothing or the dialog is cancelled.
+    ''' Returns False when the node is Nothing, the dialog is cancelled or a pass fails; True otherwise.
     ''' </summary>
     Public Function StartMarkElements(ByVal cNodeMain As Infragistics.Win.UltraWinTree.UltraTreeNode, ByVal bMarkAllElements As Boolean) As Boolean
         If cNodeMain Is Nothing Then Return False
@@ -109,7 +110,10 @@ Public Class MarkElements
 
         ' A cancelled dialog leaves the model untouched, since nothing is read or written before
         ' this point.
-        If frmDlgCounter.Accepted = False Then Return False
+        If frmDlgCounter.Accepted = False Then
+            frmDlgCounter.Dispose()
+            Return False
+        End If
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -144,9 +148,12 @@ Public Class MarkElements
         m_bOKEIDSetCabinetPartNumber = frmDlgCounter.ToggleSetCabPN.Checked
 
         m_bGARDENIAContinueNumbering = frmDlgCounter.ToggleAlwaysCount.Checked
+        frmDlgCounter.Dispose()
+        m_cNumberedParents = New ArrayList
 
         m_NodeToElaborate = 0
         Dim bStopUpdate As Boolean = False
+        Dim bSucceeded As Boolean = True
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -211,17 +218,19 @@ Public Class MarkElements
                 m_cElemDefinitions.Clear()
                 Cursor.Current = Cursors.WaitCursor
             Catch ex As Exception
-
+                bSucceeded = False
+                MessageBox.Show(ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
-            ' Any exception in either pass ends the remaining work without a message, but the
-            ' progress window is still closed.
+            ' Any exception in either pass ends the remaining work and is shown in a message, and
+            ' the progress window is still closed.
             frmProgress.Close()
             frmProgress.Dispose()
         End If
 
         Cursor.Current = Cursors.Default
 
+        Return bSucceeded
     End Function
     ''' <summary>
     ''' Counts, for the progress bar, the cabinets that will get an ID and the compound parts.
@@ -549,7 +558,8 @@ Public Class MarkElements
                             Catch ex As Exception
                             End Try
 
-                            If iTsid > 0 Then
+                            If iTsid > 0 AndAlso Not m_cNumberedParents.Contains(iTsid) Then
+                                m_cNumberedParents.Add(iTsid)
                                 Dim cIZParent As ValvaVik.IZElement
 
                                 If m_bSetCabinetName Then
@@ -868,6 +878,8 @@ Public Class MarkElements
             sStreamOutput.Close()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not sStreamOutput Is Nothing Then sStreamOutput.Close()
         End Try
 
     End Sub
