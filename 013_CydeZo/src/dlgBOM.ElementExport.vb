@@ -119,7 +119,9 @@ Partial Public Class dlgBOM
                     ' an empty right-hand side.
                     cStreamWriter.WriteLine(sKey + " = " & varValue)
                     If (sKey = "GARDENIA_PRICE") Then
-                        strGARDENIA_PRICE_FromCustomData = varValue.ToString()
+                        If (varValue IsNot Nothing) Then
+                            strGARDENIA_PRICE_FromCustomData = varValue.ToString()
+                        End If
                     End If
                 End If
             Next i
@@ -224,10 +226,12 @@ Partial Public Class dlgBOM
                 ' so a later row with the same part number overwrites an earlier price.
                 If (strReadPN.Trim().ToUpper() = strPN.Trim().ToUpper()) Then
                     Dim sPrice = m_cWorkSheetHWPrices.Rows(iRowIndex).Cells(i + 1).Value()
-                    strHWPrice = sPrice.ToString().Replace(",", ".")
+                    If (sPrice IsNot Nothing) Then
+                        strHWPrice = sPrice.ToString().Replace(",", ".")
+                    End If
                 End If
                 If (iRowCount > 5000) Then
-                    Exit Function
+                    Exit While
                 End If
 
                 iRowIndex += 1
