@@ -172,7 +172,7 @@ Partial Public Class ExportToQCAM
                             cStreamWriter.Write("Cerchio" & i + 1 & "|")
                             cStreamWriter.Write(FormatNumber((vsP1.X + vsP3.X) / 2, lPrec, TriState.True, TriState.False, TriState.False).Replace(",", ".") & "|")
                             cStreamWriter.Write(FormatNumber((vsP2.Y + vsP3.Y) / 2, lPrec, TriState.True, TriState.False, TriState.False).Replace(",", ".") & "|")
-                            cStreamWriter.Write(FormatNumber((vsP2.Z + vsP2.Z) / 2, lPrec, TriState.True, TriState.False, TriState.False).Replace(",", ".") & "|")
+                            cStreamWriter.Write(FormatNumber((vsP1.Z + vsP3.Z) / 2, lPrec, TriState.True, TriState.False, TriState.False).Replace(",", ".") & "|")
                             cStreamWriter.Write(FormatNumber(dblRadius, lPrec, TriState.True, TriState.False, TriState.False).Replace(",", "."))
                             cStreamWriter.WriteLine()
                         End If
@@ -191,9 +191,9 @@ Partial Public Class ExportToQCAM
 
                         Dim lCount As Integer
 
-                        ' Without a Nothing check here, a failed evaluation throws in vsP.Length,
-                        ' lands in the Catch and stops the whole face with False.
-                        For lCount = 1 To vsP.Length - 1
+                        ' When evaluation fails, the header and End marker are still written, with
+                        ' no segments between them.
+                        For lCount = 1 To If(vsP Is Nothing, 0, vsP.Length - 1)
                             vsP1 = m_cMtrx.MultiplyByVector(vsP(lCount - 1))
                             vsP2 = m_cMtrx.MultiplyByVector(vsP(lCount))
 
@@ -223,7 +223,7 @@ Partial Public Class ExportToQCAM
 
                         Dim lCount As Integer
 
-                        For lCount = 1 To vsP.Length - 1
+                        For lCount = 1 To If(vsP Is Nothing, 0, vsP.Length - 1)
                             vsP1 = m_cMtrx.MultiplyByVector(vsP(lCount - 1))
                             vsP2 = m_cMtrx.MultiplyByVector(vsP(lCount))
 
@@ -388,8 +388,8 @@ Partial Public Class ExportToQCAM
 
         Dim cUnitsUtils As New ICAOCommon.UnitUtils
 
-        ' The extra point is in the array but the step is 1/(divisor+1), so the curve's end is not
-        ' sampled: a divisor of 4 samples 0, 0.2, 0.4, 0.6 and 0.8.
+        ' The extra point holds the curve's end, with a step of 1/divisor: a divisor of 4 samples
+        ' 0, 0.25, 0.5, 0.75 and 1.
         iStrokeDivisor = iStrokeDivisor + 1
 
         'Creates array to contain all the points
@@ -400,7 +400,7 @@ Partial Public Class ExportToQCAM
         Dim dblParamIncrement As Double
 
         'Divide each piece of the line
-        dblParamIncrement = 1 / iStrokeDivisor
+        dblParamIncrement = 1 / (iStrokeDivisor - 1)
         dblParam = 0
 
         ' No Try here: API or conversion errors propagate to the caller.
