@@ -183,9 +183,11 @@ Partial Public Class ExportToQCAM
 		cVctDestDir = New ICAO.ICVector4d
 		cVctAxis = New ICAO.ICVector4d
 
-		' Taking absolute values makes a face whose normal points down behave like one pointing
-		' up, so (0,0,-1) becomes (0,0,1) and the rotation from +Z is the identity.
-		cVctDestDir.SetPosition(Math.Abs(dir.X), Math.Abs(dir.Y), Math.Abs(dir.Z))
+		' Reversing a normal whose components add up below zero makes a face whose normal points
+		' down behave like one pointing up, so (0,0,-1) becomes (0,0,1) and the rotation from +Z is
+		' the identity; a tilted normal keeps its line.
+		Dim dSign As Double = If(dir.X + dir.Y + dir.Z < 0, -1.0, 1.0)
+		cVctDestDir.SetPosition(dSign * dir.X, dSign * dir.Y, dSign * dir.Z)
 		cVctPosition.SetPosition(pos.X * 1000, pos.Y * 1000, pos.Z * 1000)
 
 		cVctSourceDir.SetPosition(0, 0, 1)
@@ -265,7 +267,9 @@ Partial Public Class ExportToQCAM
 			' lID is reset on every pass, so a failed tsid read leaves it at 0 and the walk stops
 			' at the first parent without an id.
 			lID = 0
+			Err.Clear()
 			objParent = objParent.Parent
+			If Err.Number <> 0 Then Exit Do
 			lID = objParent.tsid
 
 			If lID Then
