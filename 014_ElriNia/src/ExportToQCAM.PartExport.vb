@@ -46,6 +46,7 @@ Partial Public Class ExportToQCAM
                     ' The loop runs from the last index down, so removing a child cannot shift the
                     ' index of a child not yet visited.
                     For i As Integer = l_iNumElx - 1 To 0 Step -1
+                        Try
 
 
                         ' Get fills a ByRef Object, so the element is passed through an Object
@@ -67,6 +68,9 @@ Partial Public Class ExportToQCAM
 
                         End If
 
+                        Catch exChild As Exception
+                            AddMessageToReport(Now & "         Error processing floating feature " & CStr(i) & " in  :" & objTShapePart.instanceshape.name & " - " & exChild.Message)
+                        End Try
                     Next i
 
                 Catch ex As Exception
@@ -160,8 +164,8 @@ Partial Public Class ExportToQCAM
                 With CType(m_cIZElement.Application, IZBaseAppSetups)
 
                     ' Silent mode and the IGES setup are applied before any Export call. All
-                    ' formats share one Try, so the first failing export skips the rest without a
-                    ' message.
+                    ' formats share one Try, so the first failing export skips the rest and is
+                    ' written to the report.
                     .SilentMode = True
 
 
@@ -183,6 +187,7 @@ Partial Public Class ExportToQCAM
                 End If
             End With
         Catch eX As Exception
+            AddMessageToReport(Now & "         Error Exporting Geometry for  :" & objTShapePart.instanceshape.name & " - " & eX.Message)
         End Try
 
         AddMessageToReport(Now & "         Start Suppressing GARDENIAFeatures in  :" & objTShapePart.instanceshape.name)
@@ -201,9 +206,10 @@ Partial Public Class ExportToQCAM
         oWriter = Nothing
         Try
             ' Encoding.Default is the system ANSI code page on .NET Framework. If opening fails,
-            ' the method exits with features still suppressed and without a progress step.
+            ' the features are unsuppressed and the method exits without a progress step.
             oWriter = New System.IO.StreamWriter(m_strExportINIFile, False, System.Text.Encoding.Default)
         Catch eX As Exception
+            Utils.SetFeaturesSuppressedState(m_objTShapePart, False)
             MessageBox.Show(eX.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End Try
@@ -212,6 +218,7 @@ Partial Public Class ExportToQCAM
 		'' 
 		'' Write a few header comments
 		'' 
+		Try
 		oWriter.WriteLine("#")
 		oWriter.WriteLine("# **** Jalsario Engineering Export System ****")
 		oWriter.WriteLine("#")
@@ -232,6 +239,7 @@ Partial Public Class ExportToQCAM
         oWriter.WriteLine("#End Of File")
         oWriter.Flush()
 
+        Finally
         oWriter.Close()
 
         AddMessageToReport(Now & "         Start UnSuppressing GARDENIAFeatures in  :" & objTShapePart.instanceshape.name)
@@ -240,6 +248,7 @@ Partial Public Class ExportToQCAM
         objTShapePart.InstanceShape.Page.Update(True)
 
         AddMessageToReport(Now & "         End UnSuppressing GARDENIAFeatures in  :" & objTShapePart.instanceshape.name)
+        End Try
 
         If Utils.IsOKToExportImageFile Then
 
@@ -295,10 +304,9 @@ Partial Public Class ExportToQCAM
                 My.Computer.FileSystem.CreateDirectory(ImagesFullName)
             End If
             Dim strImagesName As String
-            strImagesName = ImagesFullName + strExportINIFile
-            ' Replace$ changes every ".ini" in the full path, so "Door_42.ini" becomes
+            ' Only the file's extension changes, so "Door_42.ini" becomes
             ' "Door_42.jpg".
-            strImagesName = Replace$(strImagesName, ".ini", ".jpg")
+            strImagesName = ImagesFullName + System.IO.Path.ChangeExtension(CStr(strExportINIFile), ".jpg")
 
             Utils.ExportISOImage(m_cIZBaseApp, m_objICPage, strImagesName)
             ' The suppression set up for the snapshot is undone right after the image is saved.
@@ -323,8 +331,7 @@ Partial Public Class ExportToQCAM
                 My.Computer.FileSystem.CreateDirectory(ImagesFullName)
             End If
             Dim strImagesName As String
-            strImagesName = ImagesFullName + strExportINIFile
-            strImagesName = Replace$(strImagesName, ".ini", "_ASS.jpg")
+            strImagesName = ImagesFullName + System.IO.Path.GetFileNameWithoutExtension(CStr(strExportINIFile)) + "_ASS.jpg"
             Utils.ExportISOImage(m_cIZBaseApp, m_objICPage, strImagesName)
             SetTransparency.traverseModelSettingTranspRICURSIVE(cAssTshape, False)
             objTShapePart.InstanceShape.Page.Updatedisplay(True)
