@@ -206,6 +206,7 @@ Partial Public Class ExportToQCAM
             Next
 
             cStreamWriter.WriteLine()
+            Return True
 
         Catch ex As Exception
 
