@@ -83,6 +83,7 @@ Partial Public Class ExportToQCAM
                         LAtHeight = LTHoleVariableComp.Variable(EyeVariableComponentVariables.triNumber, 22).value
 
 
+                        LAddDiam = 0 : LAddHoles = 0 : LAddDepth = 0
                         If LPitch <> 0 Then
                             LAddDiam = LTHoleVariableComp.Variable(EyeVariableComponentVariables.triNumber, 23).value
                             ' Pitch 1 or 3 reads the extra hole count and pitch 2 or more reads
