@@ -151,6 +151,7 @@ Partial Public Class dlgExportQCAM
     Private Sub TreeList_AfterSelect(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.SelectEventArgs) Handles TreeList.AfterSelect
         Dim pmDocData As Object
         ' Only the first newly selected node is shown in the scene.
+        If e.NewSelections.Count = 0 Then Exit Sub
         pmDocData = e.NewSelections.Item(0).DataKey
         Call JalsarioMain.Utils.SelectTShapeInScene(pmDocData, False)
     End Sub
@@ -179,12 +180,15 @@ Partial Public Class dlgExportQCAM
                         m_iCountPartsToExport += 1
                     End If
                 ElseIf bCheckState = CheckState.Unchecked Then
-                    ' Unchecking always prepends "-" and decrements, with no test of the current
-                    ' name.
-                    pmDocData.instanceShape.name = "-" & pmDocData.instanceShape.name
-                    Dim pnum As String = GetPartNumber(pmDocData)
-                    e.TreeNode.Text = pmDocData.instanceShape.name + " <" + pnum + ">"
-                    m_iCountPartsToExport -= 1
+                    ' Unchecking prepends "-" and decrements only if the name does not already
+                    ' carry the mark.
+                    Dim uName As String = pmDocData.instanceShape.name
+                    If Not uName.StartsWith("-") Then
+                        pmDocData.instanceShape.name = "-" & pmDocData.instanceShape.name
+                        Dim pnum As String = GetPartNumber(pmDocData)
+                        e.TreeNode.Text = pmDocData.instanceShape.name + " <" + pnum + ">"
+                        m_iCountPartsToExport -= 1
+                    End If
                 End If
             End If
         Else
