@@ -146,11 +146,6 @@ Public Class BackupParams
             Debug.Print("   ArrayProfile " & cBK.m_strExprPathProfile.Length)
             Debug.Print("   ArrayParams " & cBK.m_cArrayParam.Count)
 
-            ' Positions go before locks because SetShapeExpressionPositions clears all three locks
-            ' before writing the expressions. The saved locks are then put back by the next call,
-            ' so swapping the two would leave every axis unlocked.
-            SetShapeExpressionPositions(cBK.m_objShape, cBK.m_strExprPosX, cBK.m_strExprPosY, cBK.m_strExprPosZ)
-            SetShapeExpressionLocks(cBK.m_objShape, cBK.m_bLockX, cBK.m_bLockY, cBK.m_bLockZ)
             RestoreParamExpression(cBK.m_cArrayParam, cBK.m_strExprParameters)
             RestoreExpressionProfile(cBK.m_objShape, cBK.m_strExprPathProfile)
 
@@ -160,6 +155,12 @@ Public Class BackupParams
 
             ReDim Preserve cBK.m_strExprParameters(-1)
             ReDim Preserve cBK.m_strExprPathProfile(-1)
+
+            ' Positions go before locks because SetShapeExpressionPositions clears all three locks
+            ' before writing the expressions. The saved locks are then put back by the next call,
+            ' so swapping the two would leave every axis unlocked.
+            SetShapeExpressionPositions(cBK.m_objShape, cBK.m_strExprPosX, cBK.m_strExprPosY, cBK.m_strExprPosZ)
+            SetShapeExpressionLocks(cBK.m_objShape, cBK.m_bLockX, cBK.m_bLockY, cBK.m_bLockZ)
 
         Catch ex As Exception
 
@@ -340,7 +341,7 @@ Public Class BackupParams
         GetParamsInIntlShape = n
     End Function
 
-    Private Function isShapeLinked(ByVal objShape As Object, ByVal objLinks() As Object) As Boolean
+    Private Function isShapeLinked(ByVal objShape As Object, ByRef objLinks() As Object) As Boolean
         Dim jLinks
         Dim j As Long
         Dim lLindex As Long
@@ -473,24 +474,53 @@ Public Class BackupParams
                 End If
 
             Next i
+        End If
 
-            '//   Profile And Path Associated n triPathSweep     
-            If objShape.Components(DordaTra.EyeShapeComponentTypes.triPathSweep).Count > 0 Then
-                ' n continues after the triProfile curves, matching the backup, where sweep curves
-                ' follow profile curves.
-                Dim jPathSweep2 = objShape.Components(DordaTra.EyeShapeComponentTypes.triPathSweep).Item(1)
-                Dim jProfileShape2 = jPathSweep2.Profile
-                Dim jPath2 = jProfileShape2.Components(DordaTra.EyeShapeComponentTypes.triPath).item(1)
-                For j = 1 To jPath2.Curves.Count
-                    If strExprProfiles(n) <> "" Then
-                        jPath2.Variable(1, j).Expression = strExprProfiles(n)
+        '//   Profile And Path Associated n triPathSweep     
+        If objShape.Components(DordaTra.EyeShapeComponentTypes.triPathSweep).Count > 0 Then
+            ' n continues after the triProfile curves, matching the backup, where sweep curves
+            ' follow profile curves.
+            Dim jPathSweep2 = objShape.Components(DordaTra.EyeShapeComponentTypes.triPathSweep).Item(1)
+            Dim jProfileShape2 = jPathSweep2.Profile
+            Dim jPath2 = jProfileShape2.Components(DordaTra.EyeShapeComponentTypes.triPath).item(1)
+            For j = 1 To jPath2.Curves.Count
+                If strExprProfiles(n) <> "" Then
+                    jPath2.Variable(1, j).Expression = strExprProfiles(n)
+                End If
+                If strExprProfiles(n + 1) <> "" Then
+                    jPath2.Variable(2, j).Expression = strExprProfiles(n + 1)
+                End If
+                n = n + 2
+            Next
+        End If
+
+        '// Profile And Path Associated n Variational Porile
+        If objShape.Components(DordaTra.EyeShapeComponentTypes.triProfileGroup).Count > 0 Then
+            Dim jProfileGroup = objShape.Components(DordaTra.EyeShapeComponentTypes.triProfileGroup).Item(1)
+            For i = 1 To jProfileGroup.Shapes(DordaTra.EyeShapeTypes.triProfileShape).Count
+                objProfileShape = jProfileGroup.Shapes(DordaTra.EyeShapeTypes.triProfileShape).Item(i)
+
+                jPath = Nothing
+                For j = 1 To objProfileShape.Components(DordaTra.EyeShapeComponentTypes.triPath).Count
+                    jPath = objProfileShape.Components(DordaTra.EyeShapeComponentTypes.triPath).Item(j)
+                    If jPath.Construction <> DordaTra.EyeScalarBTypes.triConstructionGeometry And jPath.Construction <> DordaTra.EyeScalarBTypes.triInfiniteConstruction And jPath.Construction <> DordaTra.EyeScalarBTypes.triReferencePath Then
+                        Exit For
                     End If
-                    If strExprProfiles(n + 1) <> "" Then
-                        jPath2.Variable(2, j).Expression = strExprProfiles(n + 1)
-                    End If
-                    n = n + 2
-                Next
-            End If
+                    jPath = Nothing
+                Next j
+
+                If jPath IsNot Nothing Then
+                    For j = 1 To jPath.Curves.Count
+                        If strExprProfiles(n) <> "" Then
+                            jPath.Variable(1, j).Expression = strExprProfiles(n)
+                        End If
+                        If strExprProfiles(n + 1) <> "" Then
+                            jPath.Variable(2, j).Expression = strExprProfiles(n + 1)
+                        End If
+                        n = n + 2
+                    Next
+                End If
+            Next i
         End If
 
     End Sub
