@@ -32,23 +32,23 @@ Public Class ConvertLibrary
         ' renamed them, later runs skip this block.
         If My.Computer.FileSystem.FileExists(strXSDFilePath) And My.Computer.FileSystem.FileExists(strXmlFilePath) Then
 
-            dsHardware.ReadXml(strXmlFilePath)
             dsHardware.ReadXmlSchema(strXSDFilePath)
+            dsHardware.ReadXml(strXmlFilePath)
 
             'Loop in table
             For i = 0 To dsHardware.Tables("Hardware").Rows.Count - 1
                 Dim dr As DataRow = dsHardware.Tables("Hardware").Rows(i)
 
-                ' Each row needs a value in all of these columns, because CStr on DBNull throws
-                ' and that stops the whole conversion.
-                Dim strFileName As String = CStr(dr("FileName"))
-                Dim strCategory As String = CStr(dr("Category"))
-                Dim strCode As String = CStr(dr("Name"))
-                Dim strPositionalParam As String = CStr(dr("PositionalParam"))
-                Dim strUnitPrice As String = CStr(dr("UnitPrice"))
-                Dim strDescription As String = CStr(dr("Description"))
-                Dim strPartNumber As String = CStr(dr("PartNumber"))
-                Dim strNotes As String = CStr(dr("Notes"))
+                ' Empty (DBNull) values in these columns are read as empty strings, so a
+                ' missing value does not stop the whole conversion.
+                Dim strFileName As String = Convert.ToString(dr("FileName"))
+                Dim strCategory As String = Convert.ToString(dr("Category"))
+                Dim strCode As String = Convert.ToString(dr("Name"))
+                Dim strPositionalParam As String = Convert.ToString(dr("PositionalParam"))
+                Dim strUnitPrice As String = Convert.ToString(dr("UnitPrice"))
+                Dim strDescription As String = Convert.ToString(dr("Description"))
+                Dim strPartNumber As String = Convert.ToString(dr("PartNumber"))
+                Dim strNotes As String = Convert.ToString(dr("Notes"))
 
                 If strCategory <> "" Then strCategory = strCategory.Trim
                 If strFileName <> "" Then strFileName = strFileName.Trim
@@ -91,8 +91,9 @@ Public Class ConvertLibrary
                             cProperty = dso.CustomProperties.Add("GARDENIAPartNumber", strPartNumber)
                             cProperty = dso.CustomProperties.Add("GARDENIANotes", strNotes)
                             dso.Save()
-                            dso.Close()
                         Catch ex As Exception
+                        Finally
+                            dso.Close()
                         End Try
                     End If
                 End If
