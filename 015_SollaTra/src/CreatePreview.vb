@@ -35,6 +35,7 @@ Public Class CreatePreview
         m_cDlgUpdateInfo.Show(CWin32Parent)
         m_cDlgUpdateInfo.Refresh()
 
+        Try
         'Directory
         Dim myDirInfo As New IO.DirectoryInfo(strModelsFolder)
 
@@ -52,11 +53,13 @@ Public Class CreatePreview
             End Try
         Next
 
+        Finally
         m_cDlgUpdateInfo.Close()
         m_cDlgUpdateInfo.Dispose()
         m_cDlgUpdateInfo = Nothing
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
 
     End Sub
 
@@ -152,9 +155,9 @@ Public Class CreatePreview
                 'Change to model coordinate
                 Dim cIZSceneElement As ValvaVik.IZSceneElement = CType(cIZElement, ValvaVik.IZSceneElement)
                 Dim cIZMathUtility As ValvaVik.IZMathUtility = CType(cIZElement.Application, ValvaVik.IZMathUtility)
-                ' This array holds the sixteen entries of a 4x4 matrix. All of them are left at
-                ' zero.
-                Dim dMatrix(15) As Double
+                ' This array holds the sixteen entries of a 4x4 matrix. It is set to the
+                ' identity.
+                Dim dMatrix() As Double = {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1}
                 Dim cIZMathMatrix As ValvaVik.IZMathMatrix = cIZMathUtility.CreateMathMatrix(dMatrix)
                 cIZSceneElement.SetPositionTransform(cIZMathMatrix)
                 cIZSceneDoc.Update()
@@ -360,6 +363,7 @@ Public Class CreatePreview
                     ' The .mtl is copied only for material exports and takes the target's name
                     ' with its extension changed.
                     IO.File.Copy(strTempDirectory & "\" & strGUIDFileName & ".mtl", System.IO.Path.ChangeExtension(strFileName, ".mtl"), True)
+                    FixOBJMaterialPath(strFileName, strGUIDFileName, System.IO.Path.GetFileNameWithoutExtension(strFileName))
                 End If
             Catch ex As Exception
             End Try
@@ -370,8 +374,6 @@ Public Class CreatePreview
     Private Sub FixOBJMaterialPath(ByVal strFile As String, ByVal strTempFileName As String, ByVal strNewFileName As String)
 
         Try
-
-            strNewFileName = strNewFileName.Replace(" ", "_")
 
             Dim strTempOldFile As String = strFile & ".tmp"
             'Rename original file
@@ -384,8 +386,8 @@ Public Class CreatePreview
             Do
                 strLine = cStreamReader.ReadLine
                 If Not strLine Is Nothing Then
-                    If strLine.Contains(strTempFileName) Then
-                        strLine = strLine.Replace(strTempFileName, strNewFileName)
+                    If strLine.StartsWith("mtllib") AndAlso strLine.Contains(strTempFileName) Then
+                        strLine = "mtllib " & strNewFileName & ".mtl"
                         cStreamWriter.WriteLine(strLine)
                     Else
                         cStreamWriter.WriteLine(strLine)
