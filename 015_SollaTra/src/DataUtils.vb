@@ -114,20 +114,21 @@ Module DataUtils
                 ' Encoding.Default is the system ANSI code page on .NET Framework, so
                 ' Steps.dat without a byte order mark is read in that encoding rather than
                 ' UTF-8.
-                Dim oReader As New StreamReader(strStepFile, System.Text.Encoding.Default)
+                Using oReader As New StreamReader(strStepFile, System.Text.Encoding.Default)
                 Dim strStep As String
                 Do
                     strStep = oReader.ReadLine
                     If strStep Is Nothing = False Then
                         If strStep <> "" Then
                             'check if it is a number
-                            If Val(strStep > 0) Then
+                            If Val(strStep) > 0 Then
                                 cCombo.Items.Add(strStep.Trim)
                             End If
                         End If
                     End If
                 Loop Until strStep Is Nothing
                 oReader.Close()
+                End Using
             Catch ex As Exception
 
             End Try
