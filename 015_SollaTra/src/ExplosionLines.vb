@@ -30,6 +30,7 @@ Public Class ExplosionLines
         m_cHWStartPos = New Dictionary(Of Integer, ICAOCommon.ICVector4d())
         m_cHWEndPos = New Dictionary(Of Integer, ICAOCommon.ICVector4d())
 
+        Try
         ' GetOKEHWELm needs the page to look up tree shapes by element id, so it is set before the
         ' collection loop. With an empty array nothing is collected and no line work happens.
         If objTShapes.Length > 0 Then m_objPage = objTShapes(0).application.activepage
@@ -66,6 +67,7 @@ Public Class ExplosionLines
             End If
         End If
 
+        Finally
         ' Components are appended with Array.Resize, so without this reset a second call would
         ' also process the components of the first.
         m_cHWComponents = Nothing
@@ -73,6 +75,7 @@ Public Class ExplosionLines
         m_cHWEndPos.Clear()
         m_cHWStartPos = Nothing
         m_cHWEndPos = Nothing
+        End Try
     End Sub
     ''' <summary>
     ''' Fills m_cHWStartPos with world positions in the default configuration. Keys mix three kinds
@@ -86,7 +89,8 @@ Public Class ExplosionLines
             Dim cTShape As Object = m_cHWComponents(i)
             Try
                 ' Several components usually share one parent, so the parent origin is stored
-                ' once. The other keys use Add, which throws on a duplicate; the Catch then drops
+                ' once. Descendant ids can be shared by nested components and are overwritten; the
+                ' component's own tsid uses Add, which throws on a duplicate; the Catch then drops
                 ' only the remaining entries of this component.
                 If Not m_cHWStartPos.ContainsKey(cTShape.parent.tsid) Then
                     Dim cCoord(0) As ICAOCommon.ICVector4d
@@ -125,7 +129,7 @@ Public Class ExplosionLines
                                 cPosition.SetPosition(dX, dY, dZ)
                                 cCoord(j) = cPosition
                             Next
-                            m_cHWStartPos.Add(cIZElm.Id, cCoord)
+                            m_cHWStartPos(cIZElm.Id) = cCoord
                         End If
                     Next
                 End If
@@ -214,7 +218,7 @@ Public Class ExplosionLines
                                 cPosition.SetPosition(dX, dY, dZ)
                                 cCoord(j) = cPosition
                             Next
-                            m_cHWEndPos.Add(cIZElm.Id, cCoord)
+                            m_cHWEndPos(cIZElm.Id) = cCoord
                         End If
                     Next
                 End If
@@ -400,12 +404,12 @@ Public Class ExplosionLines
                                             Dim dDashLen As Double = 0.004
                                             Dim dSpace As Double = 0.002
 
-                                            ' The implicit Double to Integer conversion rounds to
-                                            ' nearest instead of truncating, and the loop runs 0
-                                            ' To dTotal. Example: a length of 0.05 divided by
-                                            ' 0.006 is 8.33, which gives 8, so 9 dashes of 0.004
-                                            ' with gaps of 0.002 are drawn.
-                                            Dim dTotal As Integer = dLength / (dDashLen + dSpace)
+                                            ' Only whole dashes that fit in the length are drawn,
+                                            ' and the loop runs 0 To dTotal. Example: a length of
+                                            ' 0.05 plus one gap, divided by 0.006, is 8.67, which
+                                            ' gives 8, so 8 dashes of 0.004 with gaps of 0.002
+                                            ' are drawn, ending at 0.046.
+                                            Dim dTotal As Integer = CInt(Math.Floor((dLength + dSpace) / (dDashLen + dSpace))) - 1
 
                                             For i2 As Integer = 0 To dTotal
                                                 Dim vectNew As ZMathVector = New ZMathVector()
