@@ -94,6 +94,12 @@ Public Class GetElementBoundingBox
     ' Anything else is read straight from its single body.
     If m_cIZElement.Type = eZElementType.Z_ELEMENT_ASSEMBLY Then
       Try
+        m_cPXMin = Nothing
+        m_cPYMin = Nothing
+        m_cPZMin = Nothing
+        m_cPXMax = Nothing
+        m_cPYMax = Nothing
+        m_cPZMax = Nothing
         calcAssemblyBoundingBox(m_cIZElement)
         '
         Dim oElementi(1) As IZElement
@@ -103,6 +109,7 @@ Public Class GetElementBoundingBox
         oParent = m_cIZElement.GetParent
         oElementi(0) = m_cIZElement
         oElementi(1) = oParent
+        If oParent Is Nothing Then ReDim Preserve oElementi(0)
         '
         Do
           ' GetParent throwing is treated as reaching the top of the tree, the same as it
@@ -119,16 +126,20 @@ Public Class GetElementBoundingBox
           End If
         Loop Until oParent Is Nothing
         ' This matrix starts from the inverse of the outermost ancestor's transform to its parent.
-        ' The loop then folds in the inverse of each link, from the outermost ancestor down to the
-        ' element itself. Keep this order, since matrix products do not commute.
+        ' The loop then folds in the inverse of each remaining link, from just below the outermost
+        ' ancestor down to the element itself. Keep this order, since matrix products do not commute.
         Dim IcMtrxCompGlobalInv As ICMatrix4d = GetICMtrxLocalOfElement(oElementi(oElementi.Length - 1))
         IcMtrxCompGlobalInv.Invert()
-        For i = (oElementi.Length - 1) To 0 Step -1
+        For i = (oElementi.Length - 2) To 0 Step -1
           Dim padre As IZElement = oElementi(i)
           Dim ICMtrxLocalOfElementPadre As ICMatrix4d = GetICMtrxLocalOfElement(padre)
           ICMtrxLocalOfElementPadre.Invert()
           IcMtrxCompGlobalInv.MultiplySelfByMatrix(ICMtrxLocalOfElementPadre)
         Next
+        ' The points are in millimetres, so the translation is scaled to match.
+        Dim tx As Double, ty As Double, tz As Double
+        IcMtrxCompGlobalInv.GetTranslation(tx, ty, tz)
+        IcMtrxCompGlobalInv.SetTranslation(tx * 1000, ty * 1000, tz * 1000, False)
         ' The six extremes were picked in global coordinates by calcAssemblyBoundingBox. Here each
         ' chosen point is mapped back into the assembly's frame, and the min/max pick is not
         ' redone after mapping.
