@@ -358,10 +358,10 @@ Public Class HWConfiguration
                     'DISTRIBUZIONE CON PASSO Step,  N Assegnato, D0 e D1 unknown
 
                     If m_iN > 1 Then
-                        ' dActStep is Integer, so the span per gap is rounded to a whole number
-                        ' first. Example: length 100, D0 = D1 = 10, four elements give 80 / 3 =
-                        ' 26.67, stored as 27.
-                        Dim dActStep As Integer = (dLen - m_dD0 - m_dD1) / (m_iN - 1)
+                        ' dActStep keeps the exact span per gap, without rounding.
+                        ' Example: length 100, D0 = D1 = 10, four elements give 80 / 3 =
+                        ' 26.67.
+                        Dim dActStep As Double = (dLen - m_dD0 - m_dD1) / (m_iN - 1)
                         Dim iNStep = Int(dActStep / m_dStep)
                         ' Largest multiple of StepDist fitting one gap; with StepDist 10 the
                         ' example gives 20. A gap shorter than one step gives 0 and False. With
