@@ -381,8 +381,8 @@ Partial Public Class Hardware
 					PlaceHWComponent(dx + dDX, dy + dDY, cCurrentConfig.ZPosition, iCountCP, 1, cCurrentConfig, bRealCom, bApplyDrill, arCylinderAngle, iJ)
 					For i As Integer = 1 To cCurrentConfig.Elements - 1
 						If m_bPlacementOnEdge Then
-							dz = dz + cCurrentConfig.StepDist
-							dy = dy + cCurrentConfig.StepDist
+							dz = dz + cCurrentConfig.StepCalculated
+							dy = dy + cCurrentConfig.StepCalculated
 							dx = 0
 							If arCylinderEdge > 0 Then
 								arCylinderAngle = dz * 180 / (PI * arCylinderEdge)
