@@ -116,7 +116,7 @@ Partial Public Class Hardware
                     If sFullFileName <> "" Then
                         ' HWDir becomes the found folder relative to the models folder. For
                         ' example, "...\Hardware\Models\Hinges\Sub" gives "Hinges\Sub".
-                        cHWConf.HWDir = IO.Path.GetDirectoryName(sFullFileName).Replace(sPath, "")
+                        cHWConf.HWDir = (IO.Path.GetDirectoryName(sFullFileName) + "\").Replace(sPath, "").TrimEnd("\"c)
                     Else
                         ' If the file cannot be found anywhere in the library, nothing is placed
                         ' and no drilling is done.
@@ -319,11 +319,11 @@ Partial Public Class Hardware
                     Dim strConfig As String = cHWConf.PositionalParam
                     If (strConfig <> "") Then
                         If (strConfig.Contains("Parent\")) Then
-                            ' Replace rewrites every occurrence, so a path already holding
-                            ' "Parent\Parent\" gets four levels instead of three. The extra level
+                            ' One "Parent\" is added before each run of them, so a path
+                            ' holding "Parent\Parent\" gets three levels. The extra level
                             ' is added because the fitting's parameter paths resolve one level
                             ' deeper than the configured path expects.
-                            strConfig = strConfig.Replace("Parent\", "Parent\Parent\")
+                            strConfig = System.Text.RegularExpressions.Regex.Replace(strConfig, "(?<!Parent\\)Parent\\", "Parent\Parent\")
                         End If
 
                         SetHWParametricalPosition(cShapeHW, strConfig)
