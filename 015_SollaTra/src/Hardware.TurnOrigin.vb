@@ -292,8 +292,8 @@ Partial Public Class Hardware
         Dim vSpigN As ICVector4d 'vettore di spigolo nuovo
         Dim mag As Double
 
-        'partendo da quest'ultimo vettore, vado a calcolarmi l'angolo  per rototraslare la board al fine di rendere parallelo x axis con l'edge
-        Dim vecOrigin As ICVector4d    'questo è il vettore che mi indica la direzione dell'asse x
+        'partendo da quest'ultimo vettore, vado a calcolarmi l'angolo  per rototraslare la board al fine di rendere parallelo y axis con l'edge
+        Dim vecOrigin As ICVector4d    'questo è il vettore che mi indica la direzione dell'asse y
         Dim ang As Double
         Dim vectemp As ICVector4d
 
@@ -310,7 +310,7 @@ Partial Public Class Hardware
 
         vecOrigin = New ICVector4d
         vectemp = New ICVector4d
-        vecOrigin = m_cTransform.axisvector(EyeCIPositionAndAxisDirection.ICAxisDirectionZ)
+        vecOrigin = m_cTransform.axisvector(EyeCIPositionAndAxisDirection.ICAxisDirectionY)
 
         'questo serve a stornre la trasformazione che gli veniva effettuata dalla rotazione vera, prima momentanea, su un apsic spagiale che passava per 0 globale
         'qui invece ruoto i vettori temporanei per annullarle Rotazione su baricentro
@@ -335,9 +335,9 @@ Partial Public Class Hardware
             ctemp.RotateAboutLocalAxis(EyePositionAndAnchorComponentVariables.triZ, ang1)
 
             'rotate axe vector to be able to take the angle
-            vecOrigin = ctemp.axisvector(EyeCIPositionAndAxisDirection.ICAxisDirectionZ)
+            vecOrigin = ctemp.axisvector(EyeCIPositionAndAxisDirection.ICAxisDirectionY)
             vecOrigin.RotateAboutArbitraryAxis(vectemp, -angr)
-            If vecOrigin.AngleBetween(vSpigN) <> 0 Then
+            If Round(vecOrigin.AngleBetween(vSpigN), 3) <> 0 Then
                 ang1 = -ang1
             End If
 
