@@ -98,9 +98,6 @@ Partial Public Class Hardware
                             If faceNormalPointer.GetColinearStatus(testFaceNormalPointer) = ICAOCommon.ICVector4d.ICColinearStatus.egcsColinear Then
 
                                 ' verifica eventuale collinearità delle normali
-                                ' salvataggio indice della faccia opposta
-
-                                m_iOppositeFace = i
 
                                 '---------------------------------------------------------------------------------------------------------
                                 'bonifica distanze pointa la faccia che meglio soddisfa il crecandola tra le eventuali facce collineari
@@ -154,6 +151,8 @@ Partial Public Class Hardware
                                         ' Stores the position within the list from
                                         ' GetExternalVertex, not the vertex id itself.
                                         m_iOppositeVertex = c
+                                        ' salvataggio indice della faccia opposta
+                                        m_iOppositeFace = i
                                         getOppositeFaceAndVertex = True
 
                                     End If
