@@ -56,6 +56,7 @@ Partial Public Class Hardware
                         ' Se serve un nuovo corpo, importalo
                         If strBodyToInsert <> "" Then
                             ImportBodyDrawer(objDrawer, strBodyToInsert)
+                            bReplaced = True
                         End If
                         cBP.RestoreParams(objDrawer)
                     Else
@@ -64,7 +65,9 @@ Partial Public Class Hardware
                         Dim bFixedH As Boolean = False
                         Dim bFixedW As Boolean = False
                         Dim bFixedD As Boolean = False
-                        GetFixedDimensions(objBodyToReplace, bFixedH, bFixedD, bFixedW)
+                        If Not IsNothing(objBodyToReplace) Then
+                            GetFixedDimensions(objBodyToReplace, bFixedH, bFixedD, bFixedW)
+                        End If
                         SetFixedDimensions(objDrawer, bFixedH, bFixedD, bFixedW)
                     End If
                 End If
