@@ -291,6 +291,9 @@ Partial Public Class Hardware
 
             Dim dblMidAlt As Double
 
+            ' A closed edge has a zero chord, so no radius can be computed from it.
+            If dblSide1 = 0 Then Return False
+
             dblMidAlt = Utils.GetPointDistance(cP1.X, cP1.Y, cP1.Z, cP2.X, cP2.Y, cP2.Z)
             ' Treats the mid point as equidistant from both ends, so the drop from it to the chord
             ' lands at the chord's centre.
@@ -487,8 +490,14 @@ Partial Public Class Hardware
 
         Dangle = Dangle * 180 / Math.PI
 
-        ' Unlike calcLenOfArc, the angle never switches to the major arc, and the length is taken
+        ' As in calcLenOfArc, the angle switches to the major arc, and the length is taken
         ' on the radius reduced by dOffset.
+        If Math.Abs(Rapporto) > 0.5 Then
+            If Dangle < 180 Then
+                Dangle = 360 - Dangle
+            End If
+        End If
+
         calcLenOfArcWithOffset = ((dialt - dOffset) * Math.PI * Dangle / 180)
 
     End Function
