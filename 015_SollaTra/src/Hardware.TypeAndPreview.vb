@@ -302,10 +302,10 @@ Partial Public Class Hardware
 
         Dim cIZBodyFace As ValvaVik.IZBodyFace = m_cIZBody
         cIZBodyFace.GetFaceMidInfo(m_lSelectedFace, cPoint, cNormal)
-        cVectZ.SetPosition(1, 0, 0)
+        cVectZ.SetPosition(0, 0, 1)
         cVFaceNorm.SetPosition(cNormal.X, cNormal.Y, cNormal.Z)
 
-        ' Any colinear status other than CInvalid, against the vector (1, 0, 0), returns True.
+        ' Any colinear status other than CInvalid, against the vector (0, 0, 1), returns True.
         If cVFaceNorm.GetColinearStatus(cVectZ) = ICVector4d.ICColinearStatus.CInvalid Then
             Return False
         Else
