@@ -112,6 +112,10 @@ Partial Public Class Hardware
                             End If
                         End If
                     Catch ex As Exception
+                        If m_bOnEdit Then
+                            SetFeaturesSuppressedState(False)
+                            m_bOnEdit = False
+                        End If
                     End Try
                 End If
             End If
