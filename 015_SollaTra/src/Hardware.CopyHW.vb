@@ -92,7 +92,7 @@ Partial Public Class Hardware
             m_cIZBaseApp = pDragDropHook.page.application
 
             Dim iItem As Integer
-            Dim i As Integer = pDragDropHook.Page.SelectedItems(EyeSelectedItemsTypes.triShape).Count
+            Dim i As Integer = pDragDropHook.Page.SelectedItems(EyeSelectedItemsTypes.triTreeShape).Count
             For iItem = 1 To i
                 Dim oSelected As Object = pDragDropHook.Page.SelectedItems(EyeSelectedItemsTypes.triTreeShape).Item(iItem)
                 If IsAssemblyHW(oSelected.InstanceShape) Then
@@ -202,6 +202,13 @@ Partial Public Class Hardware
                     aBP.RestoreParams(bd_On_BaseComp)
                 End If
             Else
+                If objFaceSelected Is Nothing Then
+                    MessageBox.Show(My.Resources.SN_WRONGSELECTIONFORCOPY,
+                                    "Jalsario Engineering",
+                                    MessageBoxButtons.OK,
+                                    MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 Dim pDialog_HWCopy As New dlgHWCopy
                 pDialog_HWCopy.SollaTra = Me
                 pDialog_HWCopy.ICBaseApp = m_cIZBaseApp
