@@ -7,12 +7,12 @@ Imports interop
 Partial Public Class Hardware
 
 
-#Disable Warning BC42105 ' The function 'ApplyHWConfigToNewPart' does not return a value on all code paths
     ''' <summary>
     ''' This places every hardware setup listed in the panel configuration on the part. With an
     ''' empty list nothing is placed.
     ''' </summary>
     Public Function ApplyHWConfigToNewPart(ByVal objPart As Object, ByVal strPanelConfig As String) As Boolean
+        Dim bRet As Boolean = True
         m_iVersion = VERSION
         Dim cPanelConfigs As ArrayList = DataUtils.GetPanelConfigurationSetting(strPanelConfig)
         If (cPanelConfigs.Count > 0) Then
@@ -30,11 +30,13 @@ Partial Public Class Hardware
                 ' is at that point.
                 m_cIZBody = cIZPart.GetBody(True)
                 Dim cHWConfig As HWConfigSetting = cPanelConfigs(i)
-                PlaceHWOnPart(objPart, cHWConfig.HWConfiguration, cHWConfig.IDFace, cHWConfig.IDVertex, cHWConfig.IDDirection)
+                If (Not PlaceHWOnPart(objPart, cHWConfig.HWConfiguration, cHWConfig.IDFace, cHWConfig.IDVertex, cHWConfig.IDDirection)) Then
+                    bRet = False
+                End If
             Next
         End If
+        Return bRet
     End Function
-#Enable Warning BC42105 ' The function 'ApplyHWConfigToNewPart' does not return a value on all code paths
 
     Private Function PlaceHWOnPart(ByVal objPart As Object, ByVal strConfigName As String, ByVal iIDFace As Integer, ByVal iIDVertex As Integer, ByVal iDirection As Integer) As Boolean
         Dim bRet As Boolean = False
@@ -153,6 +155,7 @@ Partial Public Class Hardware
         If (Not (idxFace < 0 Or idxFace > UBound(vetFaceIds))) Then
             m_iIdxSelectedFace = idxFace
             m_lSelectedFace = vetFaceIds(idxFace)
+            SetActiveTransformOnFace = True
 
             ' Arc, fillet and circle edges take the curved placement. Every other curve type
             ' is placed as a straight edge.
@@ -235,6 +238,9 @@ Partial Public Class Hardware
                 cTroughHole.SetRotation(m_cFaceRotationVec.X, m_cFaceRotationVec.Y, m_cFaceRotationVec.Z, m_dFaceRotationAngle)
 
                 Dim dApplyEdgeLen As Double = Utils.GetPointDistance(cPtEdgeFace1.X, cPtEdgeFace1.Y, cPtEdgeFace1.Z, cPtEdgeFace2.X, cPtEdgeFace2.Y, cPtEdgeFace2.Z)
+                If (dApplyEdgeLen = 0) Then
+                    Return False
+                End If
                 Dim cAxisPlaneRoV1 As New ICAOCommon.ICVector4d
                 Dim cAxisVH1 As New ICAOCommon.ICVector4d
                 ' This gives the unit chord direction from the first endpoint to the last. The
@@ -256,7 +262,7 @@ Partial Public Class Hardware
                     dObject.InheritTransform(cTroughHole)
                     dObject.RotateAboutLocalAxis(DordaTra.EyePositionAndAnchorComponentVariables.triZ, dAngleToRotate)
                     cAxisVH1 = dObject.AxisVector(DordaTra.EyePositionAndAnchorComponentVariables.triY)
-                    If (cAxisVH1.AngleBetween(cAxisPlaneRoV1) <> 0) Then
+                    If (Math.Round(cAxisVH1.AngleBetween(cAxisPlaneRoV1), 3) <> 0) Then
                         dAngleToRotate = -dAngleToRotate
 
                     End If
