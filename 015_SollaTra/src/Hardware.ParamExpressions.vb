@@ -752,8 +752,8 @@ Partial Public Class Hardware
         nStart = 1
 
         ' Each pass searches from one character after the last hit, so overlapping hits such as
-        ' the second L of "LL" are still visited. The loop ends when InStr finds nothing at or
-        ' after nStart.
+        ' the second L of "LL" are still visited. After a replacement the search resumes just past
+        ' the inserted text. The loop ends when InStr finds nothing at or after nStart.
         Do
 
 
@@ -887,6 +887,8 @@ Partial Public Class Hardware
                     ' SI FA LA CONCATENAZIONE
 
                     strExp = strPre & strToReplace & strPost
+
+                    nStart = nPosStart + Len(strToReplace)
 
                 End If
 
