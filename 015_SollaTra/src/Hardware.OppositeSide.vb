@@ -184,8 +184,10 @@ Partial Public Class Hardware
         Dim dAngle As Double
         cRotationM.GetVectorAxisAndAngle(cVect, dAngle)
 
+        Dim objSavedRotations As New ArrayList
         For i As Integer = 0 To m_cConfigurations.Count - 1
             c4d = CType(m_cConfigurations(i), HWConfiguration)
+            objSavedRotations.Add(New Double() {c4d.RotationX, c4d.RotationY, c4d.RotationZ, c4d.AngleRotation})
             c4d.SetRotation(cVect.X, cVect.Y, cVect.Z, dAngle)
         Next
 
@@ -222,6 +224,10 @@ Partial Public Class Hardware
         m_cConfigurations = objConfigs.Clone()
         objConfigs.Clear()
         objConfigs = Nothing
+        For i As Integer = 0 To objSavedRotations.Count - 1
+            Dim dRot As Double() = CType(objSavedRotations(i), Double())
+            CType(m_cConfigurations(i), HWConfiguration).SetRotation(dRot(0), dRot(1), dRot(2), dRot(3))
+        Next
 
         'Ottengo il body
         m_cIZBody = cIZPart.GetBody(True)
