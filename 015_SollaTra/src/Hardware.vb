@@ -341,6 +341,8 @@ Partial Public Class Hardware
             ' face IDs this returns 1.
             iNumOfFaces = UBound(iFaces)
 
+            SetFeaturesSuppressedState(False)
+
             Return iNumOfFaces
         End Get
 
@@ -529,7 +531,7 @@ Partial Public Class Hardware
 
     Public WriteOnly Property ShowPreviewOrigin() As Boolean
         Set(ByVal value As Boolean)
-            Me.m_bDisplayOrigin = True
+            Me.m_bDisplayOrigin = value
         End Set
     End Property
 
