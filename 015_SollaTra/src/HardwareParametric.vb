@@ -192,7 +192,7 @@ Public Class HardwareParametric
         If pDragDropHook.HitElement IsNot Nothing Then
             Dim cArrVert As New ArrayList
             Dim cArrHor As New ArrayList
-            Dim bToDelete As Boolean = False
+            Dim bToDelete As Boolean = True
             ' When no hollow space is found, nothing else happens and the shape stays where it was
             ' dropped.
             If GetHollowSpace(pDragDropHook, cArrVert, cArrHor) Then
