@@ -177,7 +177,7 @@ Module Parser
                     ' In H, L and S references the final Shape1 only holds the parameter, so it is
                     ' left out of the shape path. For example, "Parent\Shape4\Shape1\Params\H"
                     ' gives shape path "4" and name "H".
-                    If strReturn.Contains("Params\H") Or strReturn.Contains("Params\L") Or strReturn.Contains("Params\S") Then
+                    If System.Text.RegularExpressions.Regex.IsMatch(strReturn, "Params\\[HLS](?![A-Za-z0-9_])") Then
                         iUBound = iUBound - 1
                     End If
                     For ii = 0 To iUBound - 1
