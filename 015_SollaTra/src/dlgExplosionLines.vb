@@ -112,10 +112,10 @@ Public Class dlgExplosionLines
             CheckUnSuppress.Enabled = False
             ToggleDashed.Enabled = False
         Else
-            ToggleCreate.Enabled = True
+            ToggleCreate.Enabled = Not CheckSuppress.Checked
             CheckSuppress.Enabled = True
             CheckUnSuppress.Enabled = True
-            If ToggleCreate.Checked = True Then
+            If ToggleCreate.Checked = True AndAlso Not CheckSuppress.Checked Then
                 ToggleDashed.Enabled = True
             Else
                 ToggleDashed.Enabled = False
