@@ -325,7 +325,7 @@ Partial Public Class dlgHWPlacement
 
 
                         ' Insert at index 1 needs at least one item already in ComboConfig.
-                        ComboConfig.Items.Insert(1, My.Resources.SN_CONFIGURATIONFROMELEMENT)
+                        If Not ComboConfig.Items.Contains(My.Resources.SN_CONFIGURATIONFROMELEMENT) Then ComboConfig.Items.Insert(1, My.Resources.SN_CONFIGURATIONFROMELEMENT)
                         ComboConfig.SelectedItem = My.Resources.SN_CONFIGURATIONFROMELEMENT
 
                         ToggleSinglePlacement.Checked = Not m_cHardware.GridMultiPlacement
@@ -460,6 +460,7 @@ Partial Public Class dlgHWPlacement
                 m_cHardware.PlaceHWComponents(0, True, ToggleDrill.Checked)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.ToString, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         ' Each cleanup step has its own Try, so a failure in one does not skip the others or the
@@ -590,6 +591,9 @@ Partial Public Class dlgHWPlacement
 
         sTmpExpX = m_cHardware.ConvertStringToExpression(TxtParamX.Text)
         sTmpExpY = m_cHardware.ConvertStringToExpression(txtParamY.Text)
+
+        m_cHardware.SetParamExpression_X("")
+        m_cHardware.SetParamExpression_Y("")
 
         If sTmpExpX <> "" Then m_cHardware.SetParamExpression_Y(sTmpExpX)
 
