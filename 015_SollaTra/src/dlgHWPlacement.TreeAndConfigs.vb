@@ -11,8 +11,8 @@ Partial Public Class dlgHWPlacement
 
 #Region "TREE HW Functions"
     Private Function populateTreeHW() As Boolean
-        ' Inserted at position 1 on every call.
-        ComboConfig.Items.Insert(1, My.Resources.SN_CONFIGURATIONFROMELEMENT)
+        ' Inserted at position 1 when not already present.
+        If Not ComboConfig.Items.Contains(My.Resources.SN_CONFIGURATIONFROMELEMENT) Then ComboConfig.Items.Insert(1, My.Resources.SN_CONFIGURATIONFROMELEMENT)
         TreeHW.Nodes.Clear()
         Dim bAtLeastOne As Boolean = False
         Try
@@ -103,6 +103,7 @@ Partial Public Class dlgHWPlacement
 
     Private Sub TreeHW_AfterSelect(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.SelectEventArgs) Handles TreeHW.AfterSelect
         '--------- TREE VIEW SELECTION ------
+        If e.NewSelections.Count = 0 Then Exit Sub
         Dim objTShape As Object = Nothing
         ' Node keys are "ID_" plus the tsid, so the first three characters are dropped. "ID_42"
         ' gives 42. Val returns 0 for a non-numeric rest, and that is rejected below.
@@ -157,7 +158,7 @@ Partial Public Class dlgHWPlacement
                             SetItemsPositionForConfig()
                             ' The item is inserted at position 1 and then selected, while
                             ' m_bDontUpdateGrid keeps the grid handlers quiet.
-                            ComboConfig.Items.Insert(1, My.Resources.SN_CONFIGURATIONFROMELEMENT)
+                            If Not ComboConfig.Items.Contains(My.Resources.SN_CONFIGURATIONFROMELEMENT) Then ComboConfig.Items.Insert(1, My.Resources.SN_CONFIGURATIONFROMELEMENT)
                             ComboConfig.SelectedItem = My.Resources.SN_CONFIGURATIONFROMELEMENT
                             m_bDontUpdateGrid = False
                             GroupPlacement.Enabled = False
@@ -291,6 +292,7 @@ Partial Public Class dlgHWPlacement
                         ToggleParams.Visible = False
                         ' The edge has two adjacent faces, 0 and 1. The combo is disabled, so it
                         ' only displays the chosen one.
+                        ComboFace.Items.Clear()
                         ComboFace.Items.Add(0)
                         ComboFace.Items.Add(1)
                         ComboFace.Text = m_cHardware.SelectedEdgeFace
