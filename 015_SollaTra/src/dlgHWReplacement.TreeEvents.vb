@@ -117,7 +117,7 @@ Partial Public Class dlgHWReplacement
         ComboHWType.Visible = False
 
         If e.Column.Key = "TypeNew" Then
-            Dim pPos As Point = New Point(e.Cell.UIElement.Rect.Left + 1, Me.TreeHWComp.Top + e.Cell.UIElement.Rect.Top)
+            Dim pPos As Point = New Point(e.Cell.UIElement.Rect.Left + 1, Me.TreeHWType.Top + e.Cell.UIElement.Rect.Top)
             Dim pSize As Size = Me.ComboHWType.Size
             pSize.Width = e.Cell.UIElement.Rect.Width
             Me.ComboHWType.Location = pPos
@@ -130,7 +130,9 @@ Partial Public Class dlgHWReplacement
                 ' the cell text.
                 Me.ComboHWType.SelectedIndex = Val(CType(CType(e.Cell, Object), Infragistics.Shared.SubObjectBase).Tag)
             Else
+                Me.ComboHWType.Tag = Nothing
                 Me.ComboHWType.SelectedIndex = 0
+                Me.ComboHWType.Tag = e.Cell
             End If
 
             ' Shown after setting the index because the change handler hides the combo.
@@ -252,6 +254,7 @@ Partial Public Class dlgHWReplacement
     End Sub
 
     Private Sub TreeLibrary_AfterSelect(sender As Object, e As Infragistics.Win.UltraWinTree.SelectEventArgs) Handles TreeLibrary.AfterSelect
+        If e.NewSelections.Count = 0 Then Exit Sub
         Dim pBtn As Infragistics.Win.UltraWinEditors.DropDownEditorButton = CType(Me.txtNewElement.ButtonsRight(0), Infragistics.Win.UltraWinEditors.DropDownEditorButton)
 
         If pBtn.IsDroppedDown Then
