@@ -314,7 +314,7 @@ Partial Public Class dlgHWReplacement
 
     Private Sub populateHWTreeView(ByVal cChildShapes As Object)
 
-        ' Any failure ends this level of the walk silently. Recursive calls have their own Try, so
+        ' A failure while inspecting one shape skips that shape silently. Recursive calls have their own Try, so
         ' a failure inside a subgroup does not stop its siblings.
         Try
             Dim objTshape As Object
@@ -323,6 +323,7 @@ Partial Public Class dlgHWReplacement
 
 
                 For Each objTshape In cChildShapes
+                    Try
 
                     Debug.Print((objTshape.instanceshape.name))
 
@@ -375,6 +376,10 @@ Partial Public Class dlgHWReplacement
 
                         End If
                     End If
+
+                    Catch ex As Exception
+
+                    End Try
 
                     ' This runs after the linked-element check and for every shape, including
                     ' suppressed or linked ones. Links found on one shape hide only the shapes
