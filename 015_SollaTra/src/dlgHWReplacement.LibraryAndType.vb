@@ -70,6 +70,7 @@ Partial Public Class dlgHWReplacement
                 nodeNew.Tag = objDir
                 nodeNew.Override.NodeAppearance.Image = 2
                 nodeNew.Override.ExpandedNodeAppearance.Image = 2
+                nodeNew.Override.ShowExpansionIndicator = Infragistics.Win.UltraWinTree.ShowExpansionIndicator.Always
             Next
 
             arrFiles = objDirInfo.GetFiles("*.ics")
@@ -223,7 +224,9 @@ Partial Public Class dlgHWReplacement
                         For iPos As Integer = objTShapeHW.childshapes.count To 1 Step -1
 
                             Dim objHWPart = objTShapeHW.childshapes.item(iPos)
-                            Dim objVar = objHWPart.InstanceShape.Components(IC.EyeShapeComponentTypes.triVariable).Item(1)
+                            Dim objVarComps = objHWPart.InstanceShape.Components(IC.EyeShapeComponentTypes.triVariable)
+                            If objVarComps.Count = 0 Then Continue For
+                            Dim objVar = objVarComps.Item(1)
                             Dim strFileName As String = objVar.Variable(IC.EyeVariableComponentVariables.triName, 7).Value
                             Dim strHW = Path.GetFileName(strFileName)
 
