@@ -102,9 +102,6 @@ Partial Public Class dlgHWReplacement
 
             Dim intMirror As Integer = TriPos.Variable(DordaTra.EyePositionAndAnchorComponentVariables.triMirror).value
 
-            ' From here on the old element is gone. Everything after this works only on the new
-            ' element.
-            cIZElement.Remove()
             Dim objShape As Object = Nothing
 
             ' m_cHardwareList caches one loaded shape per file name. The first use of a file loads
@@ -125,6 +122,10 @@ Partial Public Class dlgHWReplacement
                 ' cached-copy path.
                 m_cHardware.AddFileAttributes(cHWToReplace.HWFileName, objShape)
             End If
+
+            ' The old element is removed only once the new element is in place. Everything after
+            ' this works only on the new element.
+            cIZElement.Remove()
 
             Dim instanceShape As Object = XformIZElementToTShape(varHWTShape, objShape)
 
@@ -330,11 +331,12 @@ Partial Public Class dlgHWReplacement
             End If
             If My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Cursor.Current = Cursors.WaitCursor
-                Dim dialog As New dlgHWPreview()
-                dialog.ICBaseApp = m_cIZBaseApp
-                dialog.SelectedHWDir = strSrcDir
-                dialog.SelectedHW = strNewFile & ".ics"
-                dialog.ShowDialog()
+                Using dialog As New dlgHWPreview()
+                    dialog.ICBaseApp = m_cIZBaseApp
+                    dialog.SelectedHWDir = strSrcDir
+                    dialog.SelectedHW = strNewFile & ".ics"
+                    dialog.ShowDialog()
+                End Using
                 Cursor.Current = Cursors.Default
             End If
         End If
@@ -358,11 +360,12 @@ Partial Public Class dlgHWReplacement
 
                 If My.Computer.FileSystem.FileExists(strObjPathModels & cHWToReplace.HWFolder & "\" & cHWToReplace.HWName & ".ics") Then
                     Cursor.Current = Cursors.WaitCursor
-                    Dim dialog As New dlgHWPreview()
-                    dialog.ICBaseApp = m_cIZBaseApp
-                    dialog.SelectedHWDir = cHWToReplace.HWFolder
-                    dialog.SelectedHW = cHWToReplace.HWName & ".ics"
-                    dialog.ShowDialog()
+                    Using dialog As New dlgHWPreview()
+                        dialog.ICBaseApp = m_cIZBaseApp
+                        dialog.SelectedHWDir = cHWToReplace.HWFolder
+                        dialog.SelectedHW = cHWToReplace.HWName & ".ics"
+                        dialog.ShowDialog()
+                    End Using
                     Cursor.Current = Cursors.Default
                 End If
             End If
@@ -396,11 +399,12 @@ Partial Public Class dlgHWReplacement
             End If
             If My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Cursor.Current = Cursors.WaitCursor
-                Dim dialog As New dlgHWPreview()
-                dialog.ICBaseApp = m_cIZBaseApp
-                dialog.SelectedHWDir = strSrcDir
-                dialog.SelectedHW = strNewFile & ".ics"
-                dialog.ShowDialog()
+                Using dialog As New dlgHWPreview()
+                    dialog.ICBaseApp = m_cIZBaseApp
+                    dialog.SelectedHWDir = strSrcDir
+                    dialog.SelectedHW = strNewFile & ".ics"
+                    dialog.ShowDialog()
+                End Using
                 Cursor.Current = Cursors.Default
             End If
         End If
@@ -430,11 +434,12 @@ Partial Public Class dlgHWReplacement
             End If
             If My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Cursor.Current = Cursors.WaitCursor
-                Dim dialog As New dlgHWPreview()
-                dialog.ICBaseApp = m_cIZBaseApp
-                dialog.SelectedHWDir = strSrcDir
-                dialog.SelectedHW = strNewFile & ".ics"
-                dialog.ShowDialog()
+                Using dialog As New dlgHWPreview()
+                    dialog.ICBaseApp = m_cIZBaseApp
+                    dialog.SelectedHWDir = strSrcDir
+                    dialog.SelectedHW = strNewFile & ".ics"
+                    dialog.ShowDialog()
+                End Using
                 Cursor.Current = Cursors.Default
             End If
         End If
