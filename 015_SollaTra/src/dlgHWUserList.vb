@@ -34,7 +34,7 @@ Public Class dlgHWUserList
             Exit Sub
         End If
         If e.KeyCode = Keys.Enter Then
-            If e.Control Then
+            If e.Control And btnOk.Enabled Then
                 btnOk_Click(btnOk, New System.EventArgs)
             End If
             Exit Sub
@@ -159,6 +159,8 @@ Public Class dlgHWUserList
             If bOk = DialogResult.Yes Then
                 Try
                     System.IO.File.Delete(treeNode.Key.Substring(3))
+                    btnOk.Enabled = False
+                    btnDeleteEntry.Enabled = False
                     ' The node is removed only after the file delete succeeds, so a failed delete
                     ' leaves it listed.
                     treeNode.Remove()
@@ -179,6 +181,13 @@ Public Class dlgHWUserList
         If e.NewSelections.Count <= 0 Then Exit Sub
 
         If e.NewSelections(0).Key.StartsWith("ID_") Then
+            CollectionTabPages = TabConfigs.TabPages
+            ' TabPage1 is kept as the first configuration; removing from the end keeps indices
+            ' valid.
+            For i = CollectionTabPages.Count - 1 To 1 Step -1
+                TabConfigs.TabPages.RemoveAt(i)
+            Next
+
             m_cHWConfList = DataUtils.GetUserList(e.NewSelections(0).Key.Substring(3))
             If m_cHWConfList Is Nothing Then Exit Sub
             If m_cHWConfList.Count <= 0 Then
@@ -188,12 +197,6 @@ Public Class dlgHWUserList
             btnOk.Enabled = True
             btnDeleteEntry.Enabled = True
             'in base al numero delle configurazioni si aggiungono le tabpage
-            CollectionTabPages = TabConfigs.TabPages
-            ' TabPage1 is kept as the first configuration; removing from the end keeps indices
-            ' valid.
-            For i = CollectionTabPages.Count - 1 To 1 Step -1
-                TabConfigs.TabPages.RemoveAt(i)
-            Next
 
             For i = 1 To m_cHWConfList.Count - 1
                 ' Tab index equals list index; with three configurations this adds "Conf:2" and
@@ -216,10 +219,10 @@ Public Class dlgHWUserList
         If treeNode Is Nothing Then Exit Sub
 
         If treeNode.Key.StartsWith("ID_") Then
-            ' Unlike AfterSelect, only Nothing is rejected here, and the dialog position is not
+            ' As in AfterSelect, Nothing and an empty list are rejected; the dialog position is not
             ' saved.
             m_cHWConfList = DataUtils.GetUserList(treeNode.Key.Substring(3))
-            If Not m_cHWConfList Is Nothing Then
+            If Not m_cHWConfList Is Nothing AndAlso m_cHWConfList.Count > 0 Then
                 m_bAccepted = True
                 Me.Close()
             End If
