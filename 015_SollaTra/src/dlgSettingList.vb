@@ -42,7 +42,7 @@ Public Class dlgSettingList
         If e.KeyCode = Keys.Escape Then
             Me.Close()
         ElseIf e.KeyCode = Keys.Enter Then
-            If e.Control Then
+            If e.Control AndAlso btnOk.Enabled Then
                 Call btnOk_Click(btnOk, New System.EventArgs)
             Else
             End If
