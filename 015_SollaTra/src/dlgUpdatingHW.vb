@@ -17,6 +17,7 @@ Public Class dlgUpdatingHW
         Call setActiveLanguage()                    'Imposta lingua attiva per form
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
+        Me.KeyPreview = True
 
 
     End Sub
