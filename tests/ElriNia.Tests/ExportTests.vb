@@ -237,6 +237,18 @@ Public Class ExportTests
         Assert.Equal(strImages & "Drawers 450.jpg", image("Drawer front_221"))
     End Sub
 
+    <Fact>
+    Public Sub Dialog_LetsTheUserDeselectTheSelectedNode()
+        Dim ex As Exception = Nothing
+        Export(Sub(f)
+                   Dim cNode = FindNode(f.TreeList.Nodes, "Rail")
+                   cNode.Selected = True
+                   ex = Record.Exception(Sub() cNode.Selected = False)
+               End Sub)
+        Assert.Null(ex)
+        Assert.Contains("Kitchen/Rail_7.ini", IniFiles())
+    End Sub
+
     Private Shared Function NodeKeys(ByVal cNodes As Infragistics.Win.UltraWinTree.TreeNodesCollection) As IEnumerable(Of String)
         Return cNodes.SelectMany(Function(n) {n.Key}.Concat(NodeKeys(n.Nodes)))
     End Function
@@ -360,6 +372,32 @@ Public Class ExportTests
         Assert.Equal("Foro_1|25.000000|0.0000000000|0.0000000000|1.0000000000|0", lines(i + 3))
         Assert.Equal("POrg|570.000000|500.000000|0.000000", lines(i + 6))
         Assert.Equal("Linea2|630.000000|500.000000|0.000000|630.000000|540.000000|0.000000|", lines(i + 8))
+    End Sub
+
+    <Fact>
+    Public Sub ExportPart_WritesEachHoleGroupsOwnAdditionalValues()
+        ' Two rows of holes in one panel: the first with pitch 3 (additional diameter 8, 2 holes,
+        ' depth 4), the second with pitch 0, which has no additional values.
+        Dim strRow = "<feature id=""{0}"" name=""Row {0}"" size=""5 37 12"" position=""37 {1} 18"" shapeType=""compound""><shape><component kind=""triVariable"">" &
+            "<variable kind=""2"" index=""0"" value=""JalsarioEng"" /><variable kind=""2"" index=""1"" value=""MHoleComponent"" />" &
+            "<variable kind=""1"" index=""11"" value=""1"" type=""int"" /><variable kind=""1"" index=""17"" value=""1"" type=""int"" />" &
+            "<variable kind=""1"" index=""20"" value=""{2}"" type=""int"" /><variable kind=""1"" index=""23"" value=""{3}"" type=""double"" />" &
+            "<variable kind=""1"" index=""24"" value=""{4}"" type=""double"" /><variable kind=""1"" index=""25"" value=""{5}"" type=""double"" />" &
+            "<variable kind=""1"" index=""26"" value=""5"" type=""double"" /><variable kind=""1"" index=""27"" value=""12"" type=""double"" />" &
+            "<variable kind=""1"" index=""28"" value=""2"" type=""int"" /></component></shape>" &
+            "<feature id=""{0}1"" name=""Hole {0}.1"" size=""5 5 12"" /><feature id=""{0}2"" name=""Hole {0}.2"" size=""5 5 12"" position=""0 32 0"" /></feature>"
+        Dim strScene = Path.Combine(m_strOut, "rows.scene.xml")
+        File.WriteAllText(strScene, "<scene name=""Rows""><part id=""1"" name=""Side"" size=""560 720 18"">" &
+                          "<attributeSet name=""OKEPanello""><attribute name=""Material"" value=""Oak 18"" /></attributeSet>" &
+                          "<feature id=""10"" name=""Body"" size=""560 720 18"" />" &
+                          String.Format(strRow, 11, 100, 3, 8, 2, 4) & String.Format(strRow, 12, 400, 0, 0, 0, 0) & "</part></scene>")
+        Host.Start(strScene)
+        Dim lines = New ExportToQCAM().ExportPart(Host.Find("Side"), Host.Find("Side").TreeShape).ToString.Split({Environment.NewLine}, StringSplitOptions.None)
+
+        Dim cDefs = lines.Where(Function(l) l.StartsWith("DefForo|")).ToArray()
+        Assert.Equal(2, cDefs.Length)
+        Assert.StartsWith("DefForo|3|0.000000|0.000000|8.000000|2.000000|4.000000|5.000000|", cDefs(0))
+        Assert.StartsWith("DefForo|0|0.000000|0.000000|0.000000|0.000000|0.000000|5.000000|", cDefs(1))
     End Sub
 
     <Fact>
