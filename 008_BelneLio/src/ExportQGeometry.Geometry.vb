@@ -63,9 +63,10 @@ Partial Public Class ExportQGeometry
         Dim cPointSource As ICVector4d = New ICVector4d()
         Dim cPointDest As ICVector4d = New ICVector4d()
         Dim axis As ICVector4d = New ICVector4d()
-        ' Normal components are taken as absolute values, so opposite-facing normals give the same
-        ' rotation, e.g. (0,0,-1) becomes (0,0,1).
-        cVector1.SetPosition(Math.Abs(cIZVector.X), Math.Abs(cIZVector.Y), Math.Abs(cIZVector.Z))
+        ' A normal whose components add up below zero is reversed, so opposite-facing normals give
+        ' the same rotation, e.g. (0,0,-1) becomes (0,0,1); a tilted normal keeps its line.
+        Dim dSign As Double = If(cIZVector.X + cIZVector.Y + cIZVector.Z < 0, -1.0, 1.0)
+        cVector1.SetPosition(dSign * cIZVector.X, dSign * cIZVector.Y, dSign * cIZVector.Z)
         ' API positions are scaled by 1000 here, matching the bounding box and the debug output.
         cPointSource.SetPosition(cIZPoint.X * 1000, cIZPoint.Y * 1000, cIZPoint.Z * 1000)
         cVector2.SetPosition(0, 0, 1)
@@ -135,6 +136,7 @@ Next_Anchor:
             If lID <> 0 Then
                 lIsMirrored = isShapeMirrored(objAnchorShape.instanceshape)
                 lIsModified = lIsModified Xor lIsMirrored
+                Err.Clear()
             Else
                 GoTo Exit_Label
             End If
