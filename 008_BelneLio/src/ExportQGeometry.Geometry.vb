@@ -175,9 +175,9 @@ Exit_Label:
         ' iStrokeDivisor samples; 0 or less yields an empty array because the loop never runs.
         Dim cIZVector4d(iStrokeDivisor - 1) As ICVector4d
 
-        ' Samples t = 0, 1/n, … (n-1)/n, so t = 1 is never evaluated; n = 4 gives 0, 0.25, 0.5,
-        ' 0.75.
-        Dim dblTimeInc As Double = 1 / iStrokeDivisor
+        ' Samples t = 0 to 1 in n - 1 steps, so both ends are evaluated; n = 4 gives 0, 1/3, 2/3
+        ' and 1.
+        Dim dblTimeInc As Double = 1 / (iStrokeDivisor - 1)
         Dim dblTime As Double = 0
         Dim i As Integer
         For i = 0 To iStrokeDivisor - 1
