@@ -235,10 +235,7 @@ Partial Public Class ExportToQCAM
 							cStreamWriter.WriteLine()
 						Next
 
-						' This closing line is spelled with a lowercase "s" in "Bspline", unlike
-						' the other BSpline blocks. Anything that reads the file sees it exactly
-						' as written here.
-						cStreamWriter.WriteLine("End Stroked Bspline")
+						cStreamWriter.WriteLine("End Stroked BSpline")
 
 					Case eZCurve2DType.Z_CURVE2D_FILLET
 						cStreamWriter.WriteLine("Fillet" & i + 1)
