@@ -206,6 +206,30 @@ Public Class ToolTests
         Assert.Equal("", faces())
     End Sub
 
+    <Fact>
+    Public Sub PanelInformations_ReadSectionsThatEndTheFile()
+        ' Material files whose last section runs to the end of the file, with no blank line after it.
+        Dim strMaterials = Path.Combine(Folder, "Library", "Panels", "Materials", "Test")
+        Directory.CreateDirectory(strMaterials)
+        File.WriteAllText(Path.Combine(strMaterials, "PriceLast.dat"), "[Types]" & vbCrLf & "Oak;oak.png;80" & vbCrLf & vbCrLf & "[Price]" & vbCrLf & "10;12.5" & vbCrLf & "18;18")
+        File.WriteAllText(Path.Combine(strMaterials, "TypesLast.dat"), "[Price]" & vbCrLf & "15" & vbCrLf & vbCrLf & "[Types]" & vbCrLf & "White;white.png")
+        Using cKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Prirevo\JalsarioEng")
+            cKey.SetValue("LibDir", Path.Combine(Folder, "Library"))
+        End Using
+        Dim door = New GARDENIAPannello.Pannello(Host.Find("111").Shape)
+        Assert.Equal(18.0, door.S)
+
+        ' The 18 mm row is the last line of the file: its price is taken.
+        Assert.True(Global.CydeZo.DataUtils.populatePanelInformations("Test", "PriceLast", "Oak", door))
+        Assert.Equal(18.0, door.UnitPrice)
+        Assert.Equal("oak.png", door.Texture)
+        Assert.Equal(80, door.Transparency)
+
+        ' No type row matches and the list ends the file: the flat price is still read.
+        Assert.True(Global.CydeZo.DataUtils.populatePanelInformations("Test", "TypesLast", "Oak", door))
+        Assert.Equal(15.0, door.UnitPrice)
+    End Sub
+
     Private Shared Function Finish(ByVal e As SceneElement) As Object
         Return e.Shape.Components(DordaTra.EyeShapeComponentTypes.triShapeFinish).Item(1).SurfaceFinish
     End Function
