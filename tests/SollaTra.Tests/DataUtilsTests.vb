@@ -104,4 +104,18 @@ Public Class DataUtilsTests
         Assert.Null(DataUtils.getHWConfigurationSetting(Path.Combine(DataFolder, "Configurations", "NoSuch.txt")))
     End Sub
 
+    <Fact>
+    Public Sub Steps_SkipLinesThatAreNoNumber()
+        Dim strFile As String = Path.Combine(DataFolder, "Steps.dat")
+        Dim strOld As String = File.ReadAllText(strFile)
+        File.WriteAllText(strFile, "Steps" & vbCrLf & "32" & vbCrLf & "   " & vbCrLf & "64" & vbCrLf)
+        Try
+            Dim cCombo As New ComboBox
+            DataUtils.populateComboSteps(cCombo)
+            Assert.Equal({"32", "64"}, cCombo.Items.Cast(Of String)())
+        Finally
+            File.WriteAllText(strFile, strOld)
+        End Try
+    End Sub
+
 End Class
