@@ -109,6 +109,61 @@ Public Class BOMDialogTests
         Assert.Equal({"Supplier=BETA", "Finish=Matt"}, door.CustomProperties.Props.Select(Function(p) p.Key & "=" & CStr(p.Value)))
     End Sub
 
+    <Fact>
+    Public Sub Marking_NamesAnAssemblyOutsideTheCabinetsOnce()
+        ' Two panels in an assembly that no cabinet holds: the assembly takes the next cabinet
+        ' name once, after the kitchen's two cabinets.
+        Dim shelves = Host.Doc.Add(Nothing, New SceneElement(interop.ValvaVik.eZElementType.Z_ELEMENT_ASSEMBLY, "Shelves"))
+        MoveUnder("Plinth", "Shelves")
+        MoveUnder("Door", "Shelves")
+        Dim dlg = OpenBOM()
+        Using driver As New DialogDriver()
+            driver.Answer(Of Global.CydeZo.dlgCount)(Sub(f)
+                                                         f.txtCabPrefix.Text = "C"
+                                                         f.txtCabSuffix.Text = ""
+                                                         f.ToggleSetCabinetName.Checked = True
+                                                         f.btnOk.PerformClick()
+                                                     End Sub)
+            dlg.MenuMarkAllElements.PerformClick()
+        End Using
+        ' The dialog keeps its switches for the next marking; the other tests expect this one off.
+        SaveSetting("JalsarioEng-MarkElements", "Dialog", "SetCabinetName", "0")
+        Assert.Equal("C3", shelves.Name)
+    End Sub
+
+    <Fact>
+    Public Sub DrawersBOM_OfADottedName_RemovesItsBOM()
+        ' The BOM's file name has the dot as "_", the drawers file keeps it; each export removes
+        ' the other's file.
+        Elem("Base 600").Name = "Base.600"
+        Dim dlg = OpenBOM()
+        SelectNode(dlg, FindNode(dlg.TreeList.Nodes, "Base.600"))
+        Using driver As New DialogDriver()
+            driver.Answer(Of Global.CydeZo.dlgBOMSetting)(Sub(f) f.btnOk.PerformClick())
+            dlg.tsBtnCreateBOM.PerformClick()
+        End Using
+        Assert.True(File.Exists(Path.Combine(Folder, "Base_600.BOM")))
+        dlg.tsBtnCreateBOMDrawers.PerformClick()
+        Assert.True(File.Exists(Path.Combine(Folder, "Base.600_Drawers.bomd")))
+        Assert.False(File.Exists(Path.Combine(Folder, "Base_600.BOM")))
+    End Sub
+
+    <Fact>
+    Public Sub TextBOM_WritesHardwareWhosePricePropertyHasNoValue()
+        ' The hinge cup's price property is there but has no value: the sheet's price is written
+        ' and the export goes on.
+        Host.Find("113").CustomProperties.Props.Add(New KeyValuePair(Of String, Object)("GARDENIA_PRICE", Nothing))
+        Dim dlg = OpenBOM()
+        SelectNode(dlg, dlg.TreeList.Nodes(0))
+        Using driver As New DialogDriver()
+            driver.Answer(Of Global.CydeZo.dlgBOMSetting)(Sub(f) f.btnOk.PerformClick())
+            dlg.tsBtnCreateBOM.PerformClick()
+        End Using
+        Dim strBOM = File.ReadAllText(Path.Combine(Folder, "Kitchen.BOM"))
+        Assert.Contains("UnitPrice = 4.2", strBOM)
+        Assert.Contains("PartNumber = HW-HANDLE-128", strBOM)
+    End Sub
+
     ''' <summary>Moves an element of the scene under another.</summary>
     Private Sub MoveUnder(ByVal strElement As String, ByVal strParent As String)
         Dim e = Elem(strElement)
