@@ -83,4 +83,12 @@ Public Class HWConfigurationTests
         Assert.Equal(5.0, c.EndDistance)
     End Sub
 
+    <Fact>
+    Public Sub MinimumStep_TheStepFitsTheGap()
+        ' Length 100, D0 = D1 = 10, four elements: each gap is 26.67, so three steps of 9 fit.
+        Dim c = Config(3, 9, 10, 10, 4)
+        Assert.True(c.CalculateValues(100))
+        Assert.Equal(18.0, c.StepCalculated, 6)
+    End Sub
+
 End Class

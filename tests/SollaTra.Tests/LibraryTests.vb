@@ -65,4 +65,21 @@ Public Class LibraryTests
         Assert.True(dlg.TreeHW.Nodes.Count > 0)
     End Sub
 
+    <Fact>
+    Public Sub CreatePreviewShape_TheObjNamesTheMaterialFileBesideIt()
+        Dim strFolder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strFolder)
+        Try
+            Dim strModel As String = Path.Combine(strFolder, "Hinge.ics")
+            File.Copy(Path.Combine(TestLibrary.BinFolder, "Library", "Hardware", "Models", "Hinges", "Hinge.ics"), strModel)
+
+            Call New CreatePreview().CreatePreviewShape(App.OpenNewDoc(interop.ValvaVik.eZDocType.Z_SCENE, False, True, ""), strModel, True)
+
+            Assert.Equal("mtllib Hinge.mtl", File.ReadAllLines(Path.Combine(strFolder, "Hinge.obj"))(0))
+            Assert.True(File.Exists(Path.Combine(strFolder, "Hinge.mtl")))
+        Finally
+            Directory.Delete(strFolder, True)
+        End Try
+    End Sub
+
 End Class

@@ -88,4 +88,14 @@ Public Class ParametricTests
         Assert.True(ParamUtils.DoesParameterExist(side.Shape, "OffsetZ"))
     End Sub
 
+    <Fact>
+    Public Sub DropHook_WithoutASidePanel_RemovesTheRail()
+        Elem("Side right").Remove()
+        Dim cMessages = CaptureMessages(Sub() Host.DropOnShape("30", Host.Hook("Bottom", face:=2)))
+
+        ' No hollow space between two sides: the rail is taken away with the bad-selection message.
+        Assert.Null(App.ActiveSceneDoc.Find(30))
+        Assert.Single(cMessages)
+    End Sub
+
 End Class
