@@ -40,4 +40,12 @@ Public Class ParserTests
         Assert.Equal("[1.2]S", m_cHardware.ConvertExpressionToReadable(strExpression))
     End Sub
 
+    <Fact>
+    Public Sub ReadableLinks_ToAShapesOwnParameter_GoThereAndBack()
+        ' Larg is a parameter of shape 2 itself, not of its Shape1 like S, H and L.
+        Dim strExpression As String = m_cHardware.ConvertStringToExpression("[1.2]Larg")
+        Assert.EndsWith("\Shape2\Params\Larg", strExpression)
+        Assert.Equal("[1.2]Larg", m_cHardware.ConvertExpressionToReadable(strExpression))
+    End Sub
+
 End Class
