@@ -113,4 +113,34 @@ Public Class HardwareTests
         Assert.Equal(2, Holes(Elem("Side left")))
     End Sub
 
+    <Fact>
+    Public Sub PanelConfigOnAnEdge_SpacesTheHardwareAlongTheEdge()
+        ' What the library manager's drop on the top edge of the inner face of the left side
+        ' (x 18, z 720, y 0 to 560) keeps once its licence check passed, then its "Panel config".
+        Dim cHardware As New Global.SollaTra.Hardware
+        Dim tHardware As Type = GetType(Global.SollaTra.Hardware)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim hook = Host.Hook("Side left", face:=6)
+        hook.HitElementType = DordaTra.EyeHitElementTypes.triElementHitTypeEdge
+        hook.HitElement.PersID = 111
+        tHardware.GetField("m_cIZBaseApp", flags).SetValue(cHardware, App)
+        tHardware.GetField("m_iHwnd", flags).SetValue(cHardware, App.hWnd)
+        tHardware.GetField("m_objPage", flags).SetValue(cHardware, App.ActiveSceneDoc.Page)
+        tHardware.GetField("m_objDropHook", flags).SetValue(cHardware, hook)
+        Dim mgr As New Global.SollaTra.dlgHWLibraryMgr With {.IronCADApplication = App, .Hardware = cHardware}
+        mgr.Show(Host.Frame)
+        mgr.BtnConfigHWPanel.PerformClick()
+        ' Mode 4: three hinges, 100 mm from each end, so 180 mm apart.
+        With cHardware.Item(0)
+            .HWName = "Hinge" : .HWFileName = "Hinge.ics" : .HWDir = "Hinges"
+            .Mode = 4 : .Elements = 3 : .StartDistance = 100 : .EndDistance = 100 : .StepDist = 32
+        End With
+        OpenForm(Of Global.SollaTra.dlgHWPlacement)().btnOk.PerformClick()
+
+        Dim placed = Elem("Side left panel").Children.Single(Function(c) cHardware.IsAssemblyHW(c.Shape))
+        Assert.Equal({0, 0, 1.0, 18, 100, 720}, Placement(placed.Children(0)))
+        Assert.Equal({0, 0, 1.0, 18, 280, 720}, Placement(placed.Children(1)))
+        Assert.Equal({0, 0, 1.0, 18, 460, 720}, Placement(placed.Children(2)))
+    End Sub
+
 End Class
