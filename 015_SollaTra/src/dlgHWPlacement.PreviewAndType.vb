@@ -30,11 +30,12 @@ Partial Public Class dlgHWPlacement
 
         ' Tab order must match the order of m_cHardware items.
         Dim cConfig As HWConfiguration = m_cHardware.Item(TabConfigs.SelectedIndex)
-        Dim dlg As New dlgHWPreview
-        dlg.ICBaseApp = m_cIZBaseApp
-        dlg.SelectedHWDir = cConfig.HWDir
-        dlg.SelectedHW = cConfig.HWFileName
-        dlg.ShowDialog()
+        Using dlg As New dlgHWPreview
+            dlg.ICBaseApp = m_cIZBaseApp
+            dlg.SelectedHWDir = cConfig.HWDir
+            dlg.SelectedHW = cConfig.HWFileName
+            dlg.ShowDialog()
+        End Using
 
         Cursor.Current = Cursors.Default
     End Sub
