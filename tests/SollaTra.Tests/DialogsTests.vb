@@ -329,6 +329,29 @@ Public Class DialogsTests
         Assert.Equal("Hinges", cConfig.Item("LibDirName").AttributeValue)
     End Sub
 
+    <Fact>
+    Public Sub Replacement_KeepsTheHardwareWhenTheNewElementDoesNotLoad()
+        ' The new element's file is not a model the host can read.
+        Dim strNewFile As String = Path.Combine(m_strHinges, "Hinge B.ics")
+        File.WriteAllText(strNewFile, "not a model")
+        m_cCleanup.Add(strNewFile)
+        Dim dlg = OpenReplacement(0)
+
+        Dim cGroup = dlg.TreeHWComp.Nodes(0).Nodes(0)
+        dlg.txtNewElement.Tag = cGroup.Cells("NewElement")
+        dlg.txtNewElement.Visible = True
+        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
+        cCategory.Expanded = True
+        dlg.txtNewElement.Controls.OfType(Of Button)().First().PerformClick()
+        Application.DoEvents()
+        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge B").Selected = True
+        dlg.btnOk.PerformClick()
+
+        Dim hinge = Elem("20")
+        Assert.Equal(2, hinge.Children.Count)
+        Assert.All(hinge.Children, Sub(c) Assert.Equal("Hinge", c.Name))
+    End Sub
+
     ''' <summary>Opens the replacement dialog on the dropped hinge, on tab iTab (0 replace, 1 reload, 2 type).</summary>
     Private Function OpenReplacement(ByVal iTab As Integer, Optional ByVal beforeOpen As Action = Nothing) As dlgHWReplacement
         Host.DropOnShape("20", Host.Hook("Side left", face:=6))
@@ -425,6 +448,40 @@ Public Class DialogsTests
         Assert.False(File.Exists(Path.Combine(m_strHinges, "Hinge B_HWD.obj")))
         Assert.True(File.Exists(Path.Combine(m_strHinges, "Hinge.ics")))
         Assert.Equal({"Hinge"}, cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub LibraryManager_DeleteKeepsThePreviewsOfOtherElements()
+        ' "Hinge B2" starts with "Hinge B", but its previews are its own.
+        Dim strNewFile As String = Path.Combine(m_strHinges, "Hinge B.ics")
+        File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), strNewFile, True)
+        Dim strOther As String = Path.Combine(m_strHinges, "Hinge B2.ics")
+        File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), strOther, True)
+        File.WriteAllText(Path.Combine(m_strHinges, "Hinge B2.obj"), "")
+        File.WriteAllText(Path.Combine(m_strHinges, "Hinge B2_HWD.mtl"), "")
+        m_cCleanup.AddRange({strNewFile, strOther, Path.Combine(m_strHinges, "Hinge B2.obj"), Path.Combine(m_strHinges, "Hinge B2_HWD.mtl")})
+
+        Dim dlg = OpenLibraryManager()
+        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
+        cCategory.Expanded = True
+        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge B").Selected = True
+        WhenOpen(Of Form)(Sub(f) f.Controls.OfType(Of Button)().First().PerformClick(), "MessageBoxForm")
+        dlg.DeleteElementToolStripMenuItem.PerformClick()
+
+        Assert.False(File.Exists(strNewFile))
+        Assert.True(File.Exists(Path.Combine(m_strHinges, "Hinge B2.obj")))
+        Assert.True(File.Exists(Path.Combine(m_strHinges, "Hinge B2_HWD.mtl")))
+    End Sub
+
+    <Fact>
+    Public Sub LibraryManager_RecreatePreviewGivesTheHostItsDialogsBack()
+        m_cCleanup.AddRange({Path.Combine(m_strHinges, "Hinge.obj"), Path.Combine(m_strHinges, "Hinge.mtl"), Path.Combine(m_strHinges, "Hinge_HWD.obj"), Path.Combine(m_strHinges, "Hinge_HWD.mtl")})
+        Dim dlg = OpenLibraryManager()
+        SelectHinge(dlg)
+        dlg.btnRecreatePreview.PerformClick()
+
+        Assert.True(File.Exists(Path.Combine(m_strHinges, "Hinge.obj")))
+        Assert.False(CType(App, interop.ValvaVik.IZBaseAppSetups).SilentMode)
     End Sub
 
     <Fact>
