@@ -140,6 +140,82 @@ Public Class ExportTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CabinetBOM_GrandTotalCountsComponentsAndLoosePanelsWithTheirQuantities()
+        ' A PROActive component first (price 250 from OKE_PRICE, 2 of it), then panels outside
+        ' any cabinet: a generic one, 1000 x 500 in Oak (32.5), and a curved one, 800 x 400 in
+        ' White (18), 2 of each.
+        Dim strScene = Path.Combine(Folder, "Loose.scene.xml")
+        File.WriteAllText(strScene,
+            "<scene name=""Loose"">" &
+            "<assembly id=""400"" name=""Oven unit"" bomPartNumber=""PA-OVEN"" userQuantity=""2"">" &
+            "<customProperty name=""OKE_PRICE"" value=""250"" />" &
+            "<shape><component kind=""triVariable""><variable kind=""2"" index=""1"" value=""PROActiveUnit"" /></component></shape>" &
+            "</assembly>" &
+            "<part id=""410"" name=""Shelf"" size=""1000 500 20"" userQuantity=""2"">" &
+            "<attributeSet name=""OKEPanelloGeneric""><attribute name=""Material"" value=""Chipboard"" /><attribute name=""MaterialType"" value=""Oak"" /></attributeSet>" &
+            "<shape><component kind=""triVariable""><variable kind=""2"" index=""1"" value=""PanelGeneric"" /></component></shape>" &
+            "</part>" &
+            "<part id=""420"" name=""Bend"" size=""800 400 20"" userQuantity=""2"">" &
+            "<attributeSet name=""OKEPanelloCurved""><attribute name=""Material"" value=""Chipboard"" /><attribute name=""MaterialType"" value=""White"" /></attributeSet>" &
+            "<shape><component kind=""triVariable""><variable kind=""2"" index=""1"" value=""PanelCurved"" /></component></shape>" &
+            "</part>" &
+            "</scene>")
+        Host.Start(strScene)
+
+        Using cPackage As New OfficeOpenXml.ExcelPackage(New FileInfo(ExportCabinetBOM()))
+            OfficeOpenXml.CalculationExtension.Calculate(cPackage.Workbook)
+            Dim cTotal = cPackage.Workbook.Worksheets(1).Cells.Single(Function(c) c.Formula.StartsWith("SUM("))
+            ' 250 x 2 + (0.5 m2 x 32.5) x 2 + (0.32 m2 x 18) x 2
+            Assert.IsType(Of Double)(cTotal.Value)
+            Assert.Equal(544.02, CDbl(cTotal.Value), 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExcelReports_TakeTheSeedsExtensionInTheChosenFolder()
+        ' The seeds are .xlsx workbooks: a report asked for as .xls is saved as .xlsx in the
+        ' chosen folder, also when the folder's name holds the same extension text.
+        Dim strDir = Path.Combine(Folder, "Reports.xls")
+        Directory.CreateDirectory(strDir)
+        Dim dlg = OpenBOM()
+        Using driver As New DialogDriver()
+            driver.AcceptSave(Path.Combine(strDir, "Kitchen_HW.xls"))
+            dlg.ExportHardwareBOMToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(strDir, "Kitchen.xls"))
+            dlg.ExportCabinetBOMToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(strDir, "CAB-Kitchen.xls"))
+            dlg.ExportCabinetListToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(strDir, "Kitchen_Covers.xls"))
+            dlg.ExportCoverListToolStripMenuItem.PerformClick()
+        End Using
+
+        Assert.Equal({"CAB-Kitchen.xlsx", "Kitchen.xlsx", "Kitchen_Covers.xlsx", "Kitchen_HW.xlsx"},
+                     Directory.GetFiles(strDir).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
+    End Sub
+
+    <Fact>
+    Public Sub ExcelReports_TellTheUserWhenTheLibraryHasNoCabinetFolder()
+        Dim strLib = Path.Combine(Folder, "EmptyLibrary")
+        Directory.CreateDirectory(strLib)
+        Using cKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Prirevo\JalsarioEng")
+            cKey.SetValue("LibDir", strLib)
+        End Using
+        Dim dlg = OpenBOM()
+        Using driver As New DialogDriver()
+            driver.AcceptSave(Path.Combine(Folder, "Kitchen_HW.xlsx"))
+            dlg.ExportHardwareBOMToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(Folder, "Kitchen.xlsx"))
+            dlg.ExportCabinetBOMToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(Folder, "CAB-Kitchen.xlsx"))
+            dlg.ExportCabinetListToolStripMenuItem.PerformClick()
+            driver.AcceptSave(Path.Combine(Folder, "Kitchen_Covers.xlsx"))
+            dlg.ExportCoverListToolStripMenuItem.PerformClick()
+            ' Each report fails looking for its seed, and each says so.
+            Assert.Equal(4, driver.Messages.Count)
+        End Using
+    End Sub
+
     Private Function ExportCabinetBOM() As String
         Dim dlg = OpenBOM()
         Dim strFile = Path.Combine(Folder, "Kitchen.xlsx")
