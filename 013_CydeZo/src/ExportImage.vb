@@ -235,7 +235,7 @@ Public Class ExportImage
         ExportImageOfSelection = ""
 
     End Function
-    Public Function ExportImageOfElement(ByVal cIZElement As IZElement, ByVal iH As Integer, ByVal iW As Integer, ByVal bIsCabinet As Boolean) As String
+    Public Function ExportImageOfElement(ByVal cIZElement As IZElement, ByVal iW As Integer, ByVal iH As Integer, ByVal bIsCabinet As Boolean) As String
 
         ExportImageOfElement = ""
         Try
@@ -266,8 +266,8 @@ Public Class ExportImage
                 ' straight to the export.
                 Dim iElementsID() As Integer = GetIDOfElementsToHide(cIZSceneDoc, cIZElement)
 
-                ' There is no resize here; iH and iW go directly to the export.
-                cIZSceneDoc.ExportImage2(strPath, eZImageFormat.Z_IMAGE_JPG, iH, iW, True, iElementsID)
+                ' There is no resize here; iW and iH go directly to the export.
+                cIZSceneDoc.ExportImage2(strPath, eZImageFormat.Z_IMAGE_JPG, iW, iH, True, iElementsID)
                 cIZSceneDoc.CameraMgr.ActiveCamera.Position = vrStartPos
                 cIZSceneDoc.CameraMgr.ActiveCamera.CenterOfInterest = vrStartCOI
                 cIZSceneDoc.CameraMgr.ActiveCamera.FieldOfView = dbStartFOV
