@@ -976,7 +976,6 @@ Public Class ExportCoversList
                     ' stream is closed right after loading, and only the first sheet is used.
                     Using fs As New FileStream(strFolder + "MaterialCList.xlsx", FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                         cWorkBook = Workbook.Load(fs)
-                        fs.Close()
                     End Using
                 Catch ex As Exception
 

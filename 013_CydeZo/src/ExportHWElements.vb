@@ -832,8 +832,6 @@ Public Class ExportHWElements
                     End Try
                     oFs.WriteLine(strIndeks & ";" & strOpis & ";" & iIlosc & ";" & strJM & ";" & strKategoria)
                 Next
-                oFs.Flush()
-                oFs.Close()
             End Using
 
 

@@ -874,8 +874,6 @@ Public Class MarkElements
 
             sStreamOutput.WriteLine("# EndOfFile")
             sStreamOutput.Flush()
-
-            sStreamOutput.Close()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

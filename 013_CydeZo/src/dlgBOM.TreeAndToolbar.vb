@@ -226,7 +226,6 @@ Partial Public Class dlgBOM
                     Using objStream As FileStream = New FileStream(strLibFolder & "HWCList.xlsx",
                                         FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                         cWorkbook = Infragistics.Documents.Excel.Workbook.Load(objStream)
-                        objStream.Close()
                     End Using
                 Catch ex As Exception
                 End Try
@@ -253,7 +252,6 @@ Partial Public Class dlgBOM
                     Using objStream As FileStream = New FileStream(strPanelsFolder & "MaterialCList.xlsx", FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 
                         cWorkbook = Infragistics.Documents.Excel.Workbook.Load(objStream)
-                        objStream.Close()
                     End Using
                 Catch ex As Exception
                 End Try
@@ -270,7 +268,6 @@ Partial Public Class dlgBOM
                     Using objStream As FileStream = New FileStream(strPanelsFolder & "MaterialDataList.xlsx", FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 
                         cWorkbook = Infragistics.Documents.Excel.Workbook.Load(objStream)
-                        objStream.Close()
                     End Using
                 Catch ex As Exception
                 End Try

@@ -115,19 +115,18 @@ Module DataUtils
                 ' Steps.dat without a byte order mark is read in that encoding rather than
                 ' UTF-8.
                 Using oReader As New StreamReader(strStepFile, System.Text.Encoding.Default)
-                Dim strStep As String
-                Do
-                    strStep = oReader.ReadLine
-                    If strStep Is Nothing = False Then
-                        If strStep <> "" Then
-                            'check if it is a number
-                            If Val(strStep) > 0 Then
-                                cCombo.Items.Add(strStep.Trim)
+                    Dim strStep As String
+                    Do
+                        strStep = oReader.ReadLine
+                        If strStep Is Nothing = False Then
+                            If strStep <> "" Then
+                                'check if it is a number
+                                If Val(strStep) > 0 Then
+                                    cCombo.Items.Add(strStep.Trim)
+                                End If
                             End If
                         End If
-                    End If
-                Loop Until strStep Is Nothing
-                oReader.Close()
+                    Loop Until strStep Is Nothing
                 End Using
             Catch ex As Exception
 
