@@ -331,12 +331,7 @@ Partial Public Class dlgHWReplacement
             End If
             If My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Cursor.Current = Cursors.WaitCursor
-                Using dialog As New dlgHWPreview()
-                    dialog.ICBaseApp = m_cIZBaseApp
-                    dialog.SelectedHWDir = strSrcDir
-                    dialog.SelectedHW = strNewFile & ".ics"
-                    dialog.ShowDialog()
-                End Using
+                ShowHWPreview(strSrcDir, strNewFile & ".ics")
                 Cursor.Current = Cursors.Default
             End If
         End If
@@ -360,12 +355,7 @@ Partial Public Class dlgHWReplacement
 
                 If My.Computer.FileSystem.FileExists(strObjPathModels & cHWToReplace.HWFolder & "\" & cHWToReplace.HWName & ".ics") Then
                     Cursor.Current = Cursors.WaitCursor
-                    Using dialog As New dlgHWPreview()
-                        dialog.ICBaseApp = m_cIZBaseApp
-                        dialog.SelectedHWDir = cHWToReplace.HWFolder
-                        dialog.SelectedHW = cHWToReplace.HWName & ".ics"
-                        dialog.ShowDialog()
-                    End Using
+                    ShowHWPreview(cHWToReplace.HWFolder, cHWToReplace.HWName & ".ics")
                     Cursor.Current = Cursors.Default
                 End If
             End If
@@ -399,12 +389,7 @@ Partial Public Class dlgHWReplacement
             End If
             If My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Cursor.Current = Cursors.WaitCursor
-                Using dialog As New dlgHWPreview()
-                    dialog.ICBaseApp = m_cIZBaseApp
-                    dialog.SelectedHWDir = strSrcDir
-                    dialog.SelectedHW = strNewFile & ".ics"
-                    dialog.ShowDialog()
-                End Using
+                ShowHWPreview(strSrcDir, strNewFile & ".ics")
                 Cursor.Current = Cursors.Default
             End If
         End If
@@ -434,18 +419,23 @@ Partial Public Class dlgHWReplacement
             End If
             If My.Computer.FileSystem.FileExists(strObjPathModels & strSrcDir & "\" & strNewFile & ".ics") Then
                 Cursor.Current = Cursors.WaitCursor
-                Using dialog As New dlgHWPreview()
-                    dialog.ICBaseApp = m_cIZBaseApp
-                    dialog.SelectedHWDir = strSrcDir
-                    dialog.SelectedHW = strNewFile & ".ics"
-                    dialog.ShowDialog()
-                End Using
+                ShowHWPreview(strSrcDir, strNewFile & ".ics")
                 Cursor.Current = Cursors.Default
             End If
         End If
 
     End Sub
 #End Region
+
+    ''' <summary>Shows strFile of the models folder strDir in the modal preview dialog.</summary>
+    Private Sub ShowHWPreview(ByVal strDir As String, ByVal strFile As String)
+        Using dialog As New dlgHWPreview()
+            dialog.ICBaseApp = m_cIZBaseApp
+            dialog.SelectedHWDir = strDir
+            dialog.SelectedHW = strFile
+            dialog.ShowDialog()
+        End Using
+    End Sub
 
     Private Sub btnInfo_Click(ByVal sender As Object, e As EventArgs) Handles btnInfo.Click
         Dim clicInfo As JalsarioMain.JalsarioLic
