@@ -180,14 +180,7 @@ Public Class ExportTests
         Directory.CreateDirectory(strDir)
         Dim dlg = OpenBOM()
         Using driver As New DialogDriver()
-            driver.AcceptSave(Path.Combine(strDir, "Kitchen_HW.xls"))
-            dlg.ExportHardwareBOMToolStripMenuItem.PerformClick()
-            driver.AcceptSave(Path.Combine(strDir, "Kitchen.xls"))
-            dlg.ExportCabinetBOMToolStripMenuItem.PerformClick()
-            driver.AcceptSave(Path.Combine(strDir, "CAB-Kitchen.xls"))
-            dlg.ExportCabinetListToolStripMenuItem.PerformClick()
-            driver.AcceptSave(Path.Combine(strDir, "Kitchen_Covers.xls"))
-            dlg.ExportCoverListToolStripMenuItem.PerformClick()
+            ExportExcelReports(dlg, driver, strDir, ".xls")
         End Using
 
         Assert.Equal({"CAB-Kitchen.xlsx", "Kitchen.xlsx", "Kitchen_Covers.xlsx", "Kitchen_HW.xlsx"},
@@ -203,17 +196,22 @@ Public Class ExportTests
         End Using
         Dim dlg = OpenBOM()
         Using driver As New DialogDriver()
-            driver.AcceptSave(Path.Combine(Folder, "Kitchen_HW.xlsx"))
-            dlg.ExportHardwareBOMToolStripMenuItem.PerformClick()
-            driver.AcceptSave(Path.Combine(Folder, "Kitchen.xlsx"))
-            dlg.ExportCabinetBOMToolStripMenuItem.PerformClick()
-            driver.AcceptSave(Path.Combine(Folder, "CAB-Kitchen.xlsx"))
-            dlg.ExportCabinetListToolStripMenuItem.PerformClick()
-            driver.AcceptSave(Path.Combine(Folder, "Kitchen_Covers.xlsx"))
-            dlg.ExportCoverListToolStripMenuItem.PerformClick()
+            ExportExcelReports(dlg, driver, Folder, ".xlsx")
             ' Each report fails looking for its seed, and each says so.
             Assert.Equal(4, driver.Messages.Count)
         End Using
+    End Sub
+
+    ''' <summary>Saves the dialog's four Excel reports in strDir, each asked for with the extension strExt.</summary>
+    Private Shared Sub ExportExcelReports(ByVal dlg As Global.CydeZo.dlgBOM, ByVal driver As DialogDriver, ByVal strDir As String, ByVal strExt As String)
+        driver.AcceptSave(Path.Combine(strDir, "Kitchen_HW" & strExt))
+        dlg.ExportHardwareBOMToolStripMenuItem.PerformClick()
+        driver.AcceptSave(Path.Combine(strDir, "Kitchen" & strExt))
+        dlg.ExportCabinetBOMToolStripMenuItem.PerformClick()
+        driver.AcceptSave(Path.Combine(strDir, "CAB-Kitchen" & strExt))
+        dlg.ExportCabinetListToolStripMenuItem.PerformClick()
+        driver.AcceptSave(Path.Combine(strDir, "Kitchen_Covers" & strExt))
+        dlg.ExportCoverListToolStripMenuItem.PerformClick()
     End Sub
 
     Private Function ExportCabinetBOM() As String

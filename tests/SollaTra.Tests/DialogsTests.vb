@@ -309,13 +309,7 @@ Public Class DialogsTests
         ' The hinge's row in the structural hardware; its new element is picked in the library.
         Dim cGroup = dlg.TreeHWComp.Nodes(0).Nodes(0)
         Assert.Equal("Hinge", cGroup.Cells("Element").Value)
-        dlg.txtNewElement.Tag = cGroup.Cells("NewElement")
-        dlg.txtNewElement.Visible = True
-        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
-        cCategory.Expanded = True
-        dlg.txtNewElement.Controls.OfType(Of Button)().First().PerformClick()
-        Application.DoEvents()
-        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge B").Selected = True
+        PickNewElement(dlg, cGroup, "Hinge B")
         Assert.Equal("Hinge B", cGroup.Cells("NewElement").Value)
 
         dlg.btnOk.PerformClick()
@@ -338,18 +332,23 @@ Public Class DialogsTests
         Dim dlg = OpenReplacement(0)
 
         Dim cGroup = dlg.TreeHWComp.Nodes(0).Nodes(0)
-        dlg.txtNewElement.Tag = cGroup.Cells("NewElement")
-        dlg.txtNewElement.Visible = True
-        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
-        cCategory.Expanded = True
-        dlg.txtNewElement.Controls.OfType(Of Button)().First().PerformClick()
-        Application.DoEvents()
-        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = "Hinge B").Selected = True
+        PickNewElement(dlg, cGroup, "Hinge B")
         dlg.btnOk.PerformClick()
 
         Dim hinge = Elem("20")
         Assert.Equal(2, hinge.Children.Count)
         Assert.All(hinge.Children, Sub(c) Assert.Equal("Hinge", c.Name))
+    End Sub
+
+    ''' <summary>Picks strName in the library drop-down as the new element of the hardware row cRow.</summary>
+    Private Shared Sub PickNewElement(ByVal dlg As dlgHWReplacement, ByVal cRow As Infragistics.Win.UltraWinTree.UltraTreeNode, ByVal strName As String)
+        dlg.txtNewElement.Tag = cRow.Cells("NewElement")
+        dlg.txtNewElement.Visible = True
+        Dim cCategory = dlg.TreeLibrary.GetNodeByKey("MAIN").Nodes(0).Nodes(0)
+        cCategory.Expanded = True
+        dlg.txtNewElement.Controls.OfType(Of Button)().First().PerformClick()
+        Application.DoEvents()
+        cCategory.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().First(Function(n) n.Text = strName).Selected = True
     End Sub
 
     ''' <summary>Opens the replacement dialog on the dropped hinge, on tab iTab (0 replace, 1 reload, 2 type).</summary>
