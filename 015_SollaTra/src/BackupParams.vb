@@ -459,18 +459,9 @@ Public Class BackupParams
                     jPath = Nothing
                 Next j
 
+                ' The path is chosen with the same filter used at backup.
                 If jPath IsNot Nothing Then
-                    For j = 1 To jPath.Curves.Count
-                        ' Reads two entries per curve in the order BackupProfileExpression wrote
-                        ' them. The path is chosen with the same filter used at backup.
-                        If strExprProfiles(n) <> "" Then
-                            jPath.Variable(1, j).Expression = strExprProfiles(n)
-                        End If
-                        If strExprProfiles(n + 1) <> "" Then
-                            jPath.Variable(2, j).Expression = strExprProfiles(n + 1)
-                        End If
-                        n = n + 2
-                    Next
+                    RestorePathExpression(jPath, strExprProfiles, n)
                 End If
 
             Next i
@@ -483,15 +474,7 @@ Public Class BackupParams
             Dim jPathSweep2 = objShape.Components(DordaTra.EyeShapeComponentTypes.triPathSweep).Item(1)
             Dim jProfileShape2 = jPathSweep2.Profile
             Dim jPath2 = jProfileShape2.Components(DordaTra.EyeShapeComponentTypes.triPath).item(1)
-            For j = 1 To jPath2.Curves.Count
-                If strExprProfiles(n) <> "" Then
-                    jPath2.Variable(1, j).Expression = strExprProfiles(n)
-                End If
-                If strExprProfiles(n + 1) <> "" Then
-                    jPath2.Variable(2, j).Expression = strExprProfiles(n + 1)
-                End If
-                n = n + 2
-            Next
+            RestorePathExpression(jPath2, strExprProfiles, n)
         End If
 
         '// Profile And Path Associated n Variational Porile
@@ -510,19 +493,28 @@ Public Class BackupParams
                 Next j
 
                 If jPath IsNot Nothing Then
-                    For j = 1 To jPath.Curves.Count
-                        If strExprProfiles(n) <> "" Then
-                            jPath.Variable(1, j).Expression = strExprProfiles(n)
-                        End If
-                        If strExprProfiles(n + 1) <> "" Then
-                            jPath.Variable(2, j).Expression = strExprProfiles(n + 1)
-                        End If
-                        n = n + 2
-                    Next
+                    RestorePathExpression(jPath, strExprProfiles, n)
                 End If
             Next i
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Writes back the path's curve expressions from strExprProfiles, two entries per curve from n
+    ''' on, in the order BackupProfileExpression wrote them; n ends after the last entry read.
+    ''' </summary>
+    Private Sub RestorePathExpression(ByVal objPath As Object, ByVal strExprProfiles() As String, ByRef n As Integer)
+        Dim j As Integer
+        For j = 1 To objPath.Curves.Count
+            If strExprProfiles(n) <> "" Then
+                objPath.Variable(1, j).Expression = strExprProfiles(n)
+            End If
+            If strExprProfiles(n + 1) <> "" Then
+                objPath.Variable(2, j).Expression = strExprProfiles(n + 1)
+            End If
+            n = n + 2
+        Next
     End Sub
 
     Private Sub GetShapeExpressionLocks()
