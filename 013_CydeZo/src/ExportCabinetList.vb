@@ -421,12 +421,7 @@ Public Class ExportCabinetList
                         If strImageFilePath <> "" Then
 
                             ''Load the Image
-                            Dim img As System.Drawing.Image
-                            Using fs As System.IO.FileStream = New System.IO.FileStream(strImageFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                                Using imgFile As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
-                                    img = New System.Drawing.Bitmap(imgFile)
-                                End Using
-                            End Using
+                            Dim img As System.Drawing.Image = ExportImage.LoadImage(strImageFilePath)
 
                             Dim pic As WorksheetImage = New WorksheetImage(img)
                             ' The picture sits in the column right of the values, anchored from
@@ -529,12 +524,7 @@ Public Class ExportCabinetList
                         If strImageFilePath <> "" Then
 
 
-                            Dim img As System.Drawing.Image
-                            Using fs As System.IO.FileStream = New System.IO.FileStream(strImageFilePath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                                Using imgFile As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
-                                    img = New System.Drawing.Bitmap(imgFile)
-                                End Using
-                            End Using
+                            Dim img As System.Drawing.Image = ExportImage.LoadImage(strImageFilePath)
 
                             Dim pic As WorksheetImage = New WorksheetImage(img)
                             Dim startCell As WorksheetCell = cWorkSheet.Rows(iRow + 0).Cells(iStartCol + 2)

@@ -620,12 +620,7 @@ Public Class ExportHWElements
                 cWorkSheet.Rows(iRow).Height = 900
                 Dim strImage As String = m_cExportImage.ExportImageOfElement(cHWList.Item(i).HWElement, 600, 500, False)
                 If strImage <> "" Then
-                    Dim image As System.Drawing.Image
-                    Using fs As New FileStream(strImage, FileMode.Open, System.IO.FileAccess.Read)
-                        Using imgFile As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
-                            image = New System.Drawing.Bitmap(imgFile)
-                        End Using
-                    End Using
+                    Dim image As System.Drawing.Image = ExportImage.LoadImage(strImage)
                     Dim imgWorksheet As Excel.WorksheetImage = New Excel.WorksheetImage(image)
                     Dim celPicture As Excel.WorksheetCell = cWorkSheet.Rows(iRow).Cells(iStartCol + m_iCol_Image)
                     Dim celPictureEnd As Excel.WorksheetCell = cWorkSheet.Rows(iRow).Cells(iStartCol + m_iCol_Image)

@@ -27,6 +27,17 @@ Public Class ExportImage
             End While
         End If
     End Sub
+    ''' <summary>
+    ''' A copy of the picture in strPath, so the file is closed again and the next export can
+    ''' overwrite it.
+    ''' </summary>
+    Public Shared Function LoadImage(ByVal strPath As String) As System.Drawing.Image
+        Using fs As New System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Using imgFile As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                Return New System.Drawing.Bitmap(imgFile)
+            End Using
+        End Using
+    End Function
     Private Function ResizeImage(ByVal percorsoImmagine As String, ByVal destinationX As Integer, ByVal destinationY As Integer) As Boolean
 
         Try
