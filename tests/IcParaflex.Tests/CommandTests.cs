@@ -134,8 +134,8 @@ namespace IcParaflex.Tests
         }
 
         /// <summary>
-        /// Apply drill with nothing selected hands over the scene's cabinets; with DrillPanelsOnly
-        /// (the default) the panels inside them are drilled.
+        /// Apply drill with nothing selected, on a scene not drilled yet, finds no assembly with
+        /// hwdrill parts and drills the whole scene: the panels the hinges reach are drilled.
         /// </summary>
         [Fact]
         public void ApplyDrillWithNoSelectionDrillsThePanelsOfTheCabinets()
@@ -149,6 +149,29 @@ namespace IcParaflex.Tests
 
                 Assert.Equal(new[] { "Shelf pin", "HOLE_HWDRILL_1" }, host.Element("Side A").Children.Select(c => c.Name).ToArray());
                 Assert.Equal(new[] { "HOLE_HWDRILL_1" }, host.Element("Side B").Children.Select(c => c.Name).ToArray());
+            }
+        }
+
+        /// <summary>
+        /// Remove drill with nothing selected hands over the assemblies whose parts carry drill
+        /// holes, both cabinets and not the plain block, and takes out the holes of both.
+        /// </summary>
+        [Fact]
+        public void RemoveDrillWithNoSelectionHandsOverTheDrilledCabinets()
+        {
+            using (var host = new AddinHost(Cabinets.Replace("</scene>", "<part id='10' name='Block' size='100 100 100' position='3000 0 0' /></scene>")))
+            {
+                var okeQuery = new OKEQuery.OKEQuery();
+                Action<string, IZElement> licensed = (name, e) => typeof(OKEQuery.OKEQuery)
+                    .GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(okeQuery, new object[] { e });
+                licensed("ApplyDrillLicensed", null);
+
+                List<IZElement> list = Utilities.GetSelectedElementListForHWDrill(host.Doc);
+                list.ForEach(e => licensed("RemoveDrillLicensed", e));
+
+                Assert.Equal(new[] { "Cabinet A", "Cabinet B" }, list.Select(e => e.Name).ToArray());
+                Assert.Equal(new[] { "Shelf pin" }, host.Element("Side A").Children.Select(c => c.Name).ToArray());
+                Assert.Empty(host.Element("Side B").Children);
             }
         }
 

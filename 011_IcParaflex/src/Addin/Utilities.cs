@@ -57,9 +57,9 @@ namespace IcParaflex.Addin
         }
 
         /// <summary>
-        /// With a selection the selected elements are returned unchanged. The branch that scans
-        /// child elements only runs when the array it is looping over is empty, so that loop never
-        /// executes its body.
+        /// With a selection the selected elements are returned unchanged. With nothing selected the
+        /// scene's assemblies with hwdrill parts are returned: a top-level one whose own parts have
+        /// them, else what CallRecursiveElementForHWDrill finds below it.
         /// </summary>
         internal static List<IZElement> GetSelectedElementListForHWDrill(IZSceneDoc izSceneDoc)
         {
@@ -69,6 +69,7 @@ namespace IcParaflex.Addin
             if (zSelectedElements != null)
             {
                 Array sldSelectedElements = (Array)zSelectedElements.GetSelectedElements();
+                bool bNoSelection = sldSelectedElements.Length == 0;
 
                 if (sldSelectedElements.Length == 0)
                 {
@@ -117,7 +118,7 @@ namespace IcParaflex.Addin
                         }
                     }
 
-                    if (sldSelectedElements.Length == 0)
+                    if (bNoSelection)
                     {
                         if (izElement.Type == eZElementType.zDoc && AssemblyHasPartsWithHWDrill(izElement))
                         {
@@ -127,7 +128,7 @@ namespace IcParaflex.Addin
                             }
 
                             theElementList.Add(izElement);
-                            break;
+                            continue;
                         }
 
                         CallRecursiveElementForHWDrill(izElement, theElementList, 0);
