@@ -175,6 +175,23 @@ namespace IcParaflex.Tests
             }
         }
 
+        /// <summary>
+        /// Apply drill on two selected linked copies of a cabinet hands over the first only.
+        /// </summary>
+        [Fact]
+        public void ApplyDrillOnLinkedCopiesHandsOverTheFirstOnly()
+        {
+            using (var host = new AddinHost(Cabinets.Replace("name='Cabinet A'", "name='Cabinet A' link='1'").Replace("name='Cabinet B'", "name='Cabinet B' link='1'")))
+            {
+                var drilled = new List<string>();
+                host.Select("Cabinet A", "Cabinet B");
+
+                new Drilling(new IcParaflexConfiguration { DrillPanelsOnly = false }).ApplyDrill(Utilities.GetSelectedElementListForHWDrill(host.Doc), new OKEQuery.OKEQuery(), e => drilled.Add(e.Name));
+
+                Assert.Equal(new[] { "Cabinet A" }, drilled);
+            }
+        }
+
         /// <summary>The commands that need 016's licences show its refusal and change nothing.</summary>
         [Fact]
         public void LicensedCommandsShowTheRefusal()

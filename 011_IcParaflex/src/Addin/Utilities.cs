@@ -57,9 +57,10 @@ namespace IcParaflex.Addin
         }
 
         /// <summary>
-        /// With a selection the selected elements are returned unchanged. With nothing selected the
-        /// scene's assemblies with hwdrill parts are returned: a top-level one whose own parts have
-        /// them, else what CallRecursiveElementForHWDrill finds below it.
+        /// With a selection the selected elements are returned. With nothing selected the scene's
+        /// assemblies with hwdrill parts are returned: a top-level one whose own parts have them,
+        /// else what CallRecursiveElementForHWDrill finds below it. Linked copies of an element
+        /// already listed are left out.
         /// </summary>
         internal static List<IZElement> GetSelectedElementListForHWDrill(IZSceneDoc izSceneDoc)
         {
@@ -116,6 +117,11 @@ namespace IcParaflex.Addin
                                 break;
                             }
                         }
+                    }
+
+                    if (bAlreadyExist)
+                    {
+                        continue;
                     }
 
                     if (bNoSelection)
