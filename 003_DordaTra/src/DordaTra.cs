@@ -124,7 +124,7 @@ namespace DordaTra {
     /// Members from 0x10002 upward are kept in a separate id range from the camera members, which
     /// reuse the same ids as Camera.
     /// </summary>
-    [ComImport, Guid("00028F61-0000-0000-C000-000050001046"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch), TypeLibType(TypeLibTypeFlags.FDispatchable)]
+    [ComImport, Guid("00028F61-0000-0000-C000-000000000046"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch), TypeLibType(TypeLibTypeFlags.FDispatchable)]
     public interface CameraComponent
     {
         [DispId(0x10002)]
@@ -278,7 +278,7 @@ namespace DordaTra {
         void LoadIconImage([MarshalAs(UnmanagedType.BStr)] string imageFilename, [MarshalAs(UnmanagedType.BStr)] string maskFilename, [MarshalAs(UnmanagedType.Struct)] object iconSize);
     }
 
-    [ComImport, Guid("00028F10-0000-1000-C000-000000000046"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch), TypeLibType(TypeLibTypeFlags.FDispatchable)]
+    [ComImport, Guid("00028F10-0000-0000-C000-000000000046"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch), TypeLibType(TypeLibTypeFlags.FDispatchable)]
     public interface Catalogs
     {
         [DispId(0x00000001)]
