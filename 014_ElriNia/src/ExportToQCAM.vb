@@ -319,6 +319,7 @@ Partial Public Class ExportToQCAM
 
                 m_objICPage.ClearSelectedItems()
                 Dim iii As Integer
+                Try
                 If objSelection.Count > 0 Then
 
                     For iii = 1 To CInt(objSelection.Count)
@@ -376,6 +377,13 @@ Partial Public Class ExportToQCAM
                     Next
 
                 End If
+                Catch
+                    ' A failed export gives the scene back and closes the progress dialog before
+                    ' the error goes on to the caller.
+                    SuppressMainAssemblies(False)
+                    dlgProgressBar.Close()
+                    Throw
+                End Try
 
                 SuppressMainAssemblies(False)
 

@@ -249,6 +249,18 @@ Public Class ExportTests
         Assert.Contains("Kitchen/Rail_7.ini", IniFiles())
     End Sub
 
+    <Fact>
+    Public Sub Export_ThatFails_GivesBackTheSceneAndClosesItsProgressDialog()
+        ' A file named like the scene stands where the export makes the scene's folder.
+        Directory.CreateDirectory(m_strIni)
+        File.WriteAllText(Path.Combine(m_strIni, "Kitchen"), "")
+        Dim ex = Record.Exception(Sub() Export())
+
+        Assert.IsType(Of IOException)(ex)
+        Assert.All({"Base cabinet", "Worktop TBEXP", "Plinth"}, Sub(n) Assert.False(Host.Find(n).Suppressed, n))
+        Assert.Null(OpenForm(Of dlgExportProgress)())
+    End Sub
+
     Private Shared Function NodeKeys(ByVal cNodes As Infragistics.Win.UltraWinTree.TreeNodesCollection) As IEnumerable(Of String)
         Return cNodes.SelectMany(Function(n) {n.Key}.Concat(NodeKeys(n.Nodes)))
     End Function
