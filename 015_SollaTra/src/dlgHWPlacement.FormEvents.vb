@@ -564,10 +564,13 @@ Partial Public Class dlgHWPlacement
 
     ''' <summary>
     ''' This runs for both radio buttons, so one switch can run the body twice. The body reads
-    ''' OptDirectionX.Checked, not the sender.
+    ''' OptDirectionX.Checked, not the sender, and only the run that changes AxDirection swaps the
+    ''' X and Y expressions and their text boxes. A vertex change that flips the axis has already
+    ''' set AxDirection, so its own swap is the only one.
     ''' </summary>
     Private Sub OptDirectionX_CheckedChanged(sender As Object, e As EventArgs) Handles OptDirectionX.CheckedChanged, OptDirectionY.CheckedChanged
         If m_bOnInit Then Exit Sub
+        Dim lngOldAxDirection As Integer = m_cHardware.AxDirection
 
         If OptDirectionX.Checked Then
             ' AxDirection 1 is X and 2 is Y. The panel length always follows the active axis.
@@ -587,17 +590,22 @@ Partial Public Class dlgHWPlacement
 
         End If
         ResetApplyEnableState()
-        Dim sTmpExpX, sTmpExpY As String
+        Dim sTmpExpX, sTmpExpY As String, sXB4 As String
 
-        sTmpExpX = m_cHardware.ConvertStringToExpression(TxtParamX.Text)
-        sTmpExpY = m_cHardware.ConvertStringToExpression(txtParamY.Text)
+        If lngOldAxDirection <> m_cHardware.AxDirection Then
+            sTmpExpX = m_cHardware.ConvertStringToExpression(TxtParamX.Text)
+            sTmpExpY = m_cHardware.ConvertStringToExpression(txtParamY.Text)
 
-        m_cHardware.SetParamExpression_X("")
-        m_cHardware.SetParamExpression_Y("")
+            m_cHardware.SetParamExpression_X("")
+            m_cHardware.SetParamExpression_Y("")
 
-        If sTmpExpX <> "" Then m_cHardware.SetParamExpression_Y(sTmpExpX)
+            If sTmpExpX <> "" Then m_cHardware.SetParamExpression_Y(sTmpExpX)
 
-        If sTmpExpY <> "" Then m_cHardware.SetParamExpression_X(sTmpExpY)
+            If sTmpExpY <> "" Then m_cHardware.SetParamExpression_X(sTmpExpY)
+            sXB4 = TxtParamX.Text
+            TxtParamX.Text = txtParamY.Text
+            txtParamY.Text = sXB4
+        End If
 
         Dim cConfig As HWConfiguration = m_cHardware.Configurations(TabConfigs.SelectedIndex)
         cConfig.Length = m_dPanelLength

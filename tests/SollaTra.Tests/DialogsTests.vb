@@ -293,6 +293,24 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
+    Public Sub Placement_DirectionSwitchMovesTheParamExpressionToTheOtherAxis()
+        Dim dlg As dlgHWPlacement = Nothing
+        Dim cHardware = EditHinge(dlg)
+        dlg.TxtParamX.Text = "L-10"
+        Key(dlg.TxtParamX, ChrW(Keys.Enter))
+
+        dlg.OptDirectionY.PerformClick()
+        Application.DoEvents()
+        Assert.Equal("", cHardware.GetParamExpression_X())
+        Assert.Equal({"", "L-10"}, {dlg.TxtParamX.Text, dlg.txtParamY.Text})
+        ' Back along X, the expression is on X again.
+        dlg.OptDirectionX.PerformClick()
+        Application.DoEvents()
+        Assert.Equal("", cHardware.GetParamExpression_Y())
+        Assert.Equal({"L-10", ""}, {dlg.TxtParamX.Text, dlg.txtParamY.Text})
+    End Sub
+
+    <Fact>
     Public Sub Replacement_ReplacesTheHardwareWithAnotherElement()
         Dim strNewFile As String = Path.Combine(m_strHinges, "Hinge B.ics")
         File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), strNewFile, True)
