@@ -161,12 +161,12 @@ Public Class dlgHWPreview
 
         Try
             ' Load OBJ Model contains Hardware Component
-            Dim strObjFileName = Encoding.ASCII.GetString(Encoding.Default.GetBytes(strPath + "\" + strObjModelFileName))
-            ' The ANSI-to-ASCII round trip turns every non-ASCII byte into "?", and this replace
-            ' turns each one into "_". The lookup therefore expects an underscore on disk in place
-            ' of each such byte.
+            Dim strObjFileName = strPath + "\" + Encoding.ASCII.GetString(Encoding.Default.GetBytes(strObjModelFileName))
+            ' The ANSI-to-ASCII round trip of the file name turns every non-ASCII byte into "?",
+            ' and this replace turns each one into "_". The lookup therefore expects an underscore
+            ' on disk in place of each such byte of the name; the folder is taken as it is.
             strObjFileName = strObjFileName.Replace("?", "_")
-            Dim strObjDrillFileName = Encoding.ASCII.GetString(Encoding.Default.GetBytes(strPath + "\" + strObjModelDrillFileName))
+            Dim strObjDrillFileName = strPath + "\" + Encoding.ASCII.GetString(Encoding.Default.GetBytes(strObjModelDrillFileName))
             strObjDrillFileName = strObjDrillFileName.Replace("?", "_")
 
             If System.IO.File.Exists(strObjFileName) Then

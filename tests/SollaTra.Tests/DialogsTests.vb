@@ -311,6 +311,25 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
+    Public Sub Preview_ShowsAModelOfAFolderWithAnAccent()
+        Dim strDir As String = Path.Combine(Path.GetDirectoryName(m_strHinges), "Cerniere à")
+        Directory.CreateDirectory(strDir)
+        Try
+            File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), Path.Combine(strDir, "Hinge.ics"))
+            Call New CreatePreview().CreatePreviewShape(App.OpenNewDoc(interop.ValvaVik.eZDocType.Z_SCENE, False, True, ""), Path.Combine(strDir, "Hinge.ics"), True)
+            ' As the placement and replacement dialogs open it.
+            Using dlg As New dlgHWPreview With {.ICBaseApp = App, .SelectedHWDir = "Cerniere à", .SelectedHW = "Hinge.ics"}
+                dlg.Show(Host.Frame)
+                Application.DoEvents()
+                Assert.True(dlg.ViewportLayout1.Visible)
+                Assert.NotEmpty(dlg.ViewportLayout1.Entities)
+            End Using
+        Finally
+            Directory.Delete(strDir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Replacement_ReplacesTheHardwareWithAnotherElement()
         Dim strNewFile As String = Path.Combine(m_strHinges, "Hinge B.ics")
         File.Copy(Path.Combine(m_strHinges, "Hinge.ics"), strNewFile, True)
