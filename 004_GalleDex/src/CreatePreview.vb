@@ -196,7 +196,7 @@ Public Class CreatePreview
 
                 If blnCreate = True Then
 
-                    Dim filename As String = System.Text.Encoding.ASCII.GetString(System.Text.Encoding.Default.GetBytes(strFolder & "\" & strTempFile))
+                    Dim filename As String = strFolder & "\" & System.Text.Encoding.ASCII.GetString(System.Text.Encoding.Default.GetBytes(strTempFile))
                     filename = filename.Replace("?", "_")
                     ExportOBJElement(IZRoot, filename)
 
@@ -267,7 +267,7 @@ Public Class CreatePreview
             Dim strTempFile As String = IO.Path.GetFileNameWithoutExtension(strFile)
             strTempFile = strTempFile.Replace(".", "_")
             strTempFile = strTempFile & ".obj"
-            Dim filename As String = System.Text.Encoding.ASCII.GetString(System.Text.Encoding.Default.GetBytes(strFolder & "\" & strTempFile))
+            Dim filename As String = strFolder & "\" & System.Text.Encoding.ASCII.GetString(System.Text.Encoding.Default.GetBytes(strTempFile))
             filename = filename.Replace("?", "_")
             Call ExportOBJElement(cIZRoot, filename)
 
@@ -283,7 +283,7 @@ Public Class CreatePreview
 
             ' The second name extends the first, so "Anta.ics" gives "Anta.obj_HWD.obj" before the
             ' ".obj" stripping in ExportOBJElement.
-            filename = System.Text.Encoding.ASCII.GetString(System.Text.Encoding.Default.GetBytes(strFolder & "\" & strTempFile))
+            filename = strFolder & "\" & System.Text.Encoding.ASCII.GetString(System.Text.Encoding.Default.GetBytes(strTempFile))
             filename = filename.Replace("?", "_")
             Call ExportOBJElement(cIZRoot, filename)
 

@@ -73,6 +73,17 @@ Public Class CreatePreviewTests
     End Sub
 
     <Fact>
+    Public Sub CreatePreviewShape_WritesThePreviewInAFolderWithAnAccent()
+        Dim strModel As String = Path.Combine(LibraryFolder, "Doors", "Models", "Clàssic", "Door.ics")
+        Directory.CreateDirectory(Path.GetDirectoryName(strModel))
+        File.Copy(DoorModel, strModel)
+
+        Call New CreatePreview().CreatePreviewShape(NewScene(), strModel, True)
+
+        Assert.True(File.Exists(Path.ChangeExtension(strModel, ".obj")))
+    End Sub
+
+    <Fact>
     Public Sub LibraryManager_RecreatesThePreviewOfTheChosenElement()
         Dim cMgr As New LibraryMgr
         cMgr.OpenLibrary(App.ActivePage)
