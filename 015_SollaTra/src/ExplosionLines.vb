@@ -310,17 +310,22 @@ Public Class ExplosionLines
             For i As Integer = 0 To m_cHWComponents.Length - 1
                 Dim cTShape As Object = m_cHWComponents(i)
                 Dim bAlreadyExist As Object = False
-                ' An existing wire child named after the active configuration blocks creation and
-                ' only takes the bSuppress state. Wires of other configurations are left alone.
-                If Not cTShape.childshapes Is Nothing Then
-                    Dim iTot As Integer = cTShape.childshapes.count
+                ' An existing wire named after the active configuration, where creation below puts
+                ' it (under a group component, else under its parent), blocks creation and only
+                ' takes the bSuppress state. A wire this call made for a sibling does not block.
+                ' Wires of other configurations are left alone.
+                Dim objWireParent As Object = cTShape
+                If cTShape.instanceshape.type <> DordaTra.EyeShapeTypes.triGroupShape Then objWireParent = cTShape.parent
+                If Not objWireParent.childshapes Is Nothing Then
+                    Dim iTot As Integer = objWireParent.childshapes.count
                     For j As Integer = iTot To 1 Step -1
                         Try
-                            Dim cTSgChild As Object = cTShape.childshapes.item(j).instanceshape
+                            Dim cTSgChild As Object = objWireParent.childshapes.item(j).instanceshape
                             If cTSgChild.components(DordaTra.EyeShapeComponentTypes.triWire).count > 0 Then
                                 If cTSgChild.name = strComponentName Then
                                     cTSgChild.suppressed = bSuppress
-                                    bAlreadyExist = True
+                                    Dim iWireId As Integer = Utils.XformShapeToIZElement(cTSgChild).Id
+                                    If m_c3DWires Is Nothing OrElse Not m_c3DWires.Any(Function(w) w.Id = iWireId) Then bAlreadyExist = True
                                 End If
                             End If
                         Catch ex As Exception

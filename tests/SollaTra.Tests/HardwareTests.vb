@@ -85,6 +85,22 @@ Public Class HardwareTests
     End Sub
 
     <Fact>
+    Public Sub ExplosionLines_Suppress_ReachesTheLineOfAPartUnderItsHardware()
+        Dim hinge = DropHinge()
+        ' The line of a hinge part (a part, not a group) stands beside it under the hinge, named
+        ' after the active configuration.
+        Dim wire As SceneElement = App.ActiveSceneDoc.CreateWire()
+        wire.Name = App.ActiveSceneDoc.ConfigurationMgr.ActiveConfiguration.Name
+        wire.Shape.Components(DordaTra.EyeShapeComponentTypes.triWire).Add()
+        CType(hinge, IZAssembly).AddChild(wire)
+
+        Dim cLines As New Global.SollaTra.ExplosionLines(App)
+        cLines.StartElaboration({Elem("Side left panel").TreeShape}, True, False, False, False)
+
+        Assert.True(wire.Suppressed)
+    End Sub
+
+    <Fact>
     Public Sub DblClick_OpensThePlacementDialogOnTheHardware()
         DropHinge()
         Host.DoubleClick("20")
