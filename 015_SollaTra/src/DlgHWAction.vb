@@ -108,7 +108,7 @@ Public Class dlgHWAction
 
             ' Combo indices are passed as they stand, with index 0 being the no-change entry the
             ' guard tests. Hardware must be assigned before Apply is clicked.
-            m_cHardware.ApplySuppBOMState(ComboStructSupp.SelectedIndex, ComboCosmSupp.SelectedIndex, lBOMState, CheckBOMNoChange.Checked)
+            m_cHardware.ApplySuppBOMState(ComboStructSupp.SelectedIndex, ComboCosmSupp.SelectedIndex, lBOMState, ToggleCountOnlyHW.Checked)
         End If
 
     End Sub

@@ -285,16 +285,16 @@ Partial Public Class Hardware
 
     ''' <summary>
     ''' Sets the suppressed state of the structural and cosmetic hardware of the page (index 1
-    ''' suppresses, 2 shows, 0 leaves it) and their BOM state (1 in the BOM, 2 out, unless
-    ''' bBOMNoChange).
+    ''' suppresses, 2 shows, 0 leaves it) and their BOM state (1 in the BOM, 2 out, 0 leaves it);
+    ''' with a BOM state, bCountOnlyHW lists each hardware as one item, not its parts.
     ''' </summary>
-    Public Sub ApplySuppBOMState(ByVal iStructState As Integer, ByVal iCosmState As Integer, ByVal iBOMState As Integer, ByVal bBOMNoChange As Boolean)
+    Public Sub ApplySuppBOMState(ByVal iStructState As Integer, ByVal iCosmState As Integer, ByVal iBOMState As Integer, ByVal bCountOnlyHW As Boolean)
         If m_objPage Is Nothing Then Exit Sub
-        ApplySuppBOMStateToShapes(m_objPage.shape.ChildShapes, iStructState, iCosmState, iBOMState, bBOMNoChange)
+        ApplySuppBOMStateToShapes(m_objPage.shape.ChildShapes, iStructState, iCosmState, iBOMState, bCountOnlyHW)
         m_objPage.update()
     End Sub
 
-    Private Sub ApplySuppBOMStateToShapes(ByVal pChildShapes As Object, ByVal iStructState As Integer, ByVal iCosmState As Integer, ByVal iBOMState As Integer, ByVal bBOMNoChange As Boolean)
+    Private Sub ApplySuppBOMStateToShapes(ByVal pChildShapes As Object, ByVal iStructState As Integer, ByVal iCosmState As Integer, ByVal iBOMState As Integer, ByVal bCountOnlyHW As Boolean)
         For Each objTShape As Object In pChildShapes
             If objTShape.InstanceShape.Type = DordaTra.EyeShapeTypes.triGroupShape Then
                 If IsAssemblyHW(objTShape.InstanceShape) Then
@@ -302,12 +302,13 @@ Partial Public Class Hardware
                     If GetTypeOfHardware(objTShape.InstanceShape) = 1 Then iState = iCosmState
                     If iState = 1 Then objTShape.InstanceShape.Suppressed = True
                     If iState = 2 Then objTShape.InstanceShape.Suppressed = False
-                    If Not bBOMNoChange And iBOMState > 0 Then
+                    If iBOMState > 0 Then
                         Dim cIZAss As IZAssembly = Utils.XFormTShapeToIZElement(objTShape)
                         cIZAss.IncludedInBOM = (iBOMState = 1)
+                        cIZAss.SetExpansionStateInBOM(Not bCountOnlyHW, True)
                     End If
                 Else
-                    ApplySuppBOMStateToShapes(objTShape.ChildShapes, iStructState, iCosmState, iBOMState, bBOMNoChange)
+                    ApplySuppBOMStateToShapes(objTShape.ChildShapes, iStructState, iCosmState, iBOMState, bCountOnlyHW)
                 End If
             End If
         Next

@@ -39,6 +39,24 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub Action_ApplyPutsTheHardwareInTheBOMAsOneItemWhenCountOnlyHW()
+        Dim hinge = DropHinge()
+        Dim dlg As New dlgHWAction
+        dlg.Hardware = New Hardware(hinge.Shape)
+        dlg.ICBaseApp = App
+        dlg.Show(Host.Frame)
+        Application.DoEvents()
+
+        dlg.CheckBOMOn.Checked = True
+        dlg.ToggleCountOnlyHW.Checked = True
+        dlg.btnApply.PerformClick()
+
+        Dim bShowAsPart As Boolean
+        Assert.False(CType(hinge, IZAssembly).GetExpansionStateInBOM(bShowAsPart))
+        Assert.True(CType(hinge, IZAssembly).IncludedInBOM)
+    End Sub
+
+    <Fact>
     Public Sub LibraryManager_PlacesTheChosenElementAtTheDrop()
         ' What OnDragDropStartHWLibraryManager keeps of a drop in empty space before it opens
         ' the manager: the page, its root shape as parent, the hit point and no rotation.
