@@ -162,12 +162,10 @@ namespace IcParaflex.Tests
             using (var host = new AddinHost(Cabinets.Replace("</scene>", "<part id='10' name='Block' size='100 100 100' position='3000 0 0' /></scene>")))
             {
                 var okeQuery = new OKEQuery.OKEQuery();
-                Action<string, IZElement> licensed = (name, e) => typeof(OKEQuery.OKEQuery)
-                    .GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(okeQuery, new object[] { e });
-                licensed("ApplyDrillLicensed", null);
+                AddinHost.Call(okeQuery, "ApplyDrillLicensed", new object[] { null });
 
                 List<IZElement> list = Utilities.GetSelectedElementListForHWDrill(host.Doc);
-                list.ForEach(e => licensed("RemoveDrillLicensed", e));
+                list.ForEach(e => AddinHost.Call(okeQuery, "RemoveDrillLicensed", e));
 
                 Assert.Equal(new[] { "Cabinet A", "Cabinet B" }, list.Select(e => e.Name).ToArray());
                 Assert.Equal(new[] { "Shelf pin" }, host.Element("Side A").Children.Select(c => c.Name).ToArray());

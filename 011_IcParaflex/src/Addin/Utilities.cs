@@ -72,7 +72,7 @@ namespace IcParaflex.Addin
                 Array sldSelectedElements = (Array)zSelectedElements.GetSelectedElements();
                 bool bNoSelection = sldSelectedElements.Length == 0;
 
-                if (sldSelectedElements.Length == 0)
+                if (bNoSelection)
                 {
                     sldSelectedElements = (Array)izSceneDoc.GetChildElements();
                 }
