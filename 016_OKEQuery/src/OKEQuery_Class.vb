@@ -1174,7 +1174,7 @@ Uscita:
     End Function
     ''' <summary>
     ''' dblOverDim is filled in place and must already hold three elements. Exceptions are
-    ''' swallowed, so a missing or unreadable set leaves the outputs as passed.
+    ''' swallowed, so a missing or unreadable set leaves the outputs as passed and gives False.
     ''' </summary>
     Private Function GetPanelAttributes(cIZelem As IZElement, ByRef iSensovena As Integer, ByRef strCode As String, ByRef strMaterial As String, ByRef dblOverDim As Double()) As Boolean
         Dim iReturnCode As Boolean = False
@@ -1190,8 +1190,8 @@ Uscita:
                     strMaterial = GetAttrib(pAttributeSet, "Material")
                     strCode = GetAttrib(pAttributeSet, "MaterialType")
                     iSensovena = Val(GetAttrib(pAttributeSet, "GrainDirection"))
-                    dblOverDim(0) = GetAttrib(pAttributeSet, "OverDimValueH")
-                    dblOverDim(1) = GetAttrib(pAttributeSet, "OverDimValueL")
+                    dblOverDim(0) = GetAttrib(pAttributeSet, "OverDimValueL")
+                    dblOverDim(1) = GetAttrib(pAttributeSet, "OverDimValueH")
                     dblOverDim(2) = GetAttrib(pAttributeSet, "OverDimValueS")
 
                     iReturnCode = True
@@ -1200,7 +1200,6 @@ Uscita:
             End If
         Catch ex As Exception
         End Try
-        iReturnCode = True
         Return iReturnCode
 
     End Function
@@ -1345,8 +1344,8 @@ Uscita:
                     strMaterial = GetAttrib(pAttributeSet, "Material")
                     strCode = GetAttrib(pAttributeSet, "MaterialType")
                     iSensovena = Val(GetAttrib(pAttributeSet, "GrainDirection"))
-                    dblOverDim(0) = GetAttrib(pAttributeSet, "OverDimValueH")
-                    dblOverDim(1) = GetAttrib(pAttributeSet, "OverDimValueL")
+                    dblOverDim(0) = GetAttrib(pAttributeSet, "OverDimValueL")
+                    dblOverDim(1) = GetAttrib(pAttributeSet, "OverDimValueH")
                     dblOverDim(2) = GetAttrib(pAttributeSet, "OverDimValueS")
 
                     iReturnCode = True
@@ -1355,7 +1354,6 @@ Uscita:
             End If
         Catch ex As Exception
         End Try
-        iReturnCode = True
         Return iReturnCode
 
     End Function

@@ -93,7 +93,7 @@ Public Class CommandTests
     End Sub
 
     <Fact>
-    Public Sub SetPanelInfoWritesTheSetOverdimsInLHSOrder()
+    Public Sub SetPanelInfoWritesTheOverdimsThatPanelInfoReadsBack()
         Assert.True(q.setOikemaPanelInfoLicensed(host.El("Side"), 2, "Woods", "WAL-18", "Walnut", {1.0, 2.0, 3.5}, True))
         Dim grain As Integer, code As String = "", material As String = "", refParam As Integer
         Dim overDims(2) As Double
@@ -101,11 +101,12 @@ Public Class CommandTests
         Assert.Equal(2, grain)
         Assert.Equal("WAL-18", code)
         Assert.Equal("Walnut", material)
-        ' written L, H, S; read H, L, S
-        Assert.Equal({2.0, 1.0, 3.5}, overDims)
+        Assert.Equal({1.0, 2.0, 3.5}, overDims)
 
         Assert.True(q.setOikemaPanelInfoLicensed(host.El("Back"), 0, "Boards", "MDF-4", "MDF", {0.5, 0, 0}, False))
         Assert.Equal("MDF", host.Attr("Back", "OKEPanelloGeneric", "Material"))
+        Assert.True(q.getOikemaPanelInfo(host.El("Back"), grain, code, material, refParam, overDims))
+        Assert.Equal({0.5, 0.0, 0.0}, overDims)
         Assert.False(q.setOikemaPanelInfoLicensed(host.El("Block"), 0, "Boards", "MDF-4", "MDF", {0, 0, 0}, False))
     End Sub
 

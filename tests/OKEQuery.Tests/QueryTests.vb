@@ -70,7 +70,7 @@ Public Class QueryTests
     End Sub
 
     <Fact>
-    Public Sub PanelInfoReadsTheSetsOverdimsInHLSOrder()
+    Public Sub PanelInfoReadsTheSetsOverdimsInLHSOrder()
         Dim grain As Integer, code As String = "", material As String = "", refParam As Integer = 0
         Dim overDims(2) As Double
         Assert.True(q.getOikemaPanelInfo(host.El("Side"), grain, code, material, refParam, overDims))
@@ -78,7 +78,7 @@ Public Class QueryTests
         Assert.Equal("OAK-18", code)
         Assert.Equal("Oak", material)
         Assert.Equal(1, refParam)
-        Assert.Equal({2.5, 1.5, 0.0}, overDims)
+        Assert.Equal({1.5, 2.5, 0.0}, overDims)
 
         refParam = 7
         Assert.True(q.getOikemaPanelInfo(host.El("Back"), grain, code, material, refParam, overDims))
@@ -86,6 +86,9 @@ Public Class QueryTests
         Assert.Equal("HDF-4", code)
         Assert.Equal(7, refParam)
         Assert.False(q.getOikemaPanelInfo(host.El("Block"), grain, code, material, refParam, overDims))
+        ' a panel without its set has no info
+        host.El("Top").AttributeMgr.RemoveAttributeSet("OKEPanello")
+        Assert.False(q.getOikemaPanelInfo(host.El("Top"), grain, code, material, refParam, overDims))
     End Sub
 
     <Fact>
