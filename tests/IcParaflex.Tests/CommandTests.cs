@@ -134,6 +134,32 @@ namespace IcParaflex.Tests
         }
 
         /// <summary>
+        /// A panel's chamfer and blend, with an ignore string that no tool of the panel matches: with
+        /// their export off they are marked OKENOT, with it on they lose the marker.
+        /// </summary>
+        [Fact]
+        public void CamExportMarksChamfersAndBlendsOnlyWhenTheirExportIsOff()
+        {
+            using (var host = new AddinHost(Kitchen))
+            {
+                SceneElement side = host.Element("Side left");
+                host.Doc.Add(side, new SceneElement(eZElementType.zChamfer, "Chamfer 1"));
+                host.Doc.Add(side, new SceneElement(eZElementType.zBlend, "Blend 1"));
+                var configuration = new IcParaflexConfiguration { IniOutputPath = host.OutputFolder, IgnoreChamferExportCadTool = "T9", IgnoreBlendExportCadTool = "T9" };
+                Func<string[]> export = () =>
+                {
+                    new ExportCam(configuration).Export(new List<IZElement> { side }, new OKEQuery.OKEQuery(), e => new StringBuilder(e.Name));
+                    return side.Children.Skip(2).Select(c => c.Name).ToArray();
+                };
+
+                configuration.ExportChamfer = configuration.ExportBlend = false;
+                Assert.Equal(new[] { "OKENOT Chamfer 1", "OKENOT Blend 1" }, export());
+                configuration.ExportChamfer = configuration.ExportBlend = true;
+                Assert.Equal(new[] { "chamfer 1", "blend 1" }, export());
+            }
+        }
+
+        /// <summary>
         /// Apply drill with nothing selected, on a scene not drilled yet, finds no assembly with
         /// hwdrill parts and drills the whole scene: the panels the hinges reach are drilled.
         /// </summary>

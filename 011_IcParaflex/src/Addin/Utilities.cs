@@ -860,11 +860,10 @@ namespace IcParaflex.Addin
                             }
                         }
 
-                        // Exported when the setting is on and no ignore string is set, or whenever
-                        // an ignore string is set and no tool matches it; in the second case the
-                        // export setting is not consulted.
-                        if ((configuration.ExportChamfer && string.IsNullOrEmpty(configuration.IgnoreChamferExportCadTool))
-                            || (!string.IsNullOrEmpty(configuration.IgnoreChamferExportCadTool) && !toBeIgnore))
+                        // Exported when the setting is on and either no ignore string is set or no
+                        // tool matches it.
+                        if (configuration.ExportChamfer && (string.IsNullOrEmpty(configuration.IgnoreChamferExportCadTool)
+                            || !toBeIgnore))
                         {
                             if (item.Name.ToLower().Contains("okenot"))
                             {
@@ -892,8 +891,8 @@ namespace IcParaflex.Addin
                             }
                         }
 
-                        if ((configuration.ExportBlend && string.IsNullOrEmpty(configuration.IgnoreBlendExportCadTool))
-                            || (!string.IsNullOrEmpty(configuration.IgnoreBlendExportCadTool) && !toBeIgnore))
+                        if (configuration.ExportBlend && (string.IsNullOrEmpty(configuration.IgnoreBlendExportCadTool)
+                            || !toBeIgnore))
                         {
                             if (item.Name.ToLower().Contains("okenot"))
                             {
