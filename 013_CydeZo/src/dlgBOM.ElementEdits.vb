@@ -221,6 +221,7 @@ Partial Public Class dlgBOM
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Jalsario", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

@@ -107,6 +107,15 @@ Public Class BOMDialogTests
             Invoke(dlg.GridData, {New DataGridViewCellEventArgs(1, 0)})
 
         Assert.Equal({"Supplier=BETA", "Finish=Matt"}, door.CustomProperties.Props.Select(Function(p) p.Key & "=" & CStr(p.Value)))
+
+        ' A value the grid holds as DBNull (a cleared cell under .NET) stops the rewrite: the user
+        ' is told.
+        dlg.GridData.Rows(0).Cells(1).Value = DBNull.Value
+        Using driver As New DialogDriver()
+            GetType(DataGridView).GetMethod("OnCellEndEdit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(dlg.GridData, {New DataGridViewCellEventArgs(1, 0)})
+            Assert.Single(driver.Messages)
+        End Using
     End Sub
 
     <Fact>
