@@ -134,6 +134,8 @@ Next_Anchor:
 
         If Err.Number = 0 Then
             If lID <> 0 Then
+                ' A failed read counts as not mirrored, not as the level below.
+                lIsMirrored = 0
                 lIsMirrored = isShapeMirrored(objAnchorShape.instanceshape)
                 lIsModified = lIsModified Xor lIsMirrored
                 Err.Clear()

@@ -275,6 +275,8 @@ Partial Public Class ExportToQCAM
 			If lID Then
 				' A parent's flip is only applied when no error has been raised while reaching it.
 				If (Err.Number) = 0 Then
+					' A failed read counts as not mirrored, not as the level below.
+					bFlip = 0
 					bFlip = isShapeMirrored(objParent.InstanceShape)
 					lResult = lResult Xor bFlip
 				End If
