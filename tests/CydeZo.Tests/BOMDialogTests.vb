@@ -103,8 +103,9 @@ Public Class BOMDialogTests
         SelectNode(dlg, FindNode(dlg.TreeList.Nodes, "Door"))
         dlg.GridData.Rows(0).Cells(1).Value = "BETA"
         dlg.GridData.Rows.Add("Finish", "Matt")
-        GetType(DataGridView).GetMethod("OnCellEndEdit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-            Invoke(dlg.GridData, {New DataGridViewCellEventArgs(1, 0)})
+        Dim endEdit = Sub() GetType(DataGridView).GetMethod("OnCellEndEdit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(dlg.GridData, {New DataGridViewCellEventArgs(1, 0)})
+        endEdit()
 
         Assert.Equal({"Supplier=BETA", "Finish=Matt"}, door.CustomProperties.Props.Select(Function(p) p.Key & "=" & CStr(p.Value)))
 
@@ -112,8 +113,7 @@ Public Class BOMDialogTests
         ' is told.
         dlg.GridData.Rows(0).Cells(1).Value = DBNull.Value
         Using driver As New DialogDriver()
-            GetType(DataGridView).GetMethod("OnCellEndEdit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-                Invoke(dlg.GridData, {New DataGridViewCellEventArgs(1, 0)})
+            endEdit()
             Assert.Single(driver.Messages)
         End Using
     End Sub
